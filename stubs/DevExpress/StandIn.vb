@@ -1,0 +1,1 @@
+' Stand-in for the DevExpress WinForms suite: plain WinForms controls under the DevExpress names.
