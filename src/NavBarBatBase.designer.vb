@@ -1,6 +1,6 @@
 <Global.Microsoft.VisualBasic.CompilerServices.DesignerGenerated()>
 Partial Class NavBarBatBase
-    Inherits AK.Standard.Controls.DevEx.ctlBase
+    Inherits NORNERIO.Standard.Controls.DevEx.ctlBase
 
     'Das Formular überschreibt den Löschvorgang, um die Komponentenliste zu bereinigen.
     <System.Diagnostics.DebuggerNonUserCode()>

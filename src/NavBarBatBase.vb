@@ -4,11 +4,11 @@ Option Infer Off
 
 Imports System.ComponentModel
 Imports System.Resources
-Imports AK.MultiBaseCS.BaseClasses.clsEnums
-Imports AK.MultiBaseCS.Forms
+Imports NORNERIO.MultiBaseCS.BaseClasses.clsEnums
+Imports NORNERIO.MultiBaseCS.Forms
 
 Public Class NavBarBatBase
-    Inherits AK.Standard.Controls.DevEx.ctlBase
+    Inherits NORNERIO.Standard.Controls.DevEx.ctlBase
 
     ''' <summary>
     ''' All plain button requests share this event; the host tells them apart by the eMenuConstants

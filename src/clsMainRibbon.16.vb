@@ -1,5 +1,5 @@
-Imports AK.Standard.DevEx
-Imports AK.Standard.RessourcenFiles
+Imports NORNERIO.Standard.DevEx
+Imports NORNERIO.Standard.RessourcenFiles
 Imports DevExpress.XtraBars
 Imports DevExpress.XtraBars.Ribbon
 

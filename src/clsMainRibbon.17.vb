@@ -1,15 +1,15 @@
-Imports AK.Standard
-Imports AK.Standard.Controls
-Imports AK.Standard.DevEx
-Imports AK.MultiBaseCS.Controls
-Imports AK.MultiBaseCS.Controls.DevEx
-Imports AK.MultiBaseCS.Interfaces
+Imports NORNERIO.Standard
+Imports NORNERIO.Standard.Controls
+Imports NORNERIO.Standard.DevEx
+Imports NORNERIO.MultiBaseCS.Controls
+Imports NORNERIO.MultiBaseCS.Controls.DevEx
+Imports NORNERIO.MultiBaseCS.Interfaces
 Imports DevExpress.XtraBars.Ribbon
 
-Imports AK.MultiBaseCS.Tables
-Imports AK.MultiBaseCS.Assistents
-Imports AK.MultiBaseCS.Forms
-Imports AK.MultiBaseCS.Forms.DevEx
+Imports NORNERIO.MultiBaseCS.Tables
+Imports NORNERIO.MultiBaseCS.Assistents
+Imports NORNERIO.MultiBaseCS.Forms
+Imports NORNERIO.MultiBaseCS.Forms.DevEx
 
 Partial Public Class clsMainRibbon
 

@@ -5,10 +5,10 @@ Option Strict On
 Imports DevExpress.XtraBars
 Imports DevExpress.XtraBars.Ribbon
 Imports DevExpress.XtraEditors
-Imports AK.MultiBaseCS.BaseClasses
-Imports AK.MultiBaseCS.Forms
-Imports AK.Standard.DevEx
-Imports AK.Standard.RessourcenFiles
+Imports NORNERIO.MultiBaseCS.BaseClasses
+Imports NORNERIO.MultiBaseCS.Forms
+Imports NORNERIO.Standard.DevEx
+Imports NORNERIO.Standard.RessourcenFiles
 Imports DevExpress.Utils
 
 Partial Public Class clsMainRibbon

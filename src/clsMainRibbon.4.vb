@@ -1,4 +1,4 @@
-Imports AK.Standard.RessourcenFiles
+Imports NORNERIO.Standard.RessourcenFiles
 Imports DevExpress.XtraBars
 Imports DevExpress.XtraBars.Ribbon
 Partial Public Class clsMainRibbon

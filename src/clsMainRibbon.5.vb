@@ -1,9 +1,9 @@
-Imports AK.Standard
-Imports AK.Standard.Controls
-Imports AK.Standard.DevEx
-Imports AK.Standard.RessourcenFiles
-Imports AK.Standard.STRUCTURES
-Imports AK.MultiBaseCS.BaseClasses
+Imports NORNERIO.Standard
+Imports NORNERIO.Standard.Controls
+Imports NORNERIO.Standard.DevEx
+Imports NORNERIO.Standard.RessourcenFiles
+Imports NORNERIO.Standard.STRUCTURES
+Imports NORNERIO.MultiBaseCS.BaseClasses
 
 Partial Public Class clsMainRibbon
 

@@ -1,8 +1,8 @@
 Imports MultiBaseCS.ModApp
 Imports MultiBaseCS.ModDB
-Imports AKCore = AK.Standard.clsAKCore
-Imports AK.Standard.DevEx
-Imports AK.Standard.RessourcenFiles
+Imports AKCore = NORNERIO.Standard.clsAKCore
+Imports NORNERIO.Standard.DevEx
+Imports NORNERIO.Standard.RessourcenFiles
 Imports DevExpress.XtraEditors.Repository
 Imports DevExpress.XtraBars
 Imports DevExpress.XtraBars.Ribbon

@@ -1,14 +1,14 @@
-Imports AK.Standard
-Imports AK.Standard.GIS
+Imports NORNERIO.Standard
+Imports NORNERIO.Standard.GIS
 Imports DevExpress.XtraEditors
 Imports DevExpress.XtraEditors.Controls
-Imports AK.MultiBaseCS.DAO
-Imports AK.Standard.Forms
-Imports AK.MultiBaseCS.BaseClasses
-Imports AK.MultiBaseCS.Forms
-Imports AK.MultiBaseCS.Tables
-Imports AK.Standard.DevEx
-Imports AK.Standard.RessourcenFiles
+Imports NORNERIO.MultiBaseCS.DAO
+Imports NORNERIO.Standard.Forms
+Imports NORNERIO.MultiBaseCS.BaseClasses
+Imports NORNERIO.MultiBaseCS.Forms
+Imports NORNERIO.MultiBaseCS.Tables
+Imports NORNERIO.Standard.DevEx
+Imports NORNERIO.Standard.RessourcenFiles
 Imports DevExpress.XtraBars
 
 Partial Public Class clsMainRibbon

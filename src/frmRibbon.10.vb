@@ -961,7 +961,7 @@ Partial Public Class frmRibbon
 
                     _Ribbon.ButtonIsEnabled(5119) = _Liste.CanShowFilterBar And _Liste.HasFilterBarValues ' resetFilterValues
                     ' RemoveAllFilters is enabled for every filter mode except Ohne.
-                    _Ribbon.ButtonIsEnabled(5120) = Not _Liste.FilterModus = clsBeobachtungenList.eFilterModus.Ohne ' RemoveAllFilters
+                    _Ribbon.ButtonIsEnabled(5120) = Not _Liste.FilterModus = clsBeobachtungenList.eFilterModus.None ' RemoveAllFilters
 
                     _Ribbon.ButtonIsChecked(5118) = _Liste.CanShowFilterBar ' ShowFilterbar
                     _Ribbon.ButtonIsChecked(5184) = _Liste.DetailMode = ctlListe.eDetailMode.DetailbereichBottom ' zeigeDetailsUnten
@@ -1315,7 +1315,7 @@ Partial Public Class frmRibbon
                 RefreshKartenauswahlChecks()
 
                 ' The layer selected on the Karte page; blank means no layer is selected.
-                Dim MapID As String = NavBarControlEx.Item(eModule.Karte)
+                Dim MapID As String = NavBarControlEx.SelectedLayerKey(eModule.Karte)
 
                 ' Without a selected layer or a map, the layer actions are disabled.
                 If MapID.Trim = "" OrElse _Karte Is Nothing Then
@@ -2092,7 +2092,7 @@ Partial Public Class frmRibbon
                     _Ribbon.ButtonIsVisible(11018) = _App.Version.AppType > clsEnums.eAppType.FrontendOberste
                     _Ribbon.ButtonIsVisible(11019) = _App.Version.AppType > clsEnums.eAppType.FrontendOberste
 
-                    Dim EbeneSelected = NavBarControlEx.Item(eModule.WebTile)
+                    Dim EbeneSelected = NavBarControlEx.SelectedLayerKey(eModule.WebTileKarte)
                     ' A layer is selected when the WebTile entry is non-blank. Layers for which
                     ' IstDatenlayer is true keep only 11009 enabled. Example: a blank selection
                     ' disables all five, while a layer with IstDatenlayer False enables all five.

@@ -1,6 +1,6 @@
-Imports AK.MultiBaseCS.BaseClasses
-Imports AK.MultiBaseCS.BaseClasses.clsEnums
-Imports AK.Standard.BaseClasses
+Imports NORNERIO.MultiBaseCS.BaseClasses
+Imports NORNERIO.MultiBaseCS.BaseClasses.clsEnums
+Imports NORNERIO.Standard.BaseClasses
 Imports DevExpress.Utils.Menu
 Imports DevExpress.XtraBars
 Imports DevExpress.XtraBars.Ribbon
@@ -8,7 +8,7 @@ Imports DevExpress.XtraEditors
 Imports DevExpress.XtraLayout
 Imports DevExpress.XtraNavBar
 Imports MultiBaseCS.DevEx
-Imports AK.MultiBaseCS.UserControls.ShortcutBar
+Imports NORNERIO.MultiBaseCS.UserControls.ShortcutBar
 Partial Public Class frmRibbon
 
 
@@ -212,7 +212,7 @@ Partial Public Class frmRibbon
   End Sub
 
 
-  Private Sub Eingabe_New(ID_Kategorie As Integer, ID_Gruppe As Integer, ID_SpezielleGruppe As Integer)
+  Private Sub Eingabe_New(ID_Kategorie As Integer, Optional ID_Gruppe As Integer = 0, Optional ID_SpezielleGruppe As Integer = 0)
 
     ' =======================================================================
     '   Prüfen ob die aktuelle Datenbank eine Dateneingabe zulässt
@@ -396,7 +396,7 @@ Partial Public Class frmRibbon
 
   End Sub
 
-  Private Sub NavBarControlEx_BatBaseAction(nAction As AK.MultiBaseCS.BaseClasses.clsEnums.eMenuConstants) Handles NavBarControlEx.BatBaseAction
+  Private Sub NavBarControlEx_BatBaseAction(nAction As NORNERIO.MultiBaseCS.BaseClasses.clsEnums.eMenuConstants) Handles NavBarControlEx.BatBaseAction
 
     Select Case nAction
 
@@ -415,7 +415,7 @@ Partial Public Class frmRibbon
 
   End Sub
 
-  Private Sub NavBarControlEx_BirdBaseAction(nAction As AK.MultiBaseCS.BaseClasses.clsEnums.eMenuConstants) Handles NavBarControlEx.BirdBaseAction
+  Private Sub NavBarControlEx_BirdBaseAction(nAction As NORNERIO.MultiBaseCS.BaseClasses.clsEnums.eMenuConstants) Handles NavBarControlEx.BirdBaseAction
 
     Select Case nAction
       Case eMenuConstants.VoegelBase_Eingabe_New_Beringung_Vogel
@@ -435,7 +435,7 @@ Partial Public Class frmRibbon
 
   End Sub
 
-  Private Sub NavBarControlEx_ErweiterungenAction(nAction As AK.MultiBaseCS.BaseClasses.clsEnums.eMenuConstants) Handles NavBarControlEx.ErweiterungenAction
+  Private Sub NavBarControlEx_ErweiterungenAction(nAction As NORNERIO.MultiBaseCS.BaseClasses.clsEnums.eMenuConstants) Handles NavBarControlEx.ErweiterungenAction
 
     ' Selecting an extension only sets the add-in type. Unknown actions leave the current type as
     ' it is.

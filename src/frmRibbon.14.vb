@@ -1,15 +1,15 @@
-Imports AK.Standard.RessourcenFiles
-Imports AK.Standard.BaseClasses
-Imports AK.MultiBaseCS.BaseClasses
-Imports AK.MultiBaseCS.Tables
-Imports AK.MultiBaseCS.Assistents
-Imports AK.MultiBaseCS.Forms
-Imports AK.MultiBaseCS.Forms.BatBase.DevEx
-Imports AK.MultiBaseCS.Forms.BirdBase.DevEx
-Imports AK.MultiBaseCS.UserControls
-Imports AK.MultiBaseCS.UserControls.ShortcutBar
-Imports AK.MultiBaseCS.UserControls.TabControl
-Imports AK.Standard.Components
+Imports NORNERIO.Standard.RessourcenFiles
+Imports NORNERIO.Standard.BaseClasses
+Imports NORNERIO.MultiBaseCS.BaseClasses
+Imports NORNERIO.MultiBaseCS.Tables
+Imports NORNERIO.MultiBaseCS.Assistents
+Imports NORNERIO.MultiBaseCS.Forms
+Imports NORNERIO.MultiBaseCS.Forms.BatBase.DevEx
+Imports NORNERIO.MultiBaseCS.Forms.BirdBase.DevEx
+Imports NORNERIO.MultiBaseCS.UserControls
+Imports NORNERIO.MultiBaseCS.UserControls.ShortcutBar
+Imports NORNERIO.MultiBaseCS.UserControls.TabControl
+Imports NORNERIO.Standard.Components
 Imports DevExpress.Data.Browsing
 Imports System.Text
 
@@ -356,7 +356,7 @@ Partial Public Class frmRibbon
         Return
       End If
 
-      With New AK.MultiBaseCS.Interfaces.clsImport_MBRef_Referenzlistenupdate(Application)
+      With New NORNERIO.MultiBaseCS.Interfaces.clsImport_MBRef_Referenzlistenupdate(Application)
         .FileName = _App.System.LocalRefXFileName
         .ShowProgress = True
         .UseTruncateTable = True

@@ -1,6 +1,6 @@
-Imports AK.Standard.Components.Forms.DevEx
-Imports AK.Standard
-Imports AK.MultiBaseCS.BaseClasses
+Imports NORNERIO.Standard.Components.Forms.DevEx
+Imports NORNERIO.Standard
+Imports NORNERIO.MultiBaseCS.BaseClasses
 
 Partial Public Class frmRibbon
     Inherits DevExpress.XtraBars.Ribbon.RibbonForm
@@ -192,7 +192,7 @@ Partial Public Class frmRibbon
                 IndexSpalte = _App.NetObjects.ComboBoxDatasets.ValueMember(clsComboBoxDatasets.eComboDatasetTyp.cdt_Gefaehrdungsgrad)
                 ' The title names the configured state so that it is clear which regional list is
                 ' being filtered.
-                TextSpalte = "Nach einem Rote-Liste-Status (" & AK.Standard.Components.clsGlobalFunctions.GetBundeslandName(_App.System.Bundesland) & ") filtern"
+                TextSpalte = "Nach einem Rote-Liste-Status (" & NORNERIO.Standard.Components.clsGlobalFunctions.GetBundeslandName(_App.System.Bundesland) & ") filtern"
                 VisibleCols.Add(_App.NetObjects.ComboBoxDatasets.DisplayMember(clsComboBoxDatasets.eComboDatasetTyp.cdt_Gefaehrdungsgrad))
             Case clsBeobachtungenList.eFilterModus.fm_RLD_DE
                 ' The German red list uses the fixed value 20016 here rather than the configured
@@ -298,7 +298,7 @@ Partial Public Class frmRibbon
                     sSearchVal = dlg.SelectedValue("ID_Gruppe")
                     ' IsNumber is checked before CInt so that CInt never sees a non-numeric
                     ' string. The second check then rejects zero and negative keys.
-                    If AK.Standard.BaseClasses.clsGlobalFunctions.IsNumber(sSearchVal) Then
+                    If NORNERIO.Standard.BaseClasses.clsGlobalFunctions.IsNumber(sSearchVal) Then
                         If CInt(sSearchVal) > 0 Then
                             _Liste.SetFilter(clsBeobachtungenList.eFilterModus.fm_ARTID_Gruppe, sSearchVal, "", "", False)
                             Exit Sub
@@ -307,7 +307,7 @@ Partial Public Class frmRibbon
                     ' Reached only when ID_Gruppe gave no positive number. sSearchVal is reused
                     ' for the special group key.
                     sSearchVal = dlg.SelectedValue("ID_SpezielleGruppe")
-                    If AK.Standard.BaseClasses.clsGlobalFunctions.IsNumber(sSearchVal) Then
+                    If NORNERIO.Standard.BaseClasses.clsGlobalFunctions.IsNumber(sSearchVal) Then
                         If CInt(sSearchVal) > 0 Then
                             ' The option decides how wide the special group is taken. Checked uses
                             ' fm_ARTID_Auswahlliste, which the caption describes as including
@@ -326,80 +326,80 @@ Partial Public Class frmRibbon
                 Case clsBeobachtungenList.eFilterModus.fm_Korrektur
                     ' A selection that is not a number ends the method without a filter, so the
                     ' existing filter stays in place.
-                    If AK.Standard.BaseClasses.clsGlobalFunctions.IsNumber(sSearchVal) = False Then Exit Sub
+                    If NORNERIO.Standard.BaseClasses.clsGlobalFunctions.IsNumber(sSearchVal) = False Then Exit Sub
                     _Liste.SetFilter(clsBeobachtungenList.eFilterModus.fm_Korrektur, sSearchVal, "", "", False)
                 Case clsBeobachtungenList.eFilterModus.fm_Ersteller
                     ' Creator, owner, observer, task, collection, atlas, origin and database
                     ' origin are keyed by GUID. A value that is not a GUID ends the method without
                     ' changing the filter.
-                    If AK.Standard.Components.clsGlobalFunctions.IsGUID(sSearchVal) = False Then Exit Sub
+                    If NORNERIO.Standard.Components.clsGlobalFunctions.IsGUID(sSearchVal) = False Then Exit Sub
                     _Liste.SetFilter(clsBeobachtungenList.eFilterModus.fm_Ersteller, sSearchVal, "", "", False)
                 Case clsBeobachtungenList.eFilterModus.fm_Besitzer
-                    If AK.Standard.Components.clsGlobalFunctions.IsGUID(sSearchVal) = False Then Exit Sub
+                    If NORNERIO.Standard.Components.clsGlobalFunctions.IsGUID(sSearchVal) = False Then Exit Sub
                     _Liste.SetFilter(clsBeobachtungenList.eFilterModus.fm_Besitzer, sSearchVal, "", "", False)
                 Case clsBeobachtungenList.eFilterModus.fm_Beobachter
-                    If AK.Standard.Components.clsGlobalFunctions.IsGUID(sSearchVal) = False Then Exit Sub
+                    If NORNERIO.Standard.Components.clsGlobalFunctions.IsGUID(sSearchVal) = False Then Exit Sub
                     _Liste.SetFilter(clsBeobachtungenList.eFilterModus.fm_Beobachter, sSearchVal, "", "", False)
                 Case clsBeobachtungenList.eFilterModus.fm_TASKID
-                    If AK.Standard.Components.clsGlobalFunctions.IsGUID(sSearchVal) = False Then Exit Sub
+                    If NORNERIO.Standard.Components.clsGlobalFunctions.IsGUID(sSearchVal) = False Then Exit Sub
                     _Liste.SetFilter(clsBeobachtungenList.eFilterModus.fm_TASKID, sSearchVal, "", "", False)
                 Case clsBeobachtungenList.eFilterModus.fm_SammlungID
-                    If AK.Standard.Components.clsGlobalFunctions.IsGUID(sSearchVal) = False Then Exit Sub
+                    If NORNERIO.Standard.Components.clsGlobalFunctions.IsGUID(sSearchVal) = False Then Exit Sub
                     _Liste.SetFilter(clsBeobachtungenList.eFilterModus.fm_SammlungID, sSearchVal, "", "", False)
                 Case clsBeobachtungenList.eFilterModus.fm_AtlasID
-                    If AK.Standard.Components.clsGlobalFunctions.IsGUID(sSearchVal) = False Then Exit Sub
+                    If NORNERIO.Standard.Components.clsGlobalFunctions.IsGUID(sSearchVal) = False Then Exit Sub
                     _Liste.SetFilter(clsBeobachtungenList.eFilterModus.fm_AtlasID, sSearchVal, "", "", False)
                 Case clsBeobachtungenList.eFilterModus.fm_Herkunft
-                    If AK.Standard.Components.clsGlobalFunctions.IsGUID(sSearchVal) = False Then Exit Sub
+                    If NORNERIO.Standard.Components.clsGlobalFunctions.IsGUID(sSearchVal) = False Then Exit Sub
                     _Liste.SetFilter(clsBeobachtungenList.eFilterModus.fm_Herkunft, sSearchVal, "", "", False)
                 Case clsBeobachtungenList.eFilterModus.fm_ErweiterungID
                     ' Extensions, shelter types and the other lookup tables below are keyed by
                     ' number, so they are checked with IsNumber instead of IsGUID.
-                    If AK.Standard.BaseClasses.clsGlobalFunctions.IsNumber(sSearchVal) = False Then Exit Sub
+                    If NORNERIO.Standard.BaseClasses.clsGlobalFunctions.IsNumber(sSearchVal) = False Then Exit Sub
                     _Liste.SetFilter(clsBeobachtungenList.eFilterModus.fm_ErweiterungID, sSearchVal, "", "", False)
                 Case clsBeobachtungenList.eFilterModus.fm_DB_Herkunft
-                    If AK.Standard.Components.clsGlobalFunctions.IsGUID(sSearchVal) = False Then Exit Sub
+                    If NORNERIO.Standard.Components.clsGlobalFunctions.IsGUID(sSearchVal) = False Then Exit Sub
                     _Liste.SetFilter(clsBeobachtungenList.eFilterModus.fm_DB_Herkunft, sSearchVal, "", "", False)
                 Case clsBeobachtungenList.eFilterModus.fm_QuartiertypID
-                    If AK.Standard.BaseClasses.clsGlobalFunctions.IsNumber(sSearchVal) = False Then Exit Sub
+                    If NORNERIO.Standard.BaseClasses.clsGlobalFunctions.IsNumber(sSearchVal) = False Then Exit Sub
                     _Liste.SetFilter(clsBeobachtungenList.eFilterModus.fm_QuartiertypID, sSearchVal, "", "", False)
                 Case clsBeobachtungenList.eFilterModus.fm_QuelleID
                     _Liste.SetFilter(clsBeobachtungenList.eFilterModus.fm_QuelleID, sSearchVal, "", "", False)
                 Case clsBeobachtungenList.eFilterModus.fm_VerhaltenID
-                    If AK.Standard.BaseClasses.clsGlobalFunctions.IsNumber(sSearchVal) = False Then Exit Sub
+                    If NORNERIO.Standard.BaseClasses.clsGlobalFunctions.IsNumber(sSearchVal) = False Then Exit Sub
                     _Liste.SetFilter(clsBeobachtungenList.eFilterModus.fm_VerhaltenID, sSearchVal, "", "", False)
                 Case clsBeobachtungenList.eFilterModus.fm_NachweisID
-                    If AK.Standard.BaseClasses.clsGlobalFunctions.IsNumber(sSearchVal) = False Then Exit Sub
+                    If NORNERIO.Standard.BaseClasses.clsGlobalFunctions.IsNumber(sSearchVal) = False Then Exit Sub
                     _Liste.SetFilter(clsBeobachtungenList.eFilterModus.fm_NachweisID, sSearchVal, "", "", False)
                 Case clsBeobachtungenList.eFilterModus.fm_Mortalität_ID
-                    If AK.Standard.BaseClasses.clsGlobalFunctions.IsNumber(sSearchVal) = False Then Exit Sub
+                    If NORNERIO.Standard.BaseClasses.clsGlobalFunctions.IsNumber(sSearchVal) = False Then Exit Sub
                     _Liste.SetFilter(clsBeobachtungenList.eFilterModus.fm_Mortalität_ID, sSearchVal, "", "", False)
                 Case clsBeobachtungenList.eFilterModus.fm_StadiumID
-                    If AK.Standard.BaseClasses.clsGlobalFunctions.IsNumber(sSearchVal) = False Then Exit Sub
+                    If NORNERIO.Standard.BaseClasses.clsGlobalFunctions.IsNumber(sSearchVal) = False Then Exit Sub
                     _Liste.SetFilter(clsBeobachtungenList.eFilterModus.fm_StadiumID, sSearchVal, "", "", False)
                 Case clsBeobachtungenList.eFilterModus.fm_SubstratID
-                    If AK.Standard.BaseClasses.clsGlobalFunctions.IsNumber(sSearchVal) = False Then Exit Sub
+                    If NORNERIO.Standard.BaseClasses.clsGlobalFunctions.IsNumber(sSearchVal) = False Then Exit Sub
                     _Liste.SetFilter(clsBeobachtungenList.eFilterModus.fm_SubstratID, sSearchVal, "", "", False)
                 Case clsBeobachtungenList.eFilterModus.fm_Substratzustand
-                    If AK.Standard.BaseClasses.clsGlobalFunctions.IsNumber(sSearchVal) = False Then Exit Sub
+                    If NORNERIO.Standard.BaseClasses.clsGlobalFunctions.IsNumber(sSearchVal) = False Then Exit Sub
                     _Liste.SetFilter(clsBeobachtungenList.eFilterModus.fm_Substratzustand, sSearchVal, "", "", False)
                 Case clsBeobachtungenList.eFilterModus.fm_Wuchsstelle
-                    If AK.Standard.BaseClasses.clsGlobalFunctions.IsNumber(sSearchVal) = False Then Exit Sub
+                    If NORNERIO.Standard.BaseClasses.clsGlobalFunctions.IsNumber(sSearchVal) = False Then Exit Sub
                     _Liste.SetFilter(clsBeobachtungenList.eFilterModus.fm_Wuchsstelle, sSearchVal, "", "", False)
                 Case clsBeobachtungenList.eFilterModus.fm_VerwendungsID
-                    If AK.Standard.BaseClasses.clsGlobalFunctions.IsNumber(sSearchVal) = False Then Exit Sub
+                    If NORNERIO.Standard.BaseClasses.clsGlobalFunctions.IsNumber(sSearchVal) = False Then Exit Sub
                     _Liste.SetFilter(clsBeobachtungenList.eFilterModus.fm_VerwendungsID, sSearchVal, "", "", False)
                 Case clsBeobachtungenList.eFilterModus.fm_AccuracyID
-                    If AK.Standard.BaseClasses.clsGlobalFunctions.IsNumber(sSearchVal) = False Then Exit Sub
+                    If NORNERIO.Standard.BaseClasses.clsGlobalFunctions.IsNumber(sSearchVal) = False Then Exit Sub
                     _Liste.SetFilter(clsBeobachtungenList.eFilterModus.fm_AccuracyID, sSearchVal, "", "", False)
                 Case clsBeobachtungenList.eFilterModus.fm_Geschlecht
-                    If AK.Standard.BaseClasses.clsGlobalFunctions.IsNumber(sSearchVal) = False Then Exit Sub
+                    If NORNERIO.Standard.BaseClasses.clsGlobalFunctions.IsNumber(sSearchVal) = False Then Exit Sub
                     _Liste.SetFilter(clsBeobachtungenList.eFilterModus.fm_Geschlecht, sSearchVal, "", "", False)
                 Case clsBeobachtungenList.eFilterModus.fm_Korrekturtyp
-                    If AK.Standard.BaseClasses.clsGlobalFunctions.IsNumber(sSearchVal) = False Then Exit Sub
+                    If NORNERIO.Standard.BaseClasses.clsGlobalFunctions.IsNumber(sSearchVal) = False Then Exit Sub
                     _Liste.SetFilter(clsBeobachtungenList.eFilterModus.fm_Korrekturtyp, sSearchVal, "", "", False)
                 Case clsBeobachtungenList.eFilterModus.fm_eLTKat
-                    If AK.Standard.BaseClasses.clsGlobalFunctions.IsNumber(sSearchVal) = False Then Exit Sub
+                    If NORNERIO.Standard.BaseClasses.clsGlobalFunctions.IsNumber(sSearchVal) = False Then Exit Sub
                     _Liste.SetFilter(clsBeobachtungenList.eFilterModus.fm_eLTKat, sSearchVal, "", "", False)
                 ' The four status modes skip the number/GUID check because their value may be a
                 ' quoted list rather than a single key.

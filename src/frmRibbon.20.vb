@@ -198,7 +198,7 @@ Partial Public Class frmRibbon
                     _HelpContext = eHelpContext.Gruppenansicht_Modul
 
                 Case ShortcutBar.eModule.Karte
-                    Select Case cCommandTimeOutVorgabe
+                    Select Case cAppType
                         Case eAppType.MultiBaseCS
                             _HelpContext = eHelpContext.Karten_Modul_MultiBaseCS
                         Case eAppType.BatBase
@@ -840,7 +840,7 @@ Partial Public Class frmRibbon
             Select Case NavBarControlEx.SelectedPage
                 Case ShortcutBar.eModule.Start
 
-                    Select Case cCommandTimeOutVorgabe
+                    Select Case cAppType
                         Case eAppType.MultiBaseCS
                             If _App.Optionen.AdminSettings.IsNoShowServerName Then
                                 ' The admin setting decides whether the server instance is shown

@@ -12,12 +12,12 @@ Imports DevExpress.XtraEditors.XtraSplashScreen
 Imports DevExpress.XtraLayout
 Imports DevExpress.XtraLayout.Utils
 Imports DevExpress.Utils.Taskbar.Core
-Imports AK.Standard.BaseClasses
-Imports AK.Standard.Components
-Imports AK.MultiBaseCS.BaseClasses
-Imports AK.MultiBaseCS.Forms.DevEx
-Imports AK.MultiBaseCS.Interfaces
-Imports AK.MultiBaseCS.UserControls
+Imports NORNERIO.Standard.BaseClasses
+Imports NORNERIO.Standard.Components
+Imports NORNERIO.MultiBaseCS.BaseClasses
+Imports NORNERIO.MultiBaseCS.Forms.DevEx
+Imports NORNERIO.MultiBaseCS.Interfaces
+Imports NORNERIO.MultiBaseCS.UserControls
 #End Region ' Imports
 
 Partial Public Class frmRibbon
@@ -79,7 +79,7 @@ Partial Public Class frmRibbon
 
         _BackButton = New GroupBoxButton()
         With _BackButton
-            .ImageOptions.Image = _App.NetObjects.RessourcenFiles.GetImage(AK.Standard.RessourcenFiles.eIcons16.Left2)
+            .ImageOptions.Image = _App.NetObjects.RessourcenFiles.GetImage(NORNERIO.Standard.RessourcenFiles.eIcons16.Left2)
             .Caption = "Zurück"
             .UseCaption = False
             .ToolTip = "Zurück"
@@ -94,7 +94,7 @@ Partial Public Class frmRibbon
 
         _OrtsfehlerButton = New GroupBoxButton()
         With _OrtsfehlerButton
-            .ImageOptions.Image = _App.NetObjects.RessourcenFiles.GetImage(AK.Standard.RessourcenFiles.eIcons16.MapPin_Fehlend)
+            .ImageOptions.Image = _App.NetObjects.RessourcenFiles.GetImage(NORNERIO.Standard.RessourcenFiles.eIcons16.MapPin_Fehlend)
             .Caption = "Informationen zu fehlenden Ortseigenschaften"
             .UseCaption = False
             .ToolTip = "Informationen zu fehlenden Ortseigenschaften"
@@ -109,7 +109,7 @@ Partial Public Class frmRibbon
 
         ' Site errors apply only in the FFHML module with a loaded instance. Otherwise the empty
         ' value hides the button.
-        Dim Ortsfehler = If(Me.NavBarControlEx.SelectedPage = AK.MultiBaseCS.UserControls.ShortcutBar.eModule.FFHML AndAlso _FFHMonitoring IsNot Nothing, _FFHMonitoring.Ortsfehler.Trim(), "")
+        Dim Ortsfehler = If(Me.NavBarControlEx.SelectedPage = NORNERIO.MultiBaseCS.UserControls.ShortcutBar.eModule.FFHML AndAlso _FFHMonitoring IsNot Nothing, _FFHMonitoring.Ortsfehler.Trim(), "")
 
         If Ortsfehler = "" Then
             _OrtsfehlerButton.Visible = False
@@ -127,7 +127,7 @@ Partial Public Class frmRibbon
 
         _CloseButton = New GroupBoxButton()
         With _CloseButton
-            .ImageOptions.Image = _App.NetObjects.RessourcenFiles.GetImage(AK.Standard.RessourcenFiles.eIcons16.Exit2)
+            .ImageOptions.Image = _App.NetObjects.RessourcenFiles.GetImage(NORNERIO.Standard.RessourcenFiles.eIcons16.Exit2)
             .Caption = "Modul schließen"
             .UseCaption = False
             .ToolTip = "Modul schließen"
@@ -265,12 +265,12 @@ Partial Public Class frmRibbon
         End If
     End Sub 'SuchfeldAusrichten()
 
-    Private Function SuchfeldImModul(Modul As AK.MultiBaseCS.UserControls.ShortcutBar.eModule) As Boolean
+    Private Function SuchfeldImModul(Modul As NORNERIO.MultiBaseCS.UserControls.ShortcutBar.eModule) As Boolean
         ' And binds tighter than OrElse. The field shows only for these three modules, and only
         ' while that module's instance exists.
-        Return Modul = AK.MultiBaseCS.UserControls.ShortcutBar.eModule.BBEinzelSuche AndAlso _Eingabe IsNot Nothing OrElse
-            Modul = AK.MultiBaseCS.UserControls.ShortcutBar.eModule.FledermausDatenbank AndAlso _BatBase IsNot Nothing OrElse
-            Modul = AK.MultiBaseCS.UserControls.ShortcutBar.eModule.Vogeldatenbank AndAlso _BirdBase IsNot Nothing
+        Return Modul = NORNERIO.MultiBaseCS.UserControls.ShortcutBar.eModule.BBEinzelSuche AndAlso _Eingabe IsNot Nothing OrElse
+            Modul = NORNERIO.MultiBaseCS.UserControls.ShortcutBar.eModule.FledermausDatenbank AndAlso _BatBase IsNot Nothing OrElse
+            Modul = NORNERIO.MultiBaseCS.UserControls.ShortcutBar.eModule.Vogeldatenbank AndAlso _BirdBase IsNot Nothing
     End Function 'SuchfeldImModul()
 
     Private Sub SuchfeldZeigen()
@@ -303,20 +303,20 @@ Partial Public Class frmRibbon
         End If
     End Sub 'SuchfeldZeigen()
 
-    Private Sub SuchfeldBeschriften(Modul As AK.MultiBaseCS.UserControls.ShortcutBar.eModule)
+    Private Sub SuchfeldBeschriften(Modul As NORNERIO.MultiBaseCS.UserControls.ShortcutBar.eModule)
         Dim sPromptText As String
         Dim sTooltip As String
 
         Select Case Modul
-            Case AK.MultiBaseCS.UserControls.ShortcutBar.eModule.FledermausDatenbank
+            Case NORNERIO.MultiBaseCS.UserControls.ShortcutBar.eModule.FledermausDatenbank
                 sPromptText = "Ringnummer, ID oder GUID"
                 sTooltip = "Zeigt die Beringung zur eingegebenen Ringnummer oder zur ID bzw. GUID einer ihrer Beobachtungen."
 
-            Case AK.MultiBaseCS.UserControls.ShortcutBar.eModule.Vogeldatenbank
+            Case NORNERIO.MultiBaseCS.UserControls.ShortcutBar.eModule.Vogeldatenbank
                 sPromptText = "Ring, Aktenzeichen, ID oder GUID"
                 sTooltip = "Zeigt die Beringung zur GUID, ID oder zum Aktenzeichen einer Beobachtung oder zum Ring, eingegeben als Ringserie und Nummer oder als Zentrale, Ringserie und Nummer."
 
-            Case Else ' z.B. AK.MultiBaseCS.UserControls.ShortcutBar.eModule.BBEinzelSuche
+            Case Else ' z.B. NORNERIO.MultiBaseCS.UserControls.ShortcutBar.eModule.BBEinzelSuche
                 sPromptText = "ID oder GUID"
                 sTooltip = "Lädt die Beobachtung mit der eingegebenen ID oder GUID."
         End Select
@@ -520,7 +520,7 @@ Partial Public Class frmRibbon
             ExecuteBackCommand()
 
         ElseIf _CloseButton IsNot Nothing AndAlso e.Button Is _CloseButton Then
-            CloseModul(CType(-1, AK.MultiBaseCS.UserControls.ShortcutBar.eModule), True, True)
+            CloseModul(CType(-1, NORNERIO.MultiBaseCS.UserControls.ShortcutBar.eModule), True, True)
         ElseIf _OrtsfehlerButton IsNot Nothing AndAlso e.Button Is _OrtsfehlerButton Then
             _FFHMonitoring?.ZeigeOrtsfehler()
         End If
@@ -529,7 +529,7 @@ Partial Public Class frmRibbon
 
     Private Sub Create_ModulPanels()
         ' Each panel name uses the enum's numeric value, not its member name.
-        For Each Modul As Integer In CType([Enum].GetValues(GetType(AK.MultiBaseCS.UserControls.ShortcutBar.eModule)), Integer())
+        For Each Modul As Integer In CType([Enum].GetValues(GetType(NORNERIO.MultiBaseCS.UserControls.ShortcutBar.eModule)), Integer())
             Dim p As New PanelControl
             p.Name = "Panel_Modul_" & Modul
 
@@ -621,20 +621,20 @@ Partial Public Class frmRibbon
         ' before the blocking work.
         Me.UseWaitCursor = True
         Me.Cursor = Cursors.WaitCursor
-        Application.DoEvents()
+        System.Windows.Forms.Application.DoEvents()
         Using f As New frmEditOrt(_App, sGUID_Ort)
             ' The cursor is reset before ShowDialog so the dialog does not open under a wait
             ' cursor.
             Me.UseWaitCursor = False
             Me.Cursor = Cursors.Default
-            Application.DoEvents()
+            System.Windows.Forms.Application.DoEvents()
 
             f.ShowDialog(_App.System.MainWindow)
         End Using
 
         Me.UseWaitCursor = False
         Me.Cursor = Cursors.Default
-        Application.DoEvents()
+        System.Windows.Forms.Application.DoEvents()
     End Sub 'EditOrtIntern()
 
     Private Sub CloseProgressBar()

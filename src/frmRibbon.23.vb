@@ -34,7 +34,7 @@ Partial Public Class frmRibbon
 
     ' The output module must be ready before the wizard opens, because the results are shown
     ' there.
-    If Not Init_Modul(NavBarControlEx.eModule.modOutput, True) Then Exit Sub
+    If Not Init_Modul(ShortcutBar.eModule.Auswertungen, True) Then Exit Sub
 
     objCheckData = New clsCheck_MBCS(_App)
     objCheckData.IsCheckInternDataBase = IsCheckInternDataBase
@@ -47,7 +47,7 @@ Partial Public Class frmRibbon
         Case eDataSourceMode.Alle
           ' The filter and selection modes read from _Liste, so the edit module has to be
           ' initialised first. Database mode does not need the list.
-          If Not Init_Modul(NavBarControlEx.eModule.modEdit_BirdBase, True) Then Exit Sub
+          If Not Init_Modul(ShortcutBar.eModule.Listenbezogen, True) Then Exit Sub
           objCheckData.Datasource_DataSourceMode = eDataSourceMode.Alle
           objCheckData.QueryString = _Liste.WhereClause
           objCheckData.IDs_Daten = _App.NetObjects.Functions.BeobachtungDataToIDList(_App, _Liste.FilterItems)
@@ -59,7 +59,7 @@ Partial Public Class frmRibbon
           strTitle = "Beobachtungen prüfen: Gesamte Datenbank"
 
         Case eDataSourceMode.ausgewaehlteBeobachtungen
-          If Not Init_Modul(NavBarControlEx.eModule.modEdit_BirdBase, True) Then Exit Sub
+          If Not Init_Modul(ShortcutBar.eModule.Listenbezogen, True) Then Exit Sub
           objCheckData.Datasource_DataSourceMode = eDataSourceMode.ausgewaehlteBeobachtungen
           objCheckData.QueryString = "Ausgewählte Elemente"
           objCheckData.IDs_Daten = _App.NetObjects.Functions.BeobachtungDataToIDList(_App, _Liste.SelectedListItems)
@@ -94,13 +94,13 @@ Partial Public Class frmRibbon
       _Auswertungen.DoShowTable(eAnalysisType.External_CheckData, strTitle)
     End If
     If _Auswertungen.Title.Trim <> "" Then
-      Select_Modul(NavBarControlEx.eModule.modOutput,, ": " & _Auswertungen.Title.Trim)
+      Select_Modul(ShortcutBar.eModule.Auswertungen,, ": " & _Auswertungen.Title.Trim)
     Else
-      Select_Modul(NavBarControlEx.eModule.modOutput)
+      Select_Modul(ShortcutBar.eModule.Auswertungen)
     End If
     ' The header always gets ": " appended, even when the title is blank, unlike the module
     ' caption above.
-    Me.HeaderText = NavBarControlEx.Get_ModulName(NavBarControlEx.eModule.modOutput) & ": " & _Auswertungen.Title.Trim
+    Me.HeaderText = NavBarControlEx.Get_ModulName(ShortcutBar.eModule.Auswertungen) & ": " & _Auswertungen.Title.Trim
 
   End Sub
 
@@ -316,7 +316,7 @@ Partial Public Class frmRibbon
   End Sub
 
   ' Artensuche Referenz
-  Private Sub ArtensucheReferenz(ByVal nKategorie As eKategorie)
+  Private Sub ArtensucheReferenz(Optional ByVal nKategorie As eKategorie = eKategorie.Alle)
 
     Select Case nKategorie
       Case eKategorie.Alle

@@ -231,9 +231,8 @@ Partial Public Class frmRibbon
     ''' </summary>
     Private Sub SetSelectedMapLayerProperties(Optional Darstellung As clsEnums.eMapType = Nothing, Optional Genauigkeit As clsEnums.eToleranz_Fundpunktkarte = Nothing, Optional FundpunktFarbe As NORNERIO.Standard.RessourcenFiles.eFundpunkte = Nothing, Optional FundpunktGroesse As NORNERIO.Standard.RessourcenFiles.eFundpunkteSize = NORNERIO.Standard.RessourcenFiles.eFundpunkteSize.Auto, Optional FundpunktFarbverlauf As Boolean = True)
 
-        ' The point layer is named after the FundpunkteKarte module; an empty name means there is
-        ' no such layer to adjust.
-        Dim LayerName As String = NavBarControlEx.Modul(eModule.FundpunkteKarte)
+        ' The layer selected on the Karte page; an empty name means there is no layer to adjust.
+        Dim LayerName As String = NavBarControlEx.SelectedLayerKey(eModule.Karte)
 
         If LayerName.Trim = "" Then Exit Sub
 

@@ -1,7 +1,7 @@
-Imports AK.Standard.BaseClasses
-Imports AK.Standard.Components
-Imports AK.Standard.Components.clsGlobalFunctions
-Imports AK.MultiBaseCS.Tables
+Imports NORNERIO.Standard.BaseClasses
+Imports NORNERIO.Standard.Components
+Imports NORNERIO.Standard.Components.clsGlobalFunctions
+Imports NORNERIO.MultiBaseCS.Tables
 Imports Microsoft.Data.SqlClient
 Imports System.Data.SQLite
 Imports DevExpress.XtraEditors.Controls
@@ -9,9 +9,9 @@ Imports Microsoft.Web.WebView2.Core
 Imports Microsoft.SqlServer.Management.Smo
 Imports Microsoft.SqlServer.Management.Common
 Imports System.Data.Common
-Imports AK.MultiBaseCS.BaseClasses
-Imports AK.MultiBaseCS.Interfaces
-Imports AK.MultiBaseCS.Assistents
+Imports NORNERIO.MultiBaseCS.BaseClasses
+Imports NORNERIO.MultiBaseCS.Interfaces
+Imports NORNERIO.MultiBaseCS.Assistents
 Imports Microsoft.Samples
 
 Partial Public Class frmRibbon

@@ -1,22 +1,22 @@
 Imports System.ComponentModel
-Imports AK.Standard.DevEx
-Imports AK.Standard.RessourcenFiles
-Imports AK.MultiBaseCS.BaseClasses
-Imports AK.MultiBaseCS.UserControls
-Imports AK.MultiBaseCS.Tables
-Imports AK.MultiBaseCS.Forms.DevEx
+Imports NORNERIO.Standard.DevEx
+Imports NORNERIO.Standard.RessourcenFiles
+Imports NORNERIO.MultiBaseCS.BaseClasses
+Imports NORNERIO.MultiBaseCS.UserControls
+Imports NORNERIO.MultiBaseCS.Tables
+Imports NORNERIO.MultiBaseCS.Forms.DevEx
 Imports DevExpress.XtraBars
 Imports DevExpress.XtraLayout
-Imports AK.MultiBaseCS.Interfaces
+Imports NORNERIO.MultiBaseCS.Interfaces
 
 Partial Public Class frmRibbon
     Inherits DevExpress.XtraBars.Ribbon.RibbonForm
 
-    Private WithEvents _KorrekturElemente As AK.MultiBaseCS.UserControls.DevEx.KorrekturElemente_List = Nothing
-    Private WithEvents _Fischkataster As AK.MultiBaseCS.Forms.DevEx.ctlFischkataster = Nothing
-    Private WithEvents _Import As AK.MultiBaseCS.Interfaces.clsImport = Nothing
-    Private WithEvents _Export As AK.MultiBaseCS.Interfaces.clsExport = Nothing
-    Private WithEvents _EditDataFile As AK.MultiBaseCS.Forms.DevEx.frmEditDataFile = Nothing
+    Private WithEvents _KorrekturElemente As NORNERIO.MultiBaseCS.UserControls.DevEx.KorrekturElemente_List = Nothing
+    Private WithEvents _Fischkataster As NORNERIO.MultiBaseCS.Forms.DevEx.ctlFischkataster = Nothing
+    Private WithEvents _Import As NORNERIO.MultiBaseCS.Interfaces.clsImport = Nothing
+    Private WithEvents _Export As NORNERIO.MultiBaseCS.Interfaces.clsExport = Nothing
+    Private WithEvents _EditDataFile As NORNERIO.MultiBaseCS.Forms.DevEx.frmEditDataFile = Nothing
 
     Private ReadOnly Property Optionen As clsOptionen
         Get
@@ -63,7 +63,7 @@ Partial Public Class frmRibbon
             End If
 
             _App = New clsApplication()
-            _App.Version.AppType = cCommandTimeOutVorgabe
+            _App.Version.AppType = cAppType
             _App.Version.AppEdition = clsEnums.eAppEdition.IKARUS
             _App.Version.AppPath = System.IO.Path.GetDirectoryName(System.Windows.Forms.Application.ExecutablePath)
             _App.System.MainWindow = Me
@@ -81,9 +81,9 @@ Partial Public Class frmRibbon
 
             _App.InitTimers()
 
-            _App.Version.Version_Major = AK.Standard.BaseClasses.clsProduktVersion.Aktuell.Major
-            _App.Version.Version_Minor = AK.Standard.BaseClasses.clsProduktVersion.Aktuell.Minor
-            _App.Version.Version_Build = AK.Standard.BaseClasses.clsProduktVersion.Aktuell.Build
+            _App.Version.Version_Major = NORNERIO.Standard.BaseClasses.clsProduktVersion.Aktuell.Major
+            _App.Version.Version_Minor = NORNERIO.Standard.BaseClasses.clsProduktVersion.Aktuell.Minor
+            _App.Version.Version_Build = NORNERIO.Standard.BaseClasses.clsProduktVersion.Aktuell.Build
 
             Dim oTables As New clsTables()
             _App.Database.ApplicationTableVersion = oTables.TableVersion
@@ -95,7 +95,7 @@ Partial Public Class frmRibbon
             Select Case _App.Version.AppType
                 Case clsEnums.eAppType.ActiveDirectory
                     _App.Version.LicenseServerID = 18
-                Case cCommandTimeOutVorgabe
+                Case cAppType
                     _App.Version.LicenseServerID = 19
             End Select
 
@@ -343,7 +343,7 @@ Partial Public Class frmRibbon
                 Case clsEnums.eAppEdition.miniMUB
                     ' miniMUB always works in WGS 84 and stores this at every start. Other
                     ' editions hide the web tile map pane instead.
-                    _App.Optionen.ViewSettings.EPSG = AK.Standard.GIS.clsCoordinateSystems.eKnownEPSGSystems.WGS_84
+                    _App.Optionen.ViewSettings.EPSG = NORNERIO.Standard.GIS.clsCoordinateSystems.eKnownEPSGSystems.WGS_84
                     _App.Optionen.ViewSettings.Store()
 
                 Case Else

@@ -1,13 +1,13 @@
 Imports System.Text
 Imports System.Windows.Forms
 Imports DevExpress.XtraNavBar
-Imports AK.MultiBaseCS.BaseClasses
-Imports AK.MultiBaseCS.BaseClasses.clsEnums
-Imports AK.MultiBaseCS.Forms.DevEx
-Imports AK.MultiBaseCS.Interfaces
-Imports AK.Standard.Components
-Imports AK.Standard.BaseClasses
-Imports AK.Standard.BaseClasses.Enums
+Imports NORNERIO.MultiBaseCS.BaseClasses
+Imports NORNERIO.MultiBaseCS.BaseClasses.clsEnums
+Imports NORNERIO.MultiBaseCS.Forms.DevEx
+Imports NORNERIO.MultiBaseCS.Interfaces
+Imports NORNERIO.Standard.Components
+Imports NORNERIO.Standard.BaseClasses
+Imports NORNERIO.Standard.BaseClasses.Enums
 
 Partial Public Class frmRibbon
 
@@ -102,7 +102,7 @@ Partial Public Class frmRibbon
 #Region "Laden"
 
    Private Sub frmRibbon_Load(sender As System.Object, e As System.EventArgs) Handles MyBase.Load
-      AK.Standard.Controls.DevEx.clsLayoutZeilen.ApplyGruppenkopfAlle(Me, Font)
+      NORNERIO.Standard.Controls.DevEx.clsLayoutZeilen.ApplyGruppenkopfAlle(Me, Font)
 
       SuchfeldPlatzhalterBemessen()
 
@@ -159,7 +159,7 @@ Partial Public Class frmRibbon
       ' retry is safe.
       VerbindungUnveraendert = True
       Dim lErrMsg As String = ""
-      Dim lConnect As AK.MultiBaseCS.Forms.DevEx.frmConnection = Nothing
+      Dim lConnect As NORNERIO.MultiBaseCS.Forms.DevEx.frmConnection = Nothing
       Dim lUpdateDB As Boolean = False
       Dim lConnectionOld As String = ""
       ' False in test runs, so the reference-list imports below run without asking.
@@ -210,7 +210,7 @@ Partial Public Class frmRibbon
                ' The dialog from an earlier pass is disposed before a new one is created. The last
                ' one is disposed in Finally.
                lConnect?.Dispose()
-               lConnect = New AK.MultiBaseCS.Forms.DevEx.frmConnection(_App)
+               lConnect = New NORNERIO.MultiBaseCS.Forms.DevEx.frmConnection(_App)
 
                CloseWaitBar()
 
@@ -588,7 +588,7 @@ Partial Public Class frmRibbon
          End If
 
          ' Test runs do not switch to the welcome module.
-         If Not _App.TestLauf Then Select_Modul(AK.MultiBaseCS.UserControls.ShortcutBar.eModule.Welcome, Nothing, "")
+         If Not _App.TestLauf Then Select_Modul(NORNERIO.MultiBaseCS.UserControls.ShortcutBar.eModule.Welcome, Nothing, "")
 
          '-----------------------------------------------------------------------------------------------------------------------------------------
          '           Aktualisieren der Anwendungs-GUIDs

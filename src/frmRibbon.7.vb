@@ -842,7 +842,7 @@ Partial Public Class frmRibbon
 
     Private Sub InitTransitionManager()
         Me.transitionManager = New DevExpress.Utils.Animation.TransitionManager(Me.components)
-        ' transition2 is not created here, so it must already be assigned before this call.
+        Me.transition2 = New DevExpress.Utils.Animation.Transition()
         Me.transition2.Control = Me.PanelModule
         Me.transition2.LineWaitingIndicatorProperties.AnimationElementCount = 5
         Me.transition2.LineWaitingIndicatorProperties.Caption = ""

@@ -76,7 +76,7 @@ Partial Public Class frmRibbon
                 If _Liste Is Nothing Then
                     If IsShowWaitBar Then ShowWaitBar("Liste wird geladen... Bitte warten...")
                     ControlArray(0).Controls.Clear()
-                    _Liste = New DevEx.ctlListe
+                    _Liste = New ctlListe
 
                     ControlArray(0).Controls.Add(_Liste)
                     With _Liste
@@ -141,7 +141,7 @@ Partial Public Class frmRibbon
                 If _Zusatzmodule Is Nothing Then
                     If IsShowWaitBar Then ShowWaitBar("Erweiterungen werden geladen... Bitte warten...")
                     ControlArray(0).Controls.Clear()
-                    _Zusatzmodule = New DevEx.ctlZusatzmodule
+                    _Zusatzmodule = New ctlZusatzmodule
                     ControlArray(0).Controls.Add(_Zusatzmodule)
                     With _Zusatzmodule
                         .Application = _App
@@ -163,7 +163,7 @@ Partial Public Class frmRibbon
                 If _FFHMonitoring Is Nothing Then
                     If IsShowWaitBar Then ShowWaitBar("FFH-Monitoring wird geladen... Bitte warten...")
                     ControlArray(0).Controls.Clear()
-                    _FFHMonitoring = New DevEx.ctlFFHMonitoring
+                    _FFHMonitoring = New ctlFFHMonitoring
                     SetMonitoringAuswahl()
                     ControlArray(0).Controls.Add(_FFHMonitoring)
                     With _FFHMonitoring
@@ -192,7 +192,7 @@ Partial Public Class frmRibbon
 
                     ControlArray(0).Controls?.Clear()
 
-                    _Referenzpflege = New DevEx.ctlReferenzEditor(Application)
+                    _Referenzpflege = New ctlReferenzEditor(Application)
                     ControlArray(0).Controls.Add(_Referenzpflege)
                     Dim CheckStruktur As Boolean
 
@@ -227,7 +227,7 @@ Partial Public Class frmRibbon
 
                     With _Referenzpflege
                         .Init()
-                        .DisplayType = DevEx.ctlReferenzEditor.eDisplayType.WorkingArea
+                        .DisplayType = ctlReferenzEditor.eDisplayType.WorkingArea
                         .Dock = DockStyle.Fill
                         .Visible = True
                     End With
@@ -407,9 +407,9 @@ Partial Public Class frmRibbon
         Ribbon = RibbonControl
 
         Me._Ribbon = New clsRibbon(RibbonControl)
-        ' Every menu item is routed to Menu_Clicked, and the default command timeout is passed
+        ' Every menu item is routed to Menu_Clicked, and the application type is passed
         ' along.
-        Me._MainRibbon = New clsMainRibbon(RibbonControl, AddressOf Menu_Clicked, cCommandTimeOutVorgabe, _App.Version.AppEdition)
+        Me._MainRibbon = New clsMainRibbon(RibbonControl, AddressOf Menu_Clicked, cAppType, _App.Version.AppEdition)
 
 
         With Me._MainRibbon

@@ -89,7 +89,7 @@ Partial Public Class frmRibbon
     Private _SuchfeldTreffertext As String
     Private Const cSuchfeldLeerenMs As Integer = 1500
     Private Const cSuchfeldMuster As String = "{DDDDDDDD-DDDD-DDDD-DDDD-DDDDDDDDDDDD}"
-    Private _ConnectionDataBase As String
+    Private _ConnectionDataBase As String = ""
     Private _StartBildschirm As System.Windows.Forms.Screen  'Bildschirm, auf dem das Programm gestartet wird
     Private _NoQueryEndApplication As Boolean  'Wird verwendet, um die Nachfrage beim Schließen des Programms zu unterdrücken
     Private _DisableRefreshStatusbar As Boolean  'Wird verwendet, um das Aktuallisieren der Statusleiste zu verhindern
@@ -100,21 +100,21 @@ Partial Public Class frmRibbon
 #Region "Testläufe"
 
     Private _StarteTestlauf As Boolean
-    Private _ImporttestDatei As String
+    Private _ImporttestDatei As String = ""
     Private _ImporttestMinuten As Integer
     Private _ImporttestOhneFortschritt As Boolean
-    Private _ImporttestZiel As String
+    Private _ImporttestZiel As String = ""
     Private _ImporttestGeaendert As Boolean
     Private _ImporttestOhneBulk As Boolean
 
-    Private _ChecktestDatei As String
-    Private _ExporttestDatei As String
-    Private _BatchtestDatei As String
-    Private _BirdbasetestDatei As String
+    Private _ChecktestDatei As String = ""
+    Private _ExporttestDatei As String = ""
+    Private _BatchtestDatei As String = ""
+    Private _BirdbasetestDatei As String = ""
     Private _BirdbasetestModus As String
     Private _BirdbasetestName As String
     Private _ExporttestTyp As String
-    Private _OrtetestSzenario As String
+    Private _OrtetestSzenario As String = ""
     Private _OrtetestAnzahl As Integer
     Private _OrtetestSchreiben As Boolean
     Private _OrtetestHerkunft As Boolean
@@ -180,7 +180,7 @@ Partial Public Class frmRibbon
     ''' ReadOnly fixes only the reference after construction; entries can still be added, replaced
     ''' or removed.
     ''' </summary>
-    Private ReadOnly _StatusBilder As Dictionary(Of eIcons16, Image)
+    Private ReadOnly _StatusBilder As New Dictionary(Of eIcons16, Image)
     ''' <summary>
     ''' Nullable so that an unset value (Nothing) stays distinct from the enum member whose value is
     ''' 0.

@@ -3,10 +3,10 @@ Imports System.Drawing
 Imports System.IO
 Imports System.Windows.Forms
 Imports System.Xml.Linq
-Imports AK.MultiBaseCS.BaseClasses
-Imports AK.Standard.BaseClasses.Enums
-Imports AK.Standard.Components
-Imports AK.Standard.Controls.DevEx
+Imports NORNERIO.MultiBaseCS.BaseClasses
+Imports NORNERIO.Standard.BaseClasses.Enums
+Imports NORNERIO.Standard.Components
+Imports NORNERIO.Standard.Controls.DevEx
 Imports DevExpress.DataAccess.ConnectionParameters
 Imports DevExpress.DataAccess.Sql
 Imports DevExpress.DataAccess.UI.Sql
