@@ -246,19 +246,19 @@ Public Class NavBarAbfragegenerator
         End If
         ' Double-click and Enter send Eigenschaften. The menu item "Eigenschaften …" sends
         ' Eigenschaften2 instead.
-        Melde(clsEnums.eMenuConstants.Abfragegenerator_Eigenschaften, AbfrageAn(lInfo.RowHandle))
+        Melde(clsEnums.eMenuConstants.Abfrage_NachrichtOeffnen, AbfrageAn(lInfo.RowHandle))
     End Sub
 
     Private Sub View_KeyDown(sender As Object, e As KeyEventArgs)
         Select Case e.KeyCode
             Case Keys.Enter
-                Melde(clsEnums.eMenuConstants.Abfragegenerator_Eigenschaften, AbfrageAn(_View.FocusedRowHandle))
+                Melde(clsEnums.eMenuConstants.Abfrage_NachrichtOeffnen, AbfrageAn(_View.FocusedRowHandle))
                 e.Handled = True
             Case Keys.Delete
                 ' The key is consumed even when the query may not be deleted, so no other Delete
                 ' handling runs.
                 If KannAendern(AbfrageAn(_View.FocusedRowHandle)) Then
-                    Melde(clsEnums.eMenuConstants.Abfragegenerator_LoeschenAlle, AbfrageAn(_View.FocusedRowHandle))
+                    Melde(clsEnums.eMenuConstants.Abfrage_NachrichtLoeschen, AbfrageAn(_View.FocusedRowHandle))
                 End If
                 e.Handled = True
             Case Keys.F5
@@ -287,16 +287,16 @@ Public Class NavBarAbfragegenerator
         Dim lMenu As New DXPopupMenu
         If lAbfrage IsNot Nothing Then
             ' The lambdas capture lAbfrage when the menu opens, not the row focused at click time.
-            lMenu.Items.Add(Eintrag("Öffnen", eIcons16.AbfragegeneratorOeffnen, Sub() Melde(clsEnums.eMenuConstants.Abfragegenerator_Eigenschaften, lAbfrage)))
-            Dim lEigenschaften As DXMenuItem = Eintrag("Eigenschaften …", eIcons16.AbfragegeneratorEigenschaften, Sub() Melde(clsEnums.eMenuConstants.Abfragegenerator_Eigenschaften2, lAbfrage))
+            lMenu.Items.Add(Eintrag("Öffnen", eIcons16.AbfragegeneratorOeffnen, Sub() Melde(clsEnums.eMenuConstants.Abfrage_NachrichtOeffnen, lAbfrage)))
+            Dim lEigenschaften As DXMenuItem = Eintrag("Eigenschaften …", eIcons16.AbfragegeneratorEigenschaften, Sub() Melde(clsEnums.eMenuConstants.Abfrage_NachrichtEigenschaften, lAbfrage))
             lEigenschaften.Enabled = KannAendern(lAbfrage)
             lMenu.Items.Add(lEigenschaften)
             ' Freigabe schaltet nur der Datenbankbesitzer um
             If _IstDatenbankadmin Then
                 lMenu.Items.Add(Eintrag(If(lAbfrage.Freigegeben, "Freigabe aufheben", "Für alle Benutzer freigeben"),
-                    eIcons16.AbfragegeneratorFreigeben, Sub() Melde(clsEnums.eMenuConstants.Abfragegenerator_Freigeben, lAbfrage)))
+                    eIcons16.AbfragegeneratorFreigeben, Sub() Melde(clsEnums.eMenuConstants.Abfrage_NachrichtFreigabeAendern, lAbfrage)))
             End If
-            Dim lLoeschen As DXMenuItem = Eintrag("Löschen", eIcons16.AbfragegeneratorLoeschen, Sub() Melde(clsEnums.eMenuConstants.Abfragegenerator_LoeschenAlle, lAbfrage))
+            Dim lLoeschen As DXMenuItem = Eintrag("Löschen", eIcons16.AbfragegeneratorLoeschen, Sub() Melde(clsEnums.eMenuConstants.Abfrage_NachrichtLoeschen, lAbfrage))
             lLoeschen.Enabled = KannAendern(lAbfrage)
             lLoeschen.BeginGroup = True
             lMenu.Items.Add(lLoeschen)

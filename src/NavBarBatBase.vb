@@ -48,19 +48,19 @@ Public Class NavBarBatBase
 
     Private Sub NeueBeringung_Clicked(ByVal sender As Object, ByVal e As EventArgs)
 
-        RaiseEvent BatBaseAction(eMenuConstants.MC_MULTIBASECS_BAT_NEW_BERINGUNG)
+        RaiseEvent BatBaseAction(eMenuConstants.BatBase_Eingabe_New_Beringung)
 
     End Sub
 
     Private Sub NeuerWiederfund_Clicked(ByVal sender As Object, ByVal e As EventArgs)
 
-        RaiseEvent BatBaseAction(eMenuConstants.MC_MULTIBASECS_BAT_NEW_WIEDERFUND)
+        RaiseEvent BatBaseAction(eMenuConstants.BatBase_Eingabe_New_Wiederfund)
 
     End Sub
 
     Private Sub Literatur_Clicked(ByVal sender As Object, ByVal e As EventArgs)
 
-        RaiseEvent BatBaseAction(eMenuConstants.MC_MULTIBASECS_BAT_LITERATUR)
+        RaiseEvent BatBaseAction(eMenuConstants.BatBase_Literaturzitate)
 
     End Sub
 

@@ -68,16 +68,16 @@ Public Class NavBarBirdBase
     'Aktions-Button:
 
     Private Sub NeueBeringung_Clicked(sender As System.Object, e As EventArgs)
-        RaiseEvent BirdBaseAction(clsEnums.eMenuConstants.BirdBase_NeueBeringung)
+        RaiseEvent BirdBaseAction(clsEnums.eMenuConstants.VoegelBase_Eingabe_New_Beringung_Vogel)
     End Sub
     Private Sub NeueBeringungAusland_Clicked(sender As System.Object, e As EventArgs)
-        RaiseEvent BirdBaseAction(clsEnums.eMenuConstants.BirdBase_NeueBeringungAusland)
+        RaiseEvent BirdBaseAction(clsEnums.eMenuConstants.VoegelBase_Eingabe_New_Beringung_Kontrolle)
     End Sub
     Private Sub NeuerWiederfund_Clicked(sender As System.Object, e As EventArgs)
-        RaiseEvent BirdBaseAction(clsEnums.eMenuConstants.BirdBase_NeuerWiederfund)
+        RaiseEvent BirdBaseAction(clsEnums.eMenuConstants.VoegelBase_Eingabe_New_Wiederfund_Vogel)
     End Sub
     Private Sub NeuerWiederfundAusland_Clicked(sender As System.Object, e As EventArgs)
-        RaiseEvent BirdBaseAction(clsEnums.eMenuConstants.BirdBase_NeuerWiederfundAusland)
+        RaiseEvent BirdBaseAction(clsEnums.eMenuConstants.VoegelBase_Eingabe_New_Wiederfund_Kontrolle)
     End Sub
 
 End Class

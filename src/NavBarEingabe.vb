@@ -136,17 +136,17 @@ Public Class NavBarEingabe
         FinishMenu(m, cmdKategorie2, clsEnums.eKategorie.Fische, 2102)
 
         ' ---- Vögel ----
-        m = StartMenu(cmdKategorie3, clsEnums.eKategorie.Vögel,
+        m = StartMenu(cmdKategorie3, clsEnums.eKategorie.Voegel,
                       NORNERIO.Standard.RessourcenFiles.eIcons16.bird16, "Alle Vögel", 2004)
-        FinishMenu(m, cmdKategorie3, clsEnums.eKategorie.Vögel, 2104)
+        FinishMenu(m, cmdKategorie3, clsEnums.eKategorie.Voegel, 2104)
 
 
         ' ---- Säugetiere ----
-        m = StartMenu(cmdKategorie4, clsEnums.eKategorie.Säugetiere,
+        m = StartMenu(cmdKategorie4, clsEnums.eKategorie.Saeugetiere,
                       NORNERIO.Standard.RessourcenFiles.eIcons16.Fledermaus16, "Alle Säugetiere", 2003)
 
-        AddArtengruppe(m, cmdKategorie4, clsEnums.eKategorie.Säugetiere, "Fledermäuse", 69, True)
-        FinishMenu(m, cmdKategorie4, clsEnums.eKategorie.Säugetiere, 2103)
+        AddArtengruppe(m, cmdKategorie4, clsEnums.eKategorie.Saeugetiere, "Fledermäuse", 69, True)
+        FinishMenu(m, cmdKategorie4, clsEnums.eKategorie.Saeugetiere, 2103)
 
         ' ---- Wirbellose ----
         m = StartMenu(cmdKategorie5, clsEnums.eKategorie.Wirbellose,
@@ -466,8 +466,8 @@ Public Class NavBarEingabe
         Select Case kat
             Case clsEnums.eKategorie.Amphibien_Reptilien : Return "Amphibien/Reptilien"
             Case clsEnums.eKategorie.Fische : Return "Fische"
-            Case clsEnums.eKategorie.Säugetiere : Return "Säugetiere"
-            Case clsEnums.eKategorie.Vögel : Return "Vögel"
+            Case clsEnums.eKategorie.Saeugetiere : Return "Säugetiere"
+            Case clsEnums.eKategorie.Voegel : Return "Vögel"
             Case clsEnums.eKategorie.Wirbellose : Return "Wirbellose"
             Case clsEnums.eKategorie.Pflanzen : Return "Pflanzen"
             Case clsEnums.eKategorie.Pilze : Return "Pilze"

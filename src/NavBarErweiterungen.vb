@@ -2,7 +2,7 @@ Imports NORNERIO.MultiBaseCS.BaseClasses
 Imports NORNERIO.Standard.Controls
 
 Public Class NavBarErweiterungen
-    Inherits DevEx.ctlBase
+    Inherits NORNERIO.Standard.Controls.DevEx.ctlBase
 
     ''' <summary>
     ''' Raised only from the Click handlers, also when the already highlighted button is clicked

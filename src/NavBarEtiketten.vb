@@ -29,7 +29,7 @@ Public Class NavBarEtiketten
 
     Public ReadOnly Property Modul As ShortcutBar.eModule Implements INavBarModule.Modul
         Get
-            Return ShortcutBar.eModule.EtikettenEinstellen
+            Return ShortcutBar.eModule.Etikettendruck
         End Get
     End Property
 

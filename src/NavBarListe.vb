@@ -324,11 +324,11 @@ Public Class NavBarListe
     '------------------- Standardeinstellung -------------------------------------------------
 
     Private Sub ZuletztErfasste_Clicked(sender As Object, e As EventArgs)
-        RaiseEvent ListeSetFilter(clsEnums.eMenuConstants.Nav1_ZuletztErfasste)
+        RaiseEvent ListeSetFilter(clsEnums.eMenuConstants.NeuGeaenderteDaten)
     End Sub
 
     Private Sub ZuletztImportierte_Clicked(sender As Object, e As EventArgs)
-        RaiseEvent ListeSetFilter(clsEnums.eMenuConstants.Nav1_ZuletztImportierte)
+        RaiseEvent ListeSetFilter(clsEnums.eMenuConstants.NeuDatenDieLetzten24Stunden)
     End Sub
 
 
@@ -345,9 +345,9 @@ Public Class NavBarListe
                 ZielModul = eModule.Kartenexport
             Case cMenu_ExportModus_Filter
                 ' The GIS colour is always red. The user's choice travels as _selectedColor.
-                RaiseEvent ShowInMap(clsEnums.eDataSourceMode.Filter, ZielModul, LayerName, _selectedColor, Color.Red, PointSize)
+                RaiseEvent ShowInMap(clsEnums.eDataSourceMode.Liste_Alle_Eintraege, ZielModul, LayerName, _selectedColor, Color.Red, PointSize)
             Case cMenu_ExportModus_Selected
-                RaiseEvent ShowInMap(clsEnums.eDataSourceMode.Selected, ZielModul, LayerName, _selectedColor, Color.Red, PointSize)
+                RaiseEvent ShowInMap(clsEnums.eDataSourceMode.ausgewaehlteBeobachtungen, ZielModul, LayerName, _selectedColor, Color.Red, PointSize)
         End Select
     End Sub
 

@@ -49,31 +49,31 @@ Public Class clsMainNavBar
         Select Case Modul
             Case ShortcutBar.eModule.Browser : Return "Browser"
             ' The Citrix module is shown under the caption "Explorer".
-            Case ShortcutBar.eModule.Citrix : Return "Explorer"
-            Case ShortcutBar.eModule.Eingabeformular : Return "Eingabe"
-            Case ShortcutBar.eModule.Gruppen_Ansicht : Return "Gruppenansicht"
-            Case ShortcutBar.eModule.Liste : Return "Liste"
-            Case ShortcutBar.eModule.Map : Return "Karte"
-            Case ShortcutBar.eModule.MenuBat : Return "BatBase"
-            Case ShortcutBar.eModule.MenuBird : Return "BirdBase"
-            Case ShortcutBar.eModule.MenuCore : Return "Stammdaten"
-            Case ShortcutBar.eModule.MenuGeometrie : Return "Orte und Gebiete"
-            Case ShortcutBar.eModule.MenuFFHMonitoring : Return "FFH-Monitoring"
-            Case ShortcutBar.eModule.MenuWebTile : Return "WebTile-Karte"
-            Case ShortcutBar.eModule.Menu_FunctionsDemo : Return "Erweiterungen"
-            Case ShortcutBar.eModule.Menu_Etiketten : Return "Etikettendruck"
-            Case ShortcutBar.eModule.Menu_Auswertung : Return "Auswertung"
-            Case ShortcutBar.eModule.Menu_WolfMonitoring : Return "Monitoring Wolf"
-            Case ShortcutBar.eModule.Menu_FischKataster : Return "Fischkataster"
-            Case ShortcutBar.eModule.Menu_RLPflege : Return "Referenzlistenpflege"
-            Case ShortcutBar.eModule.Menu_Raeumliche_Einheiten : Return "Räumliche Einheiten"
-            Case ShortcutBar.eModule.Menu_Dokumente : Return "Bilder und Dokumente"
-            Case ShortcutBar.eModule.Menu_Briefe : Return "Briefe"
-            Case ShortcutBar.eModule.Menu_Import : Return "Importe"
-            Case ShortcutBar.eModule.Menu_ImportBewegungsdaten : Return "Import Bewegungsdaten"
-            Case ShortcutBar.eModule.Menu_Kartenexport : Return "Kartenexport"
-            Case ShortcutBar.eModule.Menu_Korrekturliste : Return "Korrekturliste"
-            Case ShortcutBar.eModule.Menu_Progress : Return "Fortschritt"
+            Case ShortcutBar.eModule.Explorer : Return "Explorer"
+            Case ShortcutBar.eModule.EingabeRapidfeuer : Return "Eingabe"
+            Case ShortcutBar.eModule.Gruppenansicht : Return "Gruppenansicht"
+            Case ShortcutBar.eModule.Datensaetze_Kategorien : Return "Liste"
+            Case ShortcutBar.eModule.Karte : Return "Karte"
+            Case ShortcutBar.eModule.BatBase : Return "BatBase"
+            Case ShortcutBar.eModule.BirdBase : Return "BirdBase"
+            Case ShortcutBar.eModule.Stammdaten : Return "Stammdaten"
+            Case ShortcutBar.eModule.OrteUndGebiete : Return "Orte und Gebiete"
+            Case ShortcutBar.eModule.FFHMonitoring : Return "FFH-Monitoring"
+            Case ShortcutBar.eModule.WebTileKarte : Return "WebTile-Karte"
+            Case ShortcutBar.eModule.Erweiterungen : Return "Erweiterungen"
+            Case ShortcutBar.eModule.Etikettendruck : Return "Etikettendruck"
+            Case ShortcutBar.eModule.Auswertungen : Return "Auswertung"
+            Case ShortcutBar.eModule.MonitoringWolf : Return "Monitoring Wolf"
+            Case ShortcutBar.eModule.Fischkataster : Return "Fischkataster"
+            Case ShortcutBar.eModule.Referenzlistenpflege : Return "Referenzlistenpflege"
+            Case ShortcutBar.eModule.RaeumlicheEinheiten : Return "Räumliche Einheiten"
+            Case ShortcutBar.eModule.BilderUndDokumente : Return "Bilder und Dokumente"
+            Case ShortcutBar.eModule.Briefe : Return "Briefe"
+            Case ShortcutBar.eModule.Importe : Return "Importe"
+            Case ShortcutBar.eModule.ImportBewegungsdaten : Return "Import Bewegungsdaten"
+            Case ShortcutBar.eModule.Kartenexport : Return "Kartenexport"
+            Case ShortcutBar.eModule.Korrekturliste : Return "Korrekturliste"
+            Case ShortcutBar.eModule.Fortschritt : Return "Fortschritt"
             Case Else : Return ""
         End Select
 
@@ -87,31 +87,31 @@ Public Class clsMainNavBar
 
         Select Case Modul
             Case ShortcutBar.eModule.Browser : Return _Res.GetImage(NORNERIO.Standard.RessourcenFiles.eIcons16._7097_Home_1_Tree_16x16_72)
-            Case ShortcutBar.eModule.Citrix : Return _Res.GetImage(NORNERIO.Standard.RessourcenFiles.eIcons16._7119_ZFaser_Folder_Blue_16x16_72)
-            Case ShortcutBar.eModule.Eingabeformular : Return _Res.GetImage(NORNERIO.Standard.RessourcenFiles.eIcons16._7103_Form_5_16x16_72)
-            Case ShortcutBar.eModule.Gruppen_Ansicht : Return _Res.GetImage(NORNERIO.Standard.RessourcenFiles.eIcons16._7117_View_Extract_16x16_72)
-            Case ShortcutBar.eModule.Liste : Return _Res.GetImage(NORNERIO.Standard.RessourcenFiles.eIcons16._7085_art_list_view_16x16_72)
-            Case ShortcutBar.eModule.Map : Return _Res.GetImage(NORNERIO.Standard.RessourcenFiles.eIcons16._7102_Map_1_16x16_72)
-            Case ShortcutBar.eModule.MenuBat : Return _Res.GetImage(NORNERIO.Standard.RessourcenFiles.eIcons16._7118_Unit_16x16_72)
-            Case ShortcutBar.eModule.MenuBird : Return _Res.GetImage(NORNERIO.Standard.RessourcenFiles.eIcons16._7114_Mouse_16x16_72)
-            Case ShortcutBar.eModule.MenuGeometrie : Return _Res.GetImage(NORNERIO.Standard.RessourcenFiles.eIcons16._7125_Earth_Orbit_16x16_72)
-            Case ShortcutBar.eModule.MenuCore : Return _Res.GetImage(NORNERIO.Standard.RessourcenFiles.eIcons16._7098_3_Gears_16x16_72)
-            Case ShortcutBar.eModule.Menu_FunctionsDemo : Return _Res.GetImage(NORNERIO.Standard.RessourcenFiles.eIcons16._7109_Tool_Bars_16x16_72)
-            Case ShortcutBar.eModule.MenuWebTile : Return _Res.GetImage(NORNERIO.Standard.RessourcenFiles.eIcons16._7100_Globe_16x16_72)
-            Case ShortcutBar.eModule.Menu_WolfMonitoring : Return _Res.GetImage(NORNERIO.Standard.RessourcenFiles.eIcons16._7106_Kit_2_16x16_72)
-            Case ShortcutBar.eModule.Menu_FischKataster : Return _Res.GetImage(NORNERIO.Standard.RessourcenFiles.eIcons16._7586_Fish_Vintage_16x16_72)
-            Case ShortcutBar.eModule.MenuFFHMonitoring : Return _Res.GetImage(NORNERIO.Standard.RessourcenFiles.eIcons16._7507_Bird_2_16x16_72)
-            Case ShortcutBar.eModule.Menu_Auswertung : Return _Res.GetImage(NORNERIO.Standard.RessourcenFiles.eIcons16._7062_rating_satisfaction_six_smiley_16x16_72)
-            Case ShortcutBar.eModule.Menu_Kartenexport : Return _Res.GetImage(NORNERIO.Standard.RessourcenFiles.eIcons16._7556_Picture_Export_16x16_72)
-            Case ShortcutBar.eModule.Menu_Etiketten : Return _Res.GetImage(NORNERIO.Standard.RessourcenFiles.eIcons16._7112_Records_16x16_72)
-            Case ShortcutBar.eModule.Menu_RLPflege : Return _Res.GetImage(NORNERIO.Standard.RessourcenFiles.eIcons16._7008_List_16x16_72)
-            Case ShortcutBar.eModule.Menu_Raeumliche_Einheiten : Return _Res.GetImage(NORNERIO.Standard.RessourcenFiles.eIcons16._7110_Puzzle_16x16_72)
-            Case ShortcutBar.eModule.Menu_Dokumente : Return _Res.GetImage(NORNERIO.Standard.RessourcenFiles.eIcons16._7012_Graph_16x16_72)
-            Case ShortcutBar.eModule.Menu_Import : Return _Res.GetImage(NORNERIO.Standard.RessourcenFiles.eIcons16._7150_export_16x16_72)
-            Case ShortcutBar.eModule.Menu_Briefe : Return _Res.GetImage(NORNERIO.Standard.RessourcenFiles.eIcons16._7205_edit_mail_16x16_72)
-            Case ShortcutBar.eModule.Menu_ImportBewegungsdaten : Return _Res.GetImage(NORNERIO.Standard.RessourcenFiles.eIcons16._7163_2_Folders_16x16_72)
-            Case ShortcutBar.eModule.Menu_Korrekturliste : Return _Res.GetImage(NORNERIO.Standard.RessourcenFiles.eIcons16._7576_Pipette_16x16_72)
-            Case ShortcutBar.eModule.Menu_Progress : Return _Res.GetImage(NORNERIO.Standard.RessourcenFiles.eIcons16._7050_Sphere_16x16_72)
+            Case ShortcutBar.eModule.Explorer : Return _Res.GetImage(NORNERIO.Standard.RessourcenFiles.eIcons16._7119_ZFaser_Folder_Blue_16x16_72)
+            Case ShortcutBar.eModule.EingabeRapidfeuer : Return _Res.GetImage(NORNERIO.Standard.RessourcenFiles.eIcons16._7103_Form_5_16x16_72)
+            Case ShortcutBar.eModule.Gruppenansicht : Return _Res.GetImage(NORNERIO.Standard.RessourcenFiles.eIcons16._7117_View_Extract_16x16_72)
+            Case ShortcutBar.eModule.Datensaetze_Kategorien : Return _Res.GetImage(NORNERIO.Standard.RessourcenFiles.eIcons16._7085_art_list_view_16x16_72)
+            Case ShortcutBar.eModule.Karte : Return _Res.GetImage(NORNERIO.Standard.RessourcenFiles.eIcons16._7102_Map_1_16x16_72)
+            Case ShortcutBar.eModule.BatBase : Return _Res.GetImage(NORNERIO.Standard.RessourcenFiles.eIcons16._7118_Unit_16x16_72)
+            Case ShortcutBar.eModule.BirdBase : Return _Res.GetImage(NORNERIO.Standard.RessourcenFiles.eIcons16._7114_Mouse_16x16_72)
+            Case ShortcutBar.eModule.OrteUndGebiete : Return _Res.GetImage(NORNERIO.Standard.RessourcenFiles.eIcons16._7125_Earth_Orbit_16x16_72)
+            Case ShortcutBar.eModule.Stammdaten : Return _Res.GetImage(NORNERIO.Standard.RessourcenFiles.eIcons16._7098_3_Gears_16x16_72)
+            Case ShortcutBar.eModule.Erweiterungen : Return _Res.GetImage(NORNERIO.Standard.RessourcenFiles.eIcons16._7109_Tool_Bars_16x16_72)
+            Case ShortcutBar.eModule.WebTileKarte : Return _Res.GetImage(NORNERIO.Standard.RessourcenFiles.eIcons16._7100_Globe_16x16_72)
+            Case ShortcutBar.eModule.MonitoringWolf : Return _Res.GetImage(NORNERIO.Standard.RessourcenFiles.eIcons16._7106_Kit_2_16x16_72)
+            Case ShortcutBar.eModule.Fischkataster : Return _Res.GetImage(NORNERIO.Standard.RessourcenFiles.eIcons16._7586_Fish_Vintage_16x16_72)
+            Case ShortcutBar.eModule.FFHMonitoring : Return _Res.GetImage(NORNERIO.Standard.RessourcenFiles.eIcons16._7507_Bird_2_16x16_72)
+            Case ShortcutBar.eModule.Auswertungen : Return _Res.GetImage(NORNERIO.Standard.RessourcenFiles.eIcons16._7062_rating_satisfaction_six_smiley_16x16_72)
+            Case ShortcutBar.eModule.Kartenexport : Return _Res.GetImage(NORNERIO.Standard.RessourcenFiles.eIcons16._7556_Picture_Export_16x16_72)
+            Case ShortcutBar.eModule.Etikettendruck : Return _Res.GetImage(NORNERIO.Standard.RessourcenFiles.eIcons16._7112_Records_16x16_72)
+            Case ShortcutBar.eModule.Referenzlistenpflege : Return _Res.GetImage(NORNERIO.Standard.RessourcenFiles.eIcons16._7008_List_16x16_72)
+            Case ShortcutBar.eModule.RaeumlicheEinheiten : Return _Res.GetImage(NORNERIO.Standard.RessourcenFiles.eIcons16._7110_Puzzle_16x16_72)
+            Case ShortcutBar.eModule.BilderUndDokumente : Return _Res.GetImage(NORNERIO.Standard.RessourcenFiles.eIcons16._7012_Graph_16x16_72)
+            Case ShortcutBar.eModule.Importe : Return _Res.GetImage(NORNERIO.Standard.RessourcenFiles.eIcons16._7150_export_16x16_72)
+            Case ShortcutBar.eModule.Briefe : Return _Res.GetImage(NORNERIO.Standard.RessourcenFiles.eIcons16._7205_edit_mail_16x16_72)
+            Case ShortcutBar.eModule.ImportBewegungsdaten : Return _Res.GetImage(NORNERIO.Standard.RessourcenFiles.eIcons16._7163_2_Folders_16x16_72)
+            Case ShortcutBar.eModule.Korrekturliste : Return _Res.GetImage(NORNERIO.Standard.RessourcenFiles.eIcons16._7576_Pipette_16x16_72)
+            Case ShortcutBar.eModule.Fortschritt : Return _Res.GetImage(NORNERIO.Standard.RessourcenFiles.eIcons16._7050_Sphere_16x16_72)
             ' Any module without a case of its own falls back to the toolbar icon, the same one
             ' Menu_FunctionsDemo uses, so a missing case is not visible.
             Case Else : Return _Res.GetImage(NORNERIO.Standard.RessourcenFiles.eIcons16._7109_Tool_Bars_16x16_72)

@@ -2,6 +2,7 @@ Imports NORNERIO.Standard.DevEx
 Imports NORNERIO.Standard.RessourcenFiles
 Imports NORNERIO.MultiBaseCS.BaseClasses.clsEnums
 Imports NORNERIO.MultiBaseCS.UserControls.DevEx
+Imports NORNERIO.MultiBaseCS.UserControls.ShortcutBar
 
 Partial Public Class clsMainRibbon
 
@@ -86,9 +87,9 @@ Partial Public Class clsMainRibbon
         Dim tmp As DevExpress.XtraBars.BarSubItem
         Dim tmpLRT As DevExpress.XtraBars.BarSubItem
 
-        ' The FFH items pass eModule.FFH where the other groups pass 0, which ties the whole FFH
+        ' The FFH items pass eModule.FFHMonitoring where the other groups pass 0, which ties the whole FFH
         ' group to that module.
-        tmp = _Ribbon.AddBigDropButton(RibbonGroup, "FFH" & vbNewLine & "Arten", 6081, eModule.FFH, eIcons16.Diagramm_X_32, eIcons32.DiagrammX_32,
+        tmp = _Ribbon.AddBigDropButton(RibbonGroup, "FFH" & vbNewLine & "Arten", 6081, eModule.FFHMonitoring, eIcons16.Diagramm_X_32, eIcons32.DiagrammX_32,
                                        beschreibung:="Wertet das FFH-Monitoring der Arten aus.",
                                        ScreenTip:="FFH-Monitoring: Arten", keytip:="FA")
 
@@ -98,19 +99,19 @@ Partial Public Class clsMainRibbon
             ' the tool name, not the enum, so renaming a tool moves its entry but keeps its ID. An
             ' eFFHAnalysisTool value of 30 or more would give an ID from 6130 up, which is the LRT
             ' range below.
-            _Ribbon.AddDropMenuItem(tmp, FFH_Analysis_Selector.ToolName(t), 6100 + CInt(t), eModule.FFH,
+            _Ribbon.AddDropMenuItem(tmp, FFH_Analysis_Selector.ToolName(t), 6100 + CInt(t), eModule.FFHMonitoring,
                                           beschreibung:=FFH_Analysis_Selector.ToolDescription(t),
                                           Item_Clicked:=Menu_Clicked)
         Next
 
-        tmpLRT = _Ribbon.AddBigDropButton(RibbonGroup, "FFH" & vbNewLine & "LRT", 6082, eModule.FFH, eIcons16.Diagramm_X_LRT_32, eIcons32.DiagrammX_LRT_32,
+        tmpLRT = _Ribbon.AddBigDropButton(RibbonGroup, "FFH" & vbNewLine & "LRT", 6082, eModule.FFHMonitoring, eIcons16.Diagramm_X_LRT_32, eIcons32.DiagrammX_LRT_32,
                                           beschreibung:="Wertet das FFH-Monitoring der Lebensraumtypen aus.",
                                           ScreenTip:="FFH-Monitoring: LRT", keytip:="FL")
         ' FFH-LRT Tools als Dropdown-Menüeinträge anhängen
         For Each t As eFFHLRTAnalysisTool In [Enum].GetValues(GetType(eFFHLRTAnalysisTool)).Cast(Of eFFHLRTAnalysisTool)().OrderBy(Function(o) FFHLRT_Analysis_Selector.ToolName(o))
             ' LRT tool IDs start at 6130, so LRT tool 2 gets ID 6132. These entries are also
             ' sorted by display name, not by enum value.
-            _Ribbon.AddDropMenuItem(tmpLRT, FFHLRT_Analysis_Selector.ToolName(t), 6130 + CInt(t), eModule.FFH,
+            _Ribbon.AddDropMenuItem(tmpLRT, FFHLRT_Analysis_Selector.ToolName(t), 6130 + CInt(t), eModule.FFHMonitoring,
                                     beschreibung:=FFHLRT_Analysis_Selector.ToolDescription(t),
                                     Item_Clicked:=Menu_Clicked)
         Next
@@ -120,19 +121,19 @@ Partial Public Class clsMainRibbon
         _Auswertung_FFHArten = tmp
         _Auswertung_FFHLRT = tmpLRT
 
-        _Ribbon.AddSmallButton(RibbonGroup, "Parameter ändern", 6083, eModule.FFH,
+        _Ribbon.AddSmallButton(RibbonGroup, "Parameter ändern", 6083, eModule.FFHMonitoring,
                                eIcons16.Settings_16, eIcons32.Parameter_32,
                                beschreibung:="Öffnet die Einstellungen der angezeigten FFH-Auswertung erneut und wertet neu aus.",
                                ScreenTip:="Parameter ändern", keyTip:="FP",
                                Item_Clicked:=Menu_Clicked)
 
-        _Ribbon.AddSmallButton(RibbonGroup, "Voriges UG", 6084, eModule.FFH,
+        _Ribbon.AddSmallButton(RibbonGroup, "Voriges UG", 6084, eModule.FFHMonitoring,
                                eIcons16.arrow_previous_16, eIcons32.AVTs_previous_32,
                                beschreibung:="Zeigt im Bewertungsverlauf das vorige Untersuchungsgebiet.",
                                ScreenTip:="Voriges Untersuchungsgebiet", keyTip:="FV",
                                Item_Clicked:=Menu_Clicked)
 
-        _Ribbon.AddSmallButton(RibbonGroup, "Nächstes UG", 6085, eModule.FFH,
+        _Ribbon.AddSmallButton(RibbonGroup, "Nächstes UG", 6085, eModule.FFHMonitoring,
                                eIcons16.arrow_forward_16, eIcons32.AVTs_forward_32,
                                beschreibung:="Zeigt im Bewertungsverlauf das nächste Untersuchungsgebiet.",
                                ScreenTip:="Nächstes Untersuchungsgebiet", keyTip:="FN",

@@ -5,6 +5,7 @@ Imports DevExpress.XtraBars
 Imports DevExpress.XtraBars.Ribbon
 Imports DevExpress.XtraGrid
 Imports NORNERIO.MultiBaseCS.BaseClasses
+Imports NORNERIO.MultiBaseCS.BaseClasses.clsEnums
 Imports NORNERIO.MultiBaseCS.Forms
 Imports NORNERIO.MultiBaseCS.Interfaces
 Imports NORNERIO.MultiBaseCS.Tables
@@ -52,49 +53,49 @@ Partial Public Class clsMainRibbon
 
     ' Only app types numerically above HauptBenutzer get this button. The same test guards many
     ' later items, so inserting or reordering eAppTypes members changes who sees all of them.
-    If cAppType > eAppTypes.HauptBenutzer Then
+    If cAppType > eAppType.HauptBenutzer Then
       _Ribbon.AddApplicationButton(AppMenu, "Datenbank wechseln", 500, 0, eIcons16.Datenbank, eIcons32.Datenbank,
                                  "Klicken Sie hier, um die" & vbCrLf &
                                  "Datenbank zu wechseln.", "Datenbank wechseln",
-                                 Keys.None, "W",, True, AddressOf Menu_Clicked)
+                                 Keys.None, "W",, True, Menu_Clicked)
     End If
     ' Backup, shrink and move are added for every app type. None of these three buttons is gated
     ' by cAppType.
     _Ribbon.AddApplicationButton(AppMenu, "Datenbank sichern", 506, 0, eIcons16.Datei_schliessen, eIcons32.Datei_schliessen,
                              "Klicken Sie hier, um die" & vbCrLf &
                              "Datenbank zu sichern.", "Datenbank sichern",
-                             Keys.None, "S",, True, AddressOf Menu_Clicked)
+                             Keys.None, "S",, True, Menu_Clicked)
     _Ribbon.AddApplicationButton(AppMenu, "Datenbank verkleinern", 508, 0, eIcons16.Datenbank_kompakt, eIcons32.Datenbank_kompakt,
                              "Klicken Sie hier, um das" & vbCrLf &
                              "Transaktionsprotokoll der Datenbank zu verkleinern.", "Datenbank verkleinern",
-                             Keys.None, "V",, True, AddressOf Menu_Clicked)
+                             Keys.None, "V",, True, Menu_Clicked)
     _Ribbon.AddApplicationButton(AppMenu, "Datenbanken umziehen", 516, 0, eIcons16.Datenbank, eIcons32.Datenbank,
                              "Klicken Sie hier, um Ihre Datenbanken" & vbCrLf &
                              "auf einen anderen Rechner umzuziehen.", "Datenbanken umziehen",
-                             Keys.None, "U",, True, AddressOf Menu_Clicked)
+                             Keys.None, "U",, True, Menu_Clicked)
 
     ' The standard and LocalDB "Neue Datenbank anlegen" buttons use the same HauptBenutzer
     ' threshold but are checked in two separate blocks. Changing one test leaves the other button
     ' unaffected.
-    If cAppType > eAppTypes.HauptBenutzer Then
+    If cAppType > eAppType.HauptBenutzer Then
       _Ribbon.AddApplicationButton(AppMenu, "Neue Datenbank anlegen", 510, 0, eIcons16.DatenbankCloud, eIcons32.DatenbankCloud,
                                "Klicken Sie hier, um eine" & vbCrLf &
                                    "neue MultiBaseCS Datenbank anzulegen.", "Datenbank anlegen",
-                                   Keys.None, "N",, True, AddressOf Menu_Clicked)
+                                   Keys.None, "N",, True, Menu_Clicked)
     End If
-    If cAppType > eAppTypes.HauptBenutzer Then
+    If cAppType > eAppType.HauptBenutzer Then
       _Ribbon.AddApplicationButton(AppMenu, "Neue Datenbank anlegen (LocalDB)", 511, 0, eIcons16.DatenbankCloud, eIcons32.DatenbankCloud,
                                "Klicken Sie hier, um eine" & vbCrLf &
                                "neue MultiBaseCS Datenbank (LocalDB) anzulegen.", "Datenbank anlegen (LocalDB)",
-                               Keys.None, "L",, True, AddressOf Menu_Clicked)
+                               Keys.None, "L",, True, Menu_Clicked)
     End If
     ' This button has its own threshold, Sysadmin, not HauptBenutzer. Only types numerically above
     ' Sysadmin see it.
-    If cAppType > eAppTypes.Sysadmin Then
+    If cAppType > eAppType.Sysadmin Then
       _Ribbon.AddApplicationButton(AppMenu, "Datenbank initialisieren", 512, 0, eIcons16.Datenbank_start, eIcons32.Datenbank_start,
                                "Klicken Sie hier, um eine" & vbCrLf &
                                "bestehende Datenbank zu initialisieren.", "Datenbank initialisieren",
-                               Keys.None, "I",, True, AddressOf Menu_Clicked)
+                               Keys.None, "I",, True, Menu_Clicked)
     End If
 
     '###################################################################################
@@ -103,27 +104,27 @@ Partial Public Class clsMainRibbon
 
     _Ribbon.AddApplicationHeader(AppMenu, "Benutzerverwaltung", 451)
 
-    If cAppType > eAppTypes.HauptBenutzer Then
+    If cAppType > eAppType.HauptBenutzer Then
       _Ribbon.AddApplicationButton(AppMenu, "Benutzer wechseln", 501, 0, eIcons16.Person_austragen, eIcons32.Person_austragen,
                                "Klicken Sie hier, um den" & vbCrLf &
                                "Benutzer zu wechseln.", "Benutzer wechseln",
-                               Keys.None, "E",, True, AddressOf Menu_Clicked)
+                               Keys.None, "E",, True, Menu_Clicked)
     End If
 
-    If cAppType > eAppTypes.HauptBenutzer Then
+    If cAppType > eAppType.HauptBenutzer Then
       _Ribbon.AddApplicationButton(AppMenu, "Kennwort ändern", 502, 0, eIcons16.PIN, eIcons32.PIN,
                                "Klicken Sie hier, um ihr" & vbCrLf &
                                "Kennwort zu ändern.", "Kennwort ändern",
-                               Keys.None, "K",, True, AddressOf Menu_Clicked)
+                               Keys.None, "K",, True, Menu_Clicked)
     End If
 
     ' User administration is gated at Auswertung, a different member from the HauptBenutzer test
     ' used for switching user and changing the password.
-    If cAppType > eAppTypes.Auswertung Then
+    If cAppType > eAppType.Auswertung Then
       _Ribbon.AddApplicationButton(AppMenu, "Benutzerverwaltung", 503, 0, eIcons16.Benutzer, eIcons32.Benutzer,
                                "Klicken Sie hier, um die" & vbCrLf &
                                "Benutzerverwaltung zu öffnen.", "Benutzerverwaltung",
-                               Keys.None, "B",, True, AddressOf Menu_Clicked)
+                               Keys.None, "B",, True, Menu_Clicked)
     End If
 
     '###################################################################################
@@ -135,13 +136,13 @@ Partial Public Class clsMainRibbon
     _Ribbon.AddApplicationButton(AppMenu, "Hilfe", 513, 0, eIcons16.Hilfe, eIcons32.Hilfe,
                              "Klicken Sie hier, um die" & vbCrLf &
                              "Online-Hilfe zu öffnen.", "Hilfe",
-                             Keys.None, "H",, True, AddressOf Menu_Clicked)
+                             Keys.None, "H",, True, Menu_Clicked)
 
 
     _Ribbon.AddApplicationButton(AppMenu, "Online-Support (RustDesk)", 515, 0, eIcons16.eMail_Login, eIcons32.eMail_Login,
                              "Klicken Sie hier, um den Online-Support zu starten." & vbCrLf &
                              "Ein Support-Mitarbeiter kann dann Ihren Bildschirm sehen.", "Online-Support (RustDesk)",
-                             Keys.None, "R",, True, AddressOf Menu_Clicked)
+                             Keys.None, "R",, True, Menu_Clicked)
 
     '###################################################################################
     'AppMenu - Extras
@@ -150,7 +151,7 @@ Partial Public Class clsMainRibbon
 
     _Ribbon.AddApplicationButton(AppMenu, "Optionen", 505, 0, eIcons16.Option, eIcons32.Option,
                              "Klicken Sie hier, um die" & vbCrLf &
-                             "Optionen zu öffnen (Strg + Komma).", "Optionen", Keys.None, "O",, True, AddressOf Menu_Clicked)
+                             "Optionen zu öffnen (Strg + Komma).", "Optionen", Keys.None, "O",, True, Menu_Clicked)
 
     '###################################################################################
     'Start
@@ -179,11 +180,11 @@ Partial Public Class clsMainRibbon
 
     _Ribbon.AddBigButton(Group, "MultiBaseCS Cloud", 1007, 0, eIcons16.MultiBaseCS, eIcons32.MultiBaseCS,
                          "Zeigt die Internetseite «MultiBaseCS Cloud» an.",
-                         "MultiBaseCS Cloud", Keys.None, "C",, True, AddressOf Menu_Clicked)
+                         "MultiBaseCS Cloud", Keys.None, "C",, True, Menu_Clicked)
 
     _Ribbon.AddBigButton(Group, "MultiBaseCS Benutzerkonto", 1008, 0, eIcons16.Personal, eIcons32.Personal,
                          "Zeigt die Internetseite «MultiBaseCS Benutzerkonto» an.",
-                         "MultiBaseCS Benutzerkonto", Keys.None, "B",, True, AddressOf Menu_Clicked)
+                         "MultiBaseCS Benutzerkonto", Keys.None, "B",, True, Menu_Clicked)
 
     ' Group "Navigation" für MultiBaseCS
     Group = _Ribbon.AddGroup(Tab, "Navigation", 103)
@@ -191,15 +192,15 @@ Partial Public Class clsMainRibbon
     ' navigation buttons.
     _Ribbon.AddBigButton(Group, "Seite" & vbCrLf &
                          "neu laden", 1021, 0, eIcons16.Aktualisieren, eIcons32.Aktualisieren,
-                         "Lädt die aktuelle Seite neu.", "", Keys.None, "R",, True, AddressOf Menu_Clicked)
+                         "Lädt die aktuelle Seite neu.", "", Keys.None, "R",, True, Menu_Clicked)
 
     _Ribbon.AddBigButton(Group, "Zurück" & vbCrLf &
                          "navigieren", 1022, 0, eIcons16.Zurück, eIcons32.Zurück,
-                         "Navigiert zur vorherigen Seite.", "", Keys.None, "Z",, False, AddressOf Menu_Clicked)
+                         "Navigiert zur vorherigen Seite.", "", Keys.None, "Z",, False, Menu_Clicked)
 
     _Ribbon.AddBigButton(Group, "Vorwärts" & vbCrLf &
                          "navigieren", 1023, 0, eIcons16.Vorwärts, eIcons32.Vorwärts,
-                          "Navigiert zur nächsten Seite.", "", Keys.None, "V",, False, AddressOf Menu_Clicked)
+                          "Navigiert zur nächsten Seite.", "", Keys.None, "V",, False, Menu_Clicked)
 
     ' Add Navigation Objects
     CreateBrowserCombo(Group)
@@ -261,12 +262,12 @@ Partial Public Class clsMainRibbon
     ' Add Cancel button
     _Ribbon.AddBigButton(Group, "Abbrechen", 2202, 0, eIcons16.Durchgestrichen, eIcons32.Durchgestrichen,
                          "Verwirft die aktuellen Eingaben.",
-                         "Eingabe abbrechen", Keys.None, "A",, True, AddressOf Menu_Clicked, False)
+                         "Eingabe abbrechen", Keys.None, "A",, True, Menu_Clicked, False)
 
     ' Add Save button
     _Ribbon.AddBigButton(Group, "Speichern", 2201, 0, eIcons16.Speichern, eIcons32.Diskette,
                          "Speichert die eingegebene Beobachtung in der Datenbank.",
-                         "Beobachtung speichern (Strg+S)", Keys.Control Or Keys.S, "S",, True, AddressOf Menu_Clicked, False)
+                         "Beobachtung speichern (Strg+S)", Keys.Control Or Keys.S, "S",, True, Menu_Clicked, False)
 
     '------------------------- Stammdaten ---------------------------------------------
 
@@ -474,12 +475,12 @@ Partial Public Class clsMainRibbon
     ' Add Cancel button
     _Ribbon.AddBigButton(Group, "Abbrechen", 4504, 0, eIcons16.Durchgestrichen, eIcons32.Durchgestrichen,
                          "Verwirft die aktuellen Eingaben.",
-                         "Eingabe abbrechen", Keys.None, "A",, True, AddressOf Menu_Clicked, False)
+                         "Eingabe abbrechen", Keys.None, "A",, True, Menu_Clicked, False)
 
     ' Add Save button
     _Ribbon.AddBigButton(Group, "Speichern", 4503, 0, eIcons16.Speichern, eIcons32.Diskette,
                          "Speichert die eingegebenen Kopfdaten in der Datenbank.",
-                         "Kopfdaten speichern (Strg+S)", Keys.Control Or Keys.S, "S",, True, AddressOf Menu_Clicked, False)
+                         "Kopfdaten speichern (Strg+S)", Keys.Control Or Keys.S, "S",, True, Menu_Clicked, False)
 
     '------------------------- Korrekturliste ---------------------------------------------
 
@@ -592,7 +593,7 @@ Partial Public Class clsMainRibbon
     RibbonGroupAddBundesland(Group)
 
     ' Group "Auswertung"
-    If cAppType > eAppTypes.HauptBenutzer Then
+    If cAppType > eAppType.HauptBenutzer Then
       ' Auswertungen, Statistik and Layout Datenreihe are created only above HauptBenutzer. Below
       ' that threshold the group itself is absent, not merely left empty.
       Group = _Ribbon.AddGroup(Tab, "Auswertungen", 240)
@@ -604,7 +605,7 @@ Partial Public Class clsMainRibbon
     Create_Auswertung_Diagramme(Group)
 
     ' Group "Statistik"
-    If cAppType > eAppTypes.HauptBenutzer Then
+    If cAppType > eAppType.HauptBenutzer Then
       Group = _Ribbon.AddGroup(Tab, "Statistik", 242)
       Create_Auswertung_Statistik(Group)
     End If
@@ -616,7 +617,7 @@ Partial Public Class clsMainRibbon
 
 
     ' Group "Speichern" + "Drucken"
-    Group = _Ribbon.AddGroup(Tab, If(cAppType > eAppTypes.HauptBenutzer, "Speichern && Drucken", "Speichern"), 243)
+    Group = _Ribbon.AddGroup(Tab, If(cAppType > eAppType.HauptBenutzer, "Speichern && Drucken", "Speichern"), 243)
     ' Above HauptBenutzer the caption passed just above reads "Speichern && Drucken"; the doubled
     ' ampersand shows as a single "&" instead of marking a mnemonic.
     ' Create_Auswertung_SpeichernDrucken is called for both captions.
@@ -627,7 +628,7 @@ Partial Public Class clsMainRibbon
     Create_Auswertung_Datenpruefung(Group)
 
     ' Group "Layout Datenreihe"
-    If cAppType > eAppTypes.HauptBenutzer Then
+    If cAppType > eAppType.HauptBenutzer Then
       Group = _Ribbon.AddGroup(Tab, "Layout Datenreihe", 244)
       Create_Auswertung_LayoutDatenreihe(Group)
     End If
@@ -990,11 +991,11 @@ Partial Public Class clsMainRibbon
     Group = _Ribbon.AddGroup(Tab, "Geodaten", 182)
     ' The Geodaten group is created for every type. Below the HauptBenutzer threshold it holds
     ' only what Create_Export_GeoXML adds.
-    If cAppType > eAppTypes.HauptBenutzer Then Create_Export_Geodaten(Group)
+    If cAppType > eAppType.HauptBenutzer Then Create_Export_Geodaten(Group)
     Create_Export_GeoXML(Group)
 
     ' Group "BatBase"
-    If cAppType = eAppTypes.BatBase Then
+    If cAppType = eAppType.BatBase Then
       ' Unlike the other gates this one tests equality. The BatBase export group therefore appears
       ' for exactly the BatBase type and for no type ranked above it.
       Group = _Ribbon.AddGroup(Tab, "BatBase", 183)
@@ -1017,7 +1018,7 @@ Partial Public Class clsMainRibbon
     Create_Export_BirdBase(Group)
 
     ' Group "MasterData"
-    If cAppType > eAppTypes.HauptBenutzer Then
+    If cAppType > eAppType.HauptBenutzer Then
       ' Master-data exports follow the HauptBenutzer threshold, and the whole group is skipped for
       ' other types.
       Group = _Ribbon.AddGroup(Tab, "Stammdaten-Exporte", 189)

@@ -90,7 +90,7 @@ Partial Public Class clsMainRibbon
 
         ArtenSuche_DropButton = _Ribbon.AddBigDropButton(RibbonGroup, "Artensuche", 3210, , eIcons16.Fernglas, eIcons32.Artensuche, "Öffnet die Artensuche.", "Artensuche", , "A", , True, Menu_Clicked)
 
-        _Ribbon.AddDropMenuItem(ArtenSuche_DropButton, GetEnumDescription(eKategorie.Vögel), 3211, , , , , , , True, , , , Menu_Clicked)
+        _Ribbon.AddDropMenuItem(ArtenSuche_DropButton, GetEnumDescription(eKategorie.Voegel), 3211, , , , , , , True, , , , Menu_Clicked)
         _Ribbon.AddDropMenuItem(ArtenSuche_DropButton, GetEnumDescription(eKategorie.Fledermäuse), 3212, , , , , , , True, , , , Menu_Clicked)
         _Ribbon.AddDropMenuItem(ArtenSuche_DropButton, GetEnumDescription(eKategorie.Biber), 3213, , , , , , , True, , , , Menu_Clicked)
         _Ribbon.AddDropMenuItem(ArtenSuche_DropButton, GetEnumDescription(eKategorie.Reptilien), 3214, , , , , , , True, , , , Menu_Clicked)

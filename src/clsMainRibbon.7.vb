@@ -31,7 +31,7 @@ Partial Public Class clsMainRibbon
     ''' returns False both for a hidden tab and for a tab with no page. The setter silently ignores
     ''' tabs without a page.
     ''' </summary>
-    Default Public Property TabVisible(ByVal Tab As eRibbonTabs) As Boolean
+    Default Public Property Item(ByVal Tab As eRibbonTabs) As Boolean
         Get
             If _RibbonControl Is Nothing Then Return False
             Dim page As RibbonPage = GetRibbonPageByTag(Tab)
@@ -49,7 +49,7 @@ Partial Public Class clsMainRibbon
 
     ''' <summary>
     ''' Returns the first page whose Tag equals this enum value, or Nothing. _RibbonControl must be
-    ''' set, because unlike TabVisible this method does not check it.
+    ''' set, because unlike Item this method does not check it.
     ''' </summary>
     Public Function GetRibbonPageByTag(ByVal tag As eRibbonTabs) As RibbonPage
         For Each p As RibbonPage In _RibbonControl.Pages
@@ -92,7 +92,7 @@ Partial Public Class clsMainRibbon
         _Ribbon.AddDropDownMenuItem("Markierte Karten zum Drucken öffnen", 400003, 0, eIcons16.show_all_print_pages, "", Keys.None, "", BarItemVisibility.Always, True, False, False, BarButtonStyle.Default, Menu_Clicked)
         ' Assigning through the indexer replaces an existing entry for this key instead of
         ' throwing.
-        _ContextMenus(ShortcutBar.eShortcutBarContextMenu.OrteUndGebiete) = cm
+        _ContextMenus(ShortcutBar.eShortcutBarContextMenu.BatBaseAktionenBeringung) = cm
 
 
         'Ring 
@@ -112,7 +112,7 @@ Partial Public Class clsMainRibbon
         _Ribbon.AddDropDownMenuItem("Ringnummer ändern", 200009, 0, eIcons16.ST_create, "", Keys.None, "", BarItemVisibility.Always, True, False, True, BarButtonStyle.Default, Menu_Clicked)
         _Ribbon.AddDropDownMenuItem("Datenpflege für diese Ringnummer", 200011, 0, eIcons16.DottyGrid_OptionPanel_SmallLargeImages, "", Keys.None, "", BarItemVisibility.Always, True, False, False, BarButtonStyle.Default, Menu_Clicked)
         _Ribbon.AddDropDownMenuItem("Spaltenkonfiguration", 200008, 0, eIcons16.column_edit, "", Keys.None, "", BarItemVisibility.Always, True, False, True, BarButtonStyle.Default, Menu_Clicked)
-        _ContextMenus(ShortcutBar.eShortcutBarContextMenu.Ring) = cm
+        _ContextMenus(ShortcutBar.eShortcutBarContextMenu.BatBaseAktionenWiederfund) = cm
 
         'Monitoring Wolf
         cm = _Ribbon.AddDropDownMenu
@@ -127,7 +127,7 @@ Partial Public Class clsMainRibbon
         _Ribbon.AddDropDownMenuItem(WolfTypLabel(eAddInType.DNA_Probe), 9006, 0, eIcons16.ST_create, "", Keys.None, "", BarItemVisibility.Always, True, False, False, BarButtonStyle.Default, Menu_Clicked)
         _Ribbon.AddDropDownMenuItem(WolfTypLabel(eAddInType.Restriktionsanalyse), 9011, 0, eIcons16.ST_create, "", Keys.None, "", BarItemVisibility.Always, True, False, False, BarButtonStyle.Default, Menu_Clicked)
         _Ribbon.AddDropDownMenuItem(WolfTypLabel(eAddInType.Sonstige_Information), 9012, 0, eIcons16.ST_create, "", Keys.None, "", BarItemVisibility.Always, True, False, False, BarButtonStyle.Default, Menu_Clicked)
-        _ContextMenus(ShortcutBar.eShortcutBarContextMenu.MonitoringWolf) = cm
+        _ContextMenus(ShortcutBar.eShortcutBarContextMenu.MonitoringWolfNeueBeobachtung) = cm
     End Sub
 
     ''' <summary>

@@ -40,62 +40,62 @@ Partial Public Class clsMainRibbon
     ' Wolf_Sichtbarkeit_Gebiet, Herausgabegenauigkeit uses Wolf_Sichtbarkeit_Genauigkeit), so the
     ' handler must go by the constant.
     _Ribbon.AddDropMenuItem(MonitoringWolf_Sichtbarkeit,
-                            "Bestimmer", clsEnums.eMenuConstants.Wolf_Sichtbarkeit_Bestimmer,
+                            "Bestimmer", clsEnums.eMenuConstants.MonitoringWolf_Sichtbarkeit_Bestimmer,
                             0, eIcons16.None, "", Keys.None, "",
                             BarItemVisibility.Always, True, False, False, BarButtonStyle.Check, Menu_Clicked)
 
     _Ribbon.AddDropMenuItem(MonitoringWolf_Sichtbarkeit,
-                           "Weitere Beobachter", clsEnums.eMenuConstants.Wolf_Sichtbarkeit_Beobachter,
+                           "Weitere Beobachter", clsEnums.eMenuConstants.MonitoringWolf_Sichtbarkeit_Beobachter,
                            0, eIcons16.None, "", Keys.None, "",
                            BarItemVisibility.Always, True, False, False, BarButtonStyle.Check, Menu_Clicked)
 
     _Ribbon.AddDropMenuItem(MonitoringWolf_Sichtbarkeit,
-                           "Quelle", clsEnums.eMenuConstants.Wolf_Sichtbarkeit_Quelle,
+                           "Quelle", clsEnums.eMenuConstants.MonitoringWolf_Sichtbarkeit_Quelle,
                            0, eIcons16.None, "", Keys.None, "",
                            BarItemVisibility.Always, True, False, False, BarButtonStyle.Check, Menu_Clicked)
 
     _Ribbon.AddDropMenuItem(MonitoringWolf_Sichtbarkeit,
-                           "Sammlung", clsEnums.eMenuConstants.Wolf_Sichtbarkeit_Sammlung,
+                           "Sammlung", clsEnums.eMenuConstants.MonitoringWolf_Sichtbarkeit_Sammlung,
                            0, eIcons16.None, "", Keys.None, "",
                            BarItemVisibility.Always, True, False, False, BarButtonStyle.Check, Menu_Clicked)
 
     _Ribbon.AddDropMenuItem(MonitoringWolf_Sichtbarkeit,
-                            "Herkunft", clsEnums.eMenuConstants.Wolf_Sichtbarkeit_Herkunft,
+                            "Herkunft", clsEnums.eMenuConstants.MonitoringWolf_Sichtbarkeit_Herkunft,
                             0, eIcons16.None, "", Keys.None, "",
                             BarItemVisibility.Always, True, False, False, BarButtonStyle.Check, Menu_Clicked)
 
     _Ribbon.AddDropMenuItem(MonitoringWolf_Sichtbarkeit,
-                           "Qualität", clsEnums.eMenuConstants.Wolf_Sichtbarkeit_Qualität,
+                           "Qualität", clsEnums.eMenuConstants.MonitoringWolf_Sichtbarkeit_Qualitaet,
                            0, eIcons16.None, "", Keys.None, "",
                            BarItemVisibility.Always, True, False, False, BarButtonStyle.Check, Menu_Clicked)
 
     _Ribbon.AddDropMenuItem(MonitoringWolf_Sichtbarkeit,
-                           "Herausgabegenauigkeit", clsEnums.eMenuConstants.Wolf_Sichtbarkeit_Genauigkeit,
+                           "Herausgabegenauigkeit", clsEnums.eMenuConstants.MonitoringWolf_Sichtbarkeit_Genauigkeit,
                            0, eIcons16.None, "", Keys.None, "",
                            BarItemVisibility.Always, True, False, False, BarButtonStyle.Check, Menu_Clicked)
 
     _Ribbon.AddDropMenuItem(MonitoringWolf_Sichtbarkeit,
-                             "Verwendung", clsEnums.eMenuConstants.Wolf_Sichtbarkeit_Bemerkung,
+                             "Verwendung", clsEnums.eMenuConstants.MonitoringWolf_Sichtbarkeit_Bemerkung,
                             0, eIcons16.None, "", Keys.None, "",
                             BarItemVisibility.Always, True, False, False, BarButtonStyle.Check, Menu_Clicked)
 
     _Ribbon.AddDropMenuItem(MonitoringWolf_Sichtbarkeit,
-                             "Koordinaten", clsEnums.eMenuConstants.Wolf_Sichtbarkeit_Koordinaten,
+                             "Koordinaten", clsEnums.eMenuConstants.MonitoringWolf_Sichtbarkeit_Koordinaten,
                              0, eIcons16.None, "", Keys.None, "",
                              BarItemVisibility.Always, True, False, False, BarButtonStyle.Check, Menu_Clicked)
 
     _Ribbon.AddDropMenuItem(MonitoringWolf_Sichtbarkeit,
-                           "Territorium", clsEnums.eMenuConstants.Wolf_Sichtbarkeit_Gebiet,
+                           "Territorium", clsEnums.eMenuConstants.MonitoringWolf_Sichtbarkeit_Gebiet,
                            0, eIcons16.None, "", Keys.None, "",
                            BarItemVisibility.Always, True, False, False, BarButtonStyle.Check, Menu_Clicked)
 
     _Ribbon.AddDropMenuItem(MonitoringWolf_Sichtbarkeit,
-                           "Aktenzeichen", clsEnums.eMenuConstants.Wolf_Sichtbarkeit_Aktenzeichen,
+                           "Aktenzeichen", clsEnums.eMenuConstants.MonitoringWolf_Sichtbarkeit_Aktenzeichen,
                            0, eIcons16.None, "", Keys.None, "",
                            BarItemVisibility.Always, True, False, False, BarButtonStyle.Check, Menu_Clicked)
 
     _Ribbon.AddDropMenuItem(MonitoringWolf_Sichtbarkeit,
-                           "Shape-Informationen", clsEnums.eMenuConstants.Wolf_Sichtbarkeit_ShapeInformationen,
+                           "Shape-Informationen", clsEnums.eMenuConstants.MonitoringWolf_Sichtbarkeit_ShapeInformationen,
                            0, eIcons16.None, "", Keys.None, "",
                            BarItemVisibility.Always, True, False, False, BarButtonStyle.Check, Menu_Clicked)
 
@@ -279,7 +279,7 @@ Partial Public Class clsMainRibbon
 
     Select Case Modul
 
-      Case ShortcutBar.eModule.Auswertung
+      Case ShortcutBar.eModule.Auswertungen
         _RibbonControl.SelectedPage = GetRibbonPageByTag(eRibbonTabs.Auswertung)
       Case ShortcutBar.eModule.BatBase
         _RibbonControl.SelectedPage = GetRibbonPageByTag(eRibbonTabs.BatBase)
@@ -287,11 +287,11 @@ Partial Public Class clsMainRibbon
         _RibbonControl.SelectedPage = GetRibbonPageByTag(eRibbonTabs.BirdBase)
       Case ShortcutBar.eModule.Browser
         _RibbonControl.SelectedPage = GetRibbonPageByTag(eRibbonTabs.Browser)
-      Case ShortcutBar.eModule.Eingabe
+      Case ShortcutBar.eModule.EingabeRapidfeuer
         _RibbonControl.SelectedPage = GetRibbonPageByTag(eRibbonTabs.Eingabe)
       Case ShortcutBar.eModule.Erweiterungen
         _RibbonControl.SelectedPage = GetRibbonPageByTag(eRibbonTabs.Erweiterungen)
-      Case ShortcutBar.eModule.Etiketten
+      Case ShortcutBar.eModule.Etikettendruck
         _RibbonControl.SelectedPage = GetRibbonPageByTag(eRibbonTabs.Etiketten)
       Case ShortcutBar.eModule.Explorer
         _RibbonControl.SelectedPage = GetRibbonPageByTag(eRibbonTabs.Explorer)
@@ -301,7 +301,7 @@ Partial Public Class clsMainRibbon
         _RibbonControl.SelectedPage = GetRibbonPageByTag(eRibbonTabs.Gruppenansicht)
       Case ShortcutBar.eModule.Karte
         _RibbonControl.SelectedPage = GetRibbonPageByTag(eRibbonTabs.Karte)
-      Case ShortcutBar.eModule.Liste
+      Case ShortcutBar.eModule.Datensaetze_Kategorien
         _RibbonControl.SelectedPage = GetRibbonPageByTag(eRibbonTabs.Liste)
       Case ShortcutBar.eModule.MonitoringWolf
         _RibbonControl.SelectedPage = GetRibbonPageByTag(eRibbonTabs.MonitoringWolf)
@@ -317,11 +317,11 @@ Partial Public Class clsMainRibbon
         _RibbonControl.SelectedPage = GetRibbonPageByTag(eRibbonTabs.WebTileKarte)
       Case ShortcutBar.eModule.Kartenexport
         _RibbonControl.SelectedPage = GetRibbonPageByTag(eRibbonTabs.Kartenexport)
-      Case ShortcutBar.eModule.ReferenzPflege
+      Case ShortcutBar.eModule.Referenzlistenpflege
         _RibbonControl.SelectedPage = GetRibbonPageByTag(eRibbonTabs.ReferenzPflege)
       Case ShortcutBar.eModule.Regionen
         _RibbonControl.SelectedPage = GetRibbonPageByTag(eRibbonTabs.Regionen)
-      Case ShortcutBar.eModule.FileManager
+      Case ShortcutBar.eModule.BilderUndDokumente
         _RibbonControl.SelectedPage = GetRibbonPageByTag(eRibbonTabs.FileManager)
       Case ShortcutBar.eModule.Briefe
         _RibbonControl.SelectedPage = GetRibbonPageByTag(eRibbonTabs.Briefe)
@@ -345,7 +345,7 @@ Partial Public Class clsMainRibbon
     ' again. A module with no Case here ends with no view button checked.
     Select Case Modul
 
-      Case ShortcutBar.eModule.Auswertung
+      Case ShortcutBar.eModule.Auswertungen
         _Ribbon.ButtonIsChecked(eMenuConstants.Auswertungen) = True
       Case ShortcutBar.eModule.BatBase
         _Ribbon.ButtonIsChecked(eMenuConstants.BatBase) = True
@@ -353,11 +353,11 @@ Partial Public Class clsMainRibbon
         _Ribbon.ButtonIsChecked(eMenuConstants.BirdBase) = True
       Case ShortcutBar.eModule.Browser
         _Ribbon.ButtonIsChecked(eMenuConstants.BrowserAnsicht) = True
-      Case ShortcutBar.eModule.Eingabe
+      Case ShortcutBar.eModule.EingabeRapidfeuer
         _Ribbon.ButtonIsChecked(eMenuConstants.EingabeAnsicht) = True
       Case ShortcutBar.eModule.Erweiterungen
         _Ribbon.ButtonIsChecked(eMenuConstants.ErweiterungenkatalogAnsicht) = True
-      Case ShortcutBar.eModule.Etiketten
+      Case ShortcutBar.eModule.Etikettendruck
         _Ribbon.ButtonIsChecked(eMenuConstants.Etiketten) = True
       Case ShortcutBar.eModule.Explorer
         _Ribbon.ButtonIsChecked(eMenuConstants.ExplorerAnsicht) = True
@@ -367,7 +367,7 @@ Partial Public Class clsMainRibbon
         _Ribbon.ButtonIsChecked(eMenuConstants.GruppeAnsicht) = True
       Case ShortcutBar.eModule.Karte
         _Ribbon.ButtonIsChecked(eMenuConstants.KarteAnsicht) = True
-      Case ShortcutBar.eModule.Liste
+      Case ShortcutBar.eModule.Datensaetze_Kategorien
         _Ribbon.ButtonIsChecked(eMenuConstants.ListeAnsicht) = True
       Case ShortcutBar.eModule.MonitoringWolf
         _Ribbon.ButtonIsChecked(eMenuConstants.Monitoring_Wolf) = True
@@ -383,11 +383,11 @@ Partial Public Class clsMainRibbon
         _Ribbon.ButtonIsChecked(eMenuConstants.Webtile_Karte_Ansicht) = True
       Case ShortcutBar.eModule.Kartenexport
         _Ribbon.ButtonIsChecked(eMenuConstants.Kartenexport) = True
-      Case ShortcutBar.eModule.ReferenzPflege
+      Case ShortcutBar.eModule.Referenzlistenpflege
         _Ribbon.ButtonIsChecked(eMenuConstants.RefereznPflege) = True
       Case ShortcutBar.eModule.Regionen
         _Ribbon.ButtonIsChecked(eMenuConstants.RegionsAnsicht) = True
-      Case ShortcutBar.eModule.FileManager
+      Case ShortcutBar.eModule.BilderUndDokumente
         _Ribbon.ButtonIsChecked(eMenuConstants.FileManagerAnsicht) = True
       Case ShortcutBar.eModule.Briefe
         _Ribbon.ButtonIsChecked(eMenuConstants.BriefeAnsicht) = True
@@ -418,18 +418,18 @@ Partial Public Class clsMainRibbon
     If Tab = eRibbonTabs.Regionen And Modul = ShortcutBar.eModule.Regionen Then Return True
     If Tab = eRibbonTabs.Briefe And Modul = ShortcutBar.eModule.Briefe Then Return True
     If Tab = eRibbonTabs.Importe And Modul = ShortcutBar.eModule.Importe Then Return True
-    If Tab = eRibbonTabs.FileManager And Modul = ShortcutBar.eModule.FileManager Then Return True
-    If Tab = eRibbonTabs.Eingabe And Modul = ShortcutBar.eModule.Eingabe Then Return True
-    If Tab = eRibbonTabs.ReferenzPflege And Modul = ShortcutBar.eModule.ReferenzPflege Then Return True
+    If Tab = eRibbonTabs.FileManager And Modul = ShortcutBar.eModule.BilderUndDokumente Then Return True
+    If Tab = eRibbonTabs.Eingabe And Modul = ShortcutBar.eModule.EingabeRapidfeuer Then Return True
+    If Tab = eRibbonTabs.ReferenzPflege And Modul = ShortcutBar.eModule.Referenzlistenpflege Then Return True
     If Tab = eRibbonTabs.Gruppenansicht And Modul = ShortcutBar.eModule.Gruppenansicht Then Return True
     If Tab = eRibbonTabs.Korrekturliste And Modul = ShortcutBar.eModule.Korrekturliste Then Return True
-    If Tab = eRibbonTabs.Liste And Modul = ShortcutBar.eModule.Liste Then Return True
+    If Tab = eRibbonTabs.Liste And Modul = ShortcutBar.eModule.Datensaetze_Kategorien Then Return True
     If Tab = eRibbonTabs.Karte And Modul = ShortcutBar.eModule.Karte Then Return True
     If Tab = eRibbonTabs.WebTileKarte And Modul = ShortcutBar.eModule.WebTileKarte Then Return True
-    If Tab = eRibbonTabs.Auswertung And Modul = ShortcutBar.eModule.Auswertung Then Return True
-    If Tab = eRibbonTabs.Auswertung And Modul = ShortcutBar.eModule.Liste Then Return True
+    If Tab = eRibbonTabs.Auswertung And Modul = ShortcutBar.eModule.Auswertungen Then Return True
+    If Tab = eRibbonTabs.Auswertung And Modul = ShortcutBar.eModule.Datensaetze_Kategorien Then Return True
     If Tab = eRibbonTabs.Kartenexport And Modul = ShortcutBar.eModule.Kartenexport Then Return True
-    If Tab = eRibbonTabs.Etiketten And Modul = ShortcutBar.eModule.Etiketten Then Return True
+    If Tab = eRibbonTabs.Etiketten And Modul = ShortcutBar.eModule.Etikettendruck Then Return True
     If Tab = eRibbonTabs.BatBase And Modul = ShortcutBar.eModule.BatBase Then Return True
     If Tab = eRibbonTabs.BirdBase And Modul = ShortcutBar.eModule.BirdBase Then Return True
     If Tab = eRibbonTabs.Erweiterungen And Modul = ShortcutBar.eModule.Erweiterungen Then Return True

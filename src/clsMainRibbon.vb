@@ -50,6 +50,7 @@ Partial Public Class clsMainRibbon
     Private _LastDataBasesContainer As PopupControlContainer
     Private _LastDataBasesPanel As PanelControl
     Private _LastDataBasesHeader As LabelControl
+    Public Delegate Sub LastDataBaseClickedEventHandler(ByVal ConnectionString As String)
     Public Event LastDataBaseClicked As LastDataBaseClickedEventHandler
     Public Stammdaten_MaxListDropButton As BarSubItem
     Public OrteUndGebiete_MaxOrteDropButton As BarSubItem

@@ -92,7 +92,7 @@ Partial Public Class clsMainRibbon
 
         ' Only Profi gets the export wizard. It is a small button, so adding it does not change
         ' the big-button layout of the other editions.
-        If cAppType = clsEnums.eAppType.Profi Then _Ribbon.AddSmallButton(RibbonGroup, "Herausgabe-Assistent", 5204, 0,
+        If cAppType = clsEnums.eAppType.Professional Then _Ribbon.AddSmallButton(RibbonGroup, "Herausgabe-Assistent", 5204, 0,
                                      eIcons16.DokumenteExport, eIcons32.DokumenteExport,
                                      "Startet den Herausgabeassistent zum dialoggestützten Export von Beobachtungsdaten.",
                                      "Herausgabeassistent starten",
@@ -301,7 +301,7 @@ Partial Public Class clsMainRibbon
 
                 ' These Profi-only entries are appended after the shared FFH entries, so in Profi
                 ' they always follow the PDF entries in the list.
-                If cAppType = clsEnums.eAppType.Profi Then
+                If cAppType = clsEnums.eAppType.Professional Then
                     _Ribbon.AddDropMenuItem(FFHItem, "Untersuchungsgebiete (Arten)", 5275, 0, eIcons16.Parameter, "", Keys.None, "", BarItemVisibility.Always, True, False, True, BarButtonStyle.Default, Menu_Clicked)
                     _Ribbon.AddDropMenuItem(FFHItem, "Untersuchungsgebiete (LRT)", 5276, 0, eIcons16.Parameter, "", Keys.None, "", BarItemVisibility.Always, True, False, False, BarButtonStyle.Default, Menu_Clicked)
                     ' The two single XML monitoring exports are the only entries in this file with

@@ -53,7 +53,7 @@ Partial Public Class frmRibbon
         ' On the Referenzpflege page the state of the edited reference list replaces the system
         ' state, so coat of arms and state checks follow the list being edited. If _Referenzpflege
         ' is Nothing, the system state stays.
-        If NavBarControlEx.SelectedPage = eModule.Referenzpflege Then
+        If NavBarControlEx.SelectedPage = eModule.Referenzlistenpflege Then
             If _Referenzpflege IsNot Nothing Then
                 AktuellesBundesland = _Referenzpflege.ID_Bundesland
             End If
@@ -104,29 +104,29 @@ Partial Public Class frmRibbon
         ' The page buttons behave like a radio group: at most one is checked. Pages without a
         ' button in this list, such as Browser, Regionen, WebTile, KorrekturElemente,
         ' ImportBirdBase and Startportal, leave all of them unchecked.
-        _Ribbon.ButtonIsChecked(551) = NavBarControlEx.SelectedPage = eModule.Start
+        _Ribbon.ButtonIsChecked(551) = NavBarControlEx.SelectedPage = eModule.Startportal
         _Ribbon.ButtonIsChecked(552) = NavBarControlEx.SelectedPage = eModule.Explorer
-        _Ribbon.ButtonIsChecked(553) = NavBarControlEx.SelectedPage = eModule.Eingabe
+        _Ribbon.ButtonIsChecked(553) = NavBarControlEx.SelectedPage = eModule.EingabeRapidfeuer
         _Ribbon.ButtonIsChecked(554) = NavBarControlEx.SelectedPage = eModule.OrteUndGebiete
         _Ribbon.ButtonIsChecked(572) = NavBarControlEx.SelectedPage = eModule.RaeumlicheEinheiten
         _Ribbon.ButtonIsChecked(555) = NavBarControlEx.SelectedPage = eModule.Stammdaten
-        _Ribbon.ButtonIsChecked(557) = NavBarControlEx.SelectedPage = eModule.Gruppe
-        _Ribbon.ButtonIsChecked(558) = NavBarControlEx.SelectedPage = eModule.Liste
+        _Ribbon.ButtonIsChecked(557) = NavBarControlEx.SelectedPage = eModule.Gruppenansicht
+        _Ribbon.ButtonIsChecked(558) = NavBarControlEx.SelectedPage = eModule.Datensaetze_Kategorien
         _Ribbon.ButtonIsChecked(559) = NavBarControlEx.SelectedPage = eModule.Karte
         _Ribbon.ButtonIsChecked(560) = NavBarControlEx.SelectedPage = eModule.Auswertungen
-        _Ribbon.ButtonIsChecked(561) = NavBarControlEx.SelectedPage = eModule.Etiketten
+        _Ribbon.ButtonIsChecked(561) = NavBarControlEx.SelectedPage = eModule.Etikettendruck
         _Ribbon.ButtonIsChecked(563) = NavBarControlEx.SelectedPage = eModule.Abfragegenerator
         _Ribbon.ButtonIsChecked(564) = NavBarControlEx.SelectedPage = eModule.BatBase
         _Ribbon.ButtonIsChecked(565) = NavBarControlEx.SelectedPage = eModule.BirdBase
-        _Ribbon.ButtonIsChecked(566) = NavBarControlEx.SelectedPage = eModule.Zusatzmodule
-        _Ribbon.ButtonIsChecked(567) = NavBarControlEx.SelectedPage = eModule.Monitoring
+        _Ribbon.ButtonIsChecked(566) = NavBarControlEx.SelectedPage = eModule.Erweiterungen
+        _Ribbon.ButtonIsChecked(567) = NavBarControlEx.SelectedPage = eModule.MonitoringWolf
         _Ribbon.ButtonIsChecked(577) = NavBarControlEx.SelectedPage = eModule.Fischkataster
-        _Ribbon.ButtonIsChecked(568) = NavBarControlEx.SelectedPage = eModule.FFH_Monitoring
-        _Ribbon.ButtonIsChecked(569) = NavBarControlEx.SelectedPage = eModule.Referenzpflege
+        _Ribbon.ButtonIsChecked(568) = NavBarControlEx.SelectedPage = eModule.FFHMonitoring
+        _Ribbon.ButtonIsChecked(569) = NavBarControlEx.SelectedPage = eModule.Referenzlistenpflege
         _Ribbon.ButtonIsChecked(574) = NavBarControlEx.SelectedPage = eModule.Verteiler
         _Ribbon.ButtonIsChecked(578) = NavBarControlEx.SelectedPage = eModule.Leerbeginn
         _Ribbon.ButtonIsChecked(556) = NavBarControlEx.SelectedPage = eModule.Kartenexport
-        _Ribbon.ButtonIsChecked(575) = NavBarControlEx.SelectedPage = eModule.Bilder_und_Dokumente
+        _Ribbon.ButtonIsChecked(575) = NavBarControlEx.SelectedPage = eModule.BilderUndDokumente
         _Ribbon.ButtonIsChecked(573) = NavBarControlEx.SelectedPage = eModule.Korrekturliste
         _Ribbon.ButtonIsChecked(576) = NavBarControlEx.SelectedPage = eModule.Briefe
 
@@ -439,7 +439,7 @@ Partial Public Class frmRibbon
 
                 End If
 
-            Case eModule.Eingabe
+            Case eModule.EingabeRapidfeuer
                 ' Eingabe
                 If _Eingabe IsNot Nothing Then
                     ' Save, bookmark delete, 2201 and New Data are always enabled while an input
@@ -946,7 +946,7 @@ Partial Public Class frmRibbon
 
             ' Both pages share this branch. The list part runs whenever _Liste exists and the
             ' evaluation part whenever _Auswertungen exists, whichever of the two pages is open.
-            Case eModule.Liste, eModule.Auswertungen
+            Case eModule.Datensaetze_Kategorien, eModule.Auswertungen
                 ' Liste
                 If _Liste IsNot Nothing Then
                     _Ribbon.ButtonIsChecked(5183) = _Liste.DetailMode = ctlListe.eDetailMode.DetailbereichRechts ' zeigeDetailsRechts
@@ -1420,7 +1420,7 @@ Partial Public Class frmRibbon
                     End If
                 End If
 
-            Case eModule.Gruppe
+            Case eModule.Gruppenansicht
                 ' Gruppe
                 _Ribbon.ButtonIsChecked(4501) = False ' neueGruppe
                 ' These defaults are set before the Nothing check, so they apply even when _Gruppe
@@ -1481,7 +1481,7 @@ Partial Public Class frmRibbon
 
                 _Ribbon.ButtonIsChecked(30134) = Optionen.ViewControlSettingsGroup.IsShapeInformationen
                 _Ribbon.ButtonIsChecked(30136) = Optionen.ViewControlSettingsGroup.IsSynonymeNummer
-            Case eModule.KorrekturElemente
+            Case eModule.Korrekturliste
                 ' KorrekturElemente
                 If _KorrekturElemente IsNot Nothing Then
                     ' The status filter buttons form a radio group over Filter_ID_Status.
@@ -1499,7 +1499,7 @@ Partial Public Class frmRibbon
                 End If
 
 
-            Case eModule.FFH_Monitoring
+            Case eModule.FFHMonitoring
                 If _FFHMonitoring IsNot Nothing Then
                     ' FFH-Monitoring
                     _Ribbon.ButtonIsEnabled(9603) = _FFHMonitoring.CanStore ' saveData
@@ -1666,7 +1666,7 @@ Partial Public Class frmRibbon
 
                 End If
 
-            Case eModule.Zusatzmodule
+            Case eModule.Erweiterungen
                 ' Zusatzmodule
                 If _Zusatzmodule IsNot Nothing Then
 
@@ -1790,7 +1790,7 @@ Partial Public Class frmRibbon
                     _Ribbon.ButtonIsEnabled(8622) = False ' AddInAuswahl
                 End If
 
-            Case eModule.Monitoring
+            Case eModule.MonitoringWolf
                 If _MonitoringWolf IsNot Nothing Then
                     _Ribbon.GroupIsVisible(179) = True
                     _Ribbon.ButtonIsEnabled(9013) = True ' WriteProtected
@@ -1878,7 +1878,7 @@ Partial Public Class frmRibbon
                 ' Called whether or not a monitoring control exists.
                 ModulBeschriftungMonitoringWolf()
 
-            Case eModule.Referenzpflege
+            Case eModule.Referenzlistenpflege
                 ' Referenzpflege
                 If _Referenzpflege Is Nothing Then Return
 
@@ -2050,7 +2050,7 @@ Partial Public Class frmRibbon
                 ' _KategorieArtensucheReferenzPflege.
                 If DropButton IsNot Nothing Then DropButton.Caption = "Artensuche" & vbCrLf & clsEnums.GetEnumDescription(_KategorieArtensucheReferenzPflege)
 
-            Case eModule.Etiketten
+            Case eModule.Etikettendruck
                 ' Etikettendruck
                 If _Etiketten IsNot Nothing Then
                     ' Delete and LabelNew need at least one label; deleting the selection needs a
@@ -2068,7 +2068,7 @@ Partial Public Class frmRibbon
                 _Ribbon.ButtonIsEnabled(7006) = _Etiketten IsNot Nothing ' LabelPrint
                 _Ribbon.ButtonIsEnabled(7004) = _Etiketten IsNot Nothing ' LabelSave
 
-            Case eModule.WebTile
+            Case eModule.WebTileKarte
                 ' Webkartendarstellung
                 If _WebTileKarte IsNot Nothing Then
                     ' The map tool buttons form a radio group over MapFunction.
@@ -2140,7 +2140,7 @@ Partial Public Class frmRibbon
                     _Ribbon.ButtonIsChecked(4253) = _Briefe.DisplayMode = Briefe_List.eBriefeDisplayMode.Mail
                 End If
 
-            Case eModule.ImportBirdBase
+            Case eModule.ImportBewegungsdaten
                 ' ImportBirdBase
                 If _ImportBirdBase IsNot Nothing Then
                     _Ribbon.ButtonIsChecked(9541) = _ImportBirdBase.FolderMode = NORNERIO.MultiBaseCS.Interfaces.clsEnums.eTypeBirdBaseStatus.import_Ordner ' ImportFolder

@@ -193,12 +193,12 @@ Partial Public Class frmRibbon
             StatusTooltipSetzen(_MainRibbon.StatusBar_StatusImage, _App.BusyItems)
         Else
             Select Case NavBarControlEx.SelectedPage
-                Case ShortcutBar.eModule.Eingabe
+                Case ShortcutBar.eModule.EingabeRapidfeuer
                     If Not _Eingabe Is Nothing AndAlso _Eingabe.IsWriteProtected Then
                         _MainRibbon.StatusBar_StatusImage.ImageOptions.Image = StatusBild(eIcons16._7127_Dreieck_Sperre_Rot)
                         StatusTooltipSetzen(_MainRibbon.StatusBar_StatusImage, "Schreibschutz aktviert")
                     End If
-                Case ShortcutBar.eModule.Gruppen
+                Case ShortcutBar.eModule.Gruppenansicht
                     If Not _Gruppe Is Nothing AndAlso _Gruppe.IsWriteProtected Then
                         _MainRibbon.StatusBar_StatusImage.ImageOptions.Image = StatusBild(eIcons16._7127_Dreieck_Sperre_Rot)
                         StatusTooltipSetzen(_MainRibbon.StatusBar_StatusImage, "Schreibschutz aktviert")
@@ -216,7 +216,7 @@ Partial Public Class frmRibbon
         ' 1.250 (3)" under German settings. When a module's object is Nothing, the previous
         ' caption stays.
         Select Case NavBarControlEx.SelectedPage
-            Case ShortcutBar.eModule.Eingabe, ShortcutBar.eModule.Gruppen, ShortcutBar.eModule.BatBase, ShortcutBar.eModule.Auswertungen,
+            Case ShortcutBar.eModule.EingabeRapidfeuer, ShortcutBar.eModule.Gruppenansicht, ShortcutBar.eModule.BatBase, ShortcutBar.eModule.Auswertungen,
                  ShortcutBar.eModule.Berichte, ShortcutBar.eModule.Kartierungen, ShortcutBar.eModule.Statistiken, ShortcutBar.eModule.Exporte,
                  ShortcutBar.eModule.Zeitreihen
                 _MainRibbon.StatusBar_RowNums_Bundesland.Caption = clsGlobalFunctions.GetBundeslandName(_App.System.Bundesland)
@@ -226,7 +226,7 @@ Partial Public Class frmRibbon
                 ElseIf sStatusText <> "" Then
                     _MainRibbon.StatusBar_RowNums_Bundesland.Caption = sStatusText
                 End If
-            Case ShortcutBar.eModule.Liste
+            Case ShortcutBar.eModule.Datensaetze_Kategorien
                 If Not _Liste Is Nothing Then
                     If _Liste.NumFilteredRows = 0 Then
                         _MainRibbon.StatusBar_RowNums_Bundesland.Caption = "Keine Einträge"
@@ -258,7 +258,7 @@ Partial Public Class frmRibbon
                         _MainRibbon.StatusBar_RowNums_Bundesland.Caption = "Anzahl Einträge: " & _Briefe.NumRows.ToString("#,###0") & " (" & _Briefe.NumSelected.ToString("#,###0") & ")"
                     End If
                 End If
-            Case ShortcutBar.eModule.Abfragen
+            Case ShortcutBar.eModule.Auswertungen
                 If Not _Abfragegenerator Is Nothing Then
                     If _Abfragegenerator.NumFilteredRows = 0 Then
                         _MainRibbon.StatusBar_RowNums_Bundesland.Caption = "Keine Einträge"
@@ -274,7 +274,7 @@ Partial Public Class frmRibbon
                         _MainRibbon.StatusBar_RowNums_Bundesland.Caption = "Anzahl Einträge: " & _Importe.NumRows.ToString("#,###0") & " (" & _Importe.NumSelected.ToString("#,###0") & ")"
                     End If
                 End If
-            Case ShortcutBar.eModule.FileManager
+            Case ShortcutBar.eModule.BilderUndDokumente
                 If Not _FileManager Is Nothing Then
                     If _FileManager.NumFilteredRows = 0 Then
                         _MainRibbon.StatusBar_RowNums_Bundesland.Caption = "Keine Einträge"
@@ -301,7 +301,7 @@ Partial Public Class frmRibbon
                         _MainRibbon.StatusBar_RowNums_Bundesland.Caption = "Anzahl Wiederfunde: " & _BirdBase.NumRows.ToString("#,###0") & " (" & _BirdBase.NumSelected.ToString("#,###0") & ")"
                     End If
                 End If
-            Case ShortcutBar.eModule.ImportBirdBase
+            Case ShortcutBar.eModule.ImportBewegungsdaten
                 If Not _ImportBirdBase Is Nothing Then
                     If _ImportBirdBase.NumRows = 0 Then
                         _MainRibbon.StatusBar_RowNums_Bundesland.Caption = "Keine Dateien"
@@ -309,7 +309,7 @@ Partial Public Class frmRibbon
                         _MainRibbon.StatusBar_RowNums_Bundesland.Caption = "Anzahl Dateien: " & _ImportBirdBase.NumRows.ToString("#,###0") & " (" & _ImportBirdBase.NumSelectedRows.ToString("#,###0") & ")"
                     End If
                 End If
-            Case ShortcutBar.eModule.Korrektur
+            Case ShortcutBar.eModule.Korrekturliste
                 If Not _KorrekturElemente Is Nothing Then
                     If _KorrekturElemente.NumRows = 0 Then
                         _MainRibbon.StatusBar_RowNums_Bundesland.Caption = "Keine Einträge"
@@ -332,19 +332,19 @@ Partial Public Class frmRibbon
         ' Cleared first, so modules without a filter description show nothing.
         _MainRibbon.StatusBar_FilterMode.Caption = ""
         Select Case NavBarControlEx.SelectedPage
-            Case ShortcutBar.eModule.Liste
+            Case ShortcutBar.eModule.Datensaetze_Kategorien
                 If Not _Liste Is Nothing Then
                     _MainRibbon.StatusBar_FilterMode.Caption = _Liste.FilterDescription
                     ' For the list, the caption shows the readable description and the tooltip
                     ' shows the raw where clause.
                     StatusTooltipSetzen(_MainRibbon.StatusBar_FilterMode, _Liste.WhereClause)
                 End If
-            Case ShortcutBar.eModule.Eingabe
+            Case ShortcutBar.eModule.EingabeRapidfeuer
                 If Not _Eingabe Is Nothing Then
                     _MainRibbon.StatusBar_FilterMode.Caption = _Eingabe.DescriptionText
                     StatusTooltipSetzen(_MainRibbon.StatusBar_FilterMode, _Eingabe.DescriptionText)
                 End If
-            Case ShortcutBar.eModule.FileManager
+            Case ShortcutBar.eModule.BilderUndDokumente
                 If Not _FileManager Is Nothing Then
                     _MainRibbon.StatusBar_FilterMode.Caption = _FileManager.WhereClauseCaption
                     StatusTooltipSetzen(_MainRibbon.StatusBar_FilterMode, _FileManager.WhereClauseCaption)
@@ -433,7 +433,7 @@ Partial Public Class frmRibbon
         ' when it is above zero.
         _MainRibbon.StatusBar_Server_Time.Caption = ""
         Select Case NavBarControlEx.SelectedPage
-            Case ShortcutBar.eModule.Liste
+            Case ShortcutBar.eModule.Datensaetze_Kategorien
                 If Not _Liste Is Nothing Then
                     ' The response time is given with three decimals and a decimal comma. For
                     ' example, 1.23456 s shows "Antwortzeit: 1,235s".

@@ -117,7 +117,7 @@ Partial Public Class frmRibbon
 
     Select Case e.Modul
 
-      Case eModule.BaseData
+      Case eModule.Stammdaten
 
         Select Case e.ActionID
           ' Authors are handled in the places-and-areas module, so the user is switched there
@@ -128,7 +128,7 @@ Partial Public Class frmRibbon
           Case eMenuConstants.BaseData_Shapes_Bundeslaender
             ' Only the BatBase edition shows this filtered list. Other editions fall through to
             ' the generic master data display below.
-            If _App.Version.AppEdition = eAppEdition.App_BatBase Then
+            If _App.Version.AppEdition = eAppEdition.BatBase Then
               ShowStammdaten(eMasterData.CityOrLand, 0, "ID_Ortstyp IN (28, 29)")
               Exit Sub
             End If
@@ -141,7 +141,7 @@ Partial Public Class frmRibbon
         End If
         ShowStammdaten(n, 0, "")
 
-      Case eModule.Query
+      Case eModule.Abfragegenerator
 
         Dim GUIDGespeicherte = TryCast(e.Payload, String)
         ' Saved-query actions need both the query module and the GUID of a saved query. Without
@@ -237,7 +237,7 @@ Partial Public Class frmRibbon
 
     Select Case NavBarControlEx.SelectedPage
 
-      Case eModule.Monitoring
+      Case eModule.Gruppenansicht
 
         ' In the monitoring module, a category of 0 means a new group; any other value adds an
         ' observation to the group.
@@ -252,7 +252,7 @@ Partial Public Class frmRibbon
         ' Outside monitoring, a category of 0 does nothing. Otherwise the input module is selected
         ' first, so the new observation is created there.
         If ID_Kategorie <> 0 Then
-          If NavBarControlEx.SelectedPage <> eModule.Eingabe Then StoreAndSelect_Modul(eModule.Eingabe)
+          If NavBarControlEx.SelectedPage <> eModule.EingabeRapidfeuer Then StoreAndSelect_Modul(eModule.EingabeRapidfeuer)
           _Eingabe?.Beobachtung_AddNew(ID_Kategorie, ID_Gruppe, ID_SpezielleGruppe, 0, "")
           _Eingabe?.SetFocusEx(True)
         End If
@@ -276,7 +276,7 @@ Partial Public Class frmRibbon
       Case eModule.Karte
         _Karte?.SetLayerPositionIndex(LayerKey, NewPosition)
         _Karte?.RefreshMap(False)
-      Case eModule.Web
+      Case eModule.WebTileKarte
         _WebTileKarte?.SetLayerPositionIndex(LayerKey, NewPosition)
         _WebTileKarte?.RefreshMap(False, False, False)
       Case Else
@@ -289,7 +289,7 @@ Partial Public Class frmRibbon
     Select Case NavBarControlEx.SelectedPage
       Case eModule.Karte
         _Karte?.ShowLayerProperties(LayerKey)
-      Case eModule.Web
+      Case eModule.WebTileKarte
         _WebTileKarte?.ShowLayerProperties(LayerKey)
       Case Else
     End Select
@@ -313,7 +313,7 @@ Partial Public Class frmRibbon
           _Karte.RefreshMap(False)
         End If
 
-      Case eModule.Web
+      Case eModule.WebTileKarte
         If Not _WebTileKarte Is Nothing Then
           For Each sLayerKey As String In LayerKeys
             _WebTileKarte.ClearOverlay(sLayerKey)
@@ -336,7 +336,7 @@ Partial Public Class frmRibbon
           _Karte.RefreshMap(False)
         End If
 
-      Case eModule.Web
+      Case eModule.WebTileKarte
         If Not _WebTileKarte Is Nothing Then
           For Each sLayerKey As String In LayerKeys
             _WebTileKarte.LayerVisible(sLayerKey) = NewVisibleStatus
@@ -371,7 +371,7 @@ Partial Public Class frmRibbon
 
     If Not _WebTileKarte Is Nothing Then
       ' Identify works on the layer selected on the web page, even when another page is active.
-      _WebTileKarte.IdentifyLayerKey = NavBarControlEx.SelectedLayerKey(eModule.Web)
+      _WebTileKarte.IdentifyLayerKey = NavBarControlEx.SelectedLayerKey(eModule.WebTileKarte)
     End If
     RefreshButtons()
 
@@ -391,7 +391,7 @@ Partial Public Class frmRibbon
 
     ' The navigation bar's layer list is rebuilt from the web map after each refresh, so the two
     ' stay in step.
-    NavBarControlEx.SetMapLayers(eModule.Web, _WebTileKarte.MapLayers)
+    NavBarControlEx.SetMapLayers(eModule.WebTileKarte, _WebTileKarte.MapLayers)
     RefreshButtons()
 
   End Sub
@@ -650,11 +650,11 @@ Partial Public Class frmRibbon
   Private Sub ShowEingabe(ByVal GUID_Daten As String)
 
     ' The BatBase edition has no input module, so the call is ignored.
-    If _App.Version.AppEdition = eAppEdition.App_BatBase Then Exit Sub
+    If _App.Version.AppEdition = eAppEdition.BatBase Then Exit Sub
 
     ' The GUID is set only after the switch succeeded; if storing the current module fails,
     ' nothing changes.
-    If Not StoreAndSelect_Modul(eModule.Eingabe) Then Exit Sub
+    If Not StoreAndSelect_Modul(eModule.EingabeRapidfeuer) Then Exit Sub
 
     If Not _Eingabe Is Nothing Then
       _Eingabe.GUID_Daten = GUID_Daten
@@ -665,9 +665,9 @@ Partial Public Class frmRibbon
   Private Sub ShowGroup(ByVal GUID_Group As String)
 
     ' The BatBase edition has no monitoring module, so the call is ignored.
-    If _App.Version.AppEdition = eAppEdition.App_BatBase Then Exit Sub
+    If _App.Version.AppEdition = eAppEdition.BatBase Then Exit Sub
 
-    If Not StoreAndSelect_Modul(eModule.Monitoring) Then Exit Sub
+    If Not StoreAndSelect_Modul(eModule.Gruppenansicht) Then Exit Sub
 
     If Not _Gruppe Is Nothing Then
       _Gruppe.GUID_Group = GUID_Group

@@ -29,7 +29,7 @@ Partial Public Class frmRibbon
             Case eAddInType.BirdBase
             ' All of these monitoring types open in the Monitoring_Wolf module, so the single Wolf
             ' exclusion setting disables all of them.
-            Case eAddInType.BirdLife_International, eAddInType.BirdLife_Kartierung, eAddInType.Eurosolar, eAddInType.Nabu, eAddInType.StopppBirdStrike, eAddInType.Schwarzwild, eAddInType.Abschussplan, eAddInType.Wildunfall, eAddInType.Wolf, eAddInType.SäeMoor, eAddInType.Zugvögel, eAddInType.Luchs, eAddInType.Biber
+            Case eAddInType.BirdLife_International, eAddInType.BirdLife_Kartierung, eAddInType.Eurosolar, eAddInType.Nabu, eAddInType.StopppBirdStrike, eAddInType.Schwarzwild, eAddInType.Abschussplan, eAddInType.Wildunfall, eAddInType.Wolf, eAddInType.SäeMoor, eAddInType.Zugvögel, eAddInType.Lynx, eAddInType.Biber
                 If Application.Optionen.AdminSettings.ExcludeModul_MonitoringWolf Then Hinweis = "Das Modul [Monitoring: Wolf] wurde vom Administrator deaktiviert." & vbCrLf & "Die Beobachtung wird in der Eingabe-Ansicht geöffnet."
             Case eAddInType.Fischkataster_DragonFly, eAddInType.Fischkataster_EV
                 If Application.Optionen.AdminSettings.ExcludeModul_Fischkataster Then Hinweis = "Das Modul [Fischkataster] wurde vom Administrator deaktiviert." & vbCrLf & "Die Beobachtung wird in der Eingabe-Ansicht geöffnet."
@@ -47,7 +47,7 @@ Partial Public Class frmRibbon
             ZeigeMeldung("Modul deaktiviert", Hinweis, Microsoft.Samples.TaskDialogIcon.InformationGlyph, Microsoft.Samples.TaskDialogCommonButtons.Ok)
         Else
             Select Case ID_AddIn
-                Case eAddInType.BirdLife_International, eAddInType.BirdLife_Kartierung, eAddInType.Eurosolar, eAddInType.Nabu, eAddInType.StopppBirdStrike, eAddInType.Schwarzwild, eAddInType.Abschussplan, eAddInType.Wildunfall, eAddInType.Wolf, eAddInType.SäeMoor, eAddInType.Zugvögel, eAddInType.Luchs, eAddInType.Biber
+                Case eAddInType.BirdLife_International, eAddInType.BirdLife_Kartierung, eAddInType.Eurosolar, eAddInType.Nabu, eAddInType.StopppBirdStrike, eAddInType.Schwarzwild, eAddInType.Abschussplan, eAddInType.Wildunfall, eAddInType.Wolf, eAddInType.SäeMoor, eAddInType.Zugvögel, eAddInType.Lynx, eAddInType.Biber
                     ' The Free edition leaves silently, without a message and without changing
                     ' module.
                     If _App.Version.AppEdition = clsEnums.eAppEdition.Free Then Exit Sub
@@ -57,7 +57,7 @@ Partial Public Class frmRibbon
 
                     ' A False result means the module switch did not happen, and nothing is
                     ' loaded.
-                    If Not StoreAndSelect_Modul(eModule.Monitoring_Wolf) Then Exit Sub
+                    If Not StoreAndSelect_Modul(eModule.MonitoringWolf) Then Exit Sub
 
                     _MonitoringWolf.LoadData(GUID_Daten)
 
@@ -98,7 +98,7 @@ Partial Public Class frmRibbon
                 ' FFH monitoring is addressed by the record's group (GUID_Group), not by the
                 ' record itself. A record without a group opens nothing. NZ turns a database null
                 ' into "".
-                Case eAddInType.Monitoring_FFH
+                Case eAddInType.FFHMonitoring
                     If _App.Version.AppEdition = clsEnums.eAppEdition.Free Then Exit Sub
                     Dim strGUID_Group As String
                     strGUID_Group = NZ(_App.NetObjects.Access.DLookup _
@@ -112,10 +112,10 @@ Partial Public Class frmRibbon
                                       "").ToString
 
                     If strGUID_Group.Trim = "" Then Exit Sub
-                    If Not StoreAndSelect_Modul(eModule.Zusatzmodule) Then Exit Sub
+                    If Not StoreAndSelect_Modul(eModule.Erweiterungen) Then Exit Sub
 
                     If Not _Zusatzmodule Is Nothing Then
-                        _Zusatzmodule.AddInType = eAddInType.Monitoring_FFH
+                        _Zusatzmodule.AddInType = eAddInType.FFHMonitoring
                         _Zusatzmodule.GUID_Aufnahme = strGUID_Group
                     End If
 
@@ -134,7 +134,7 @@ Partial Public Class frmRibbon
                                       "").ToString
 
                     If strGUID_Group.Trim = "" Then Exit Sub
-                    If Not StoreAndSelect_Modul(eModule.Zusatzmodule) Then Exit Sub
+                    If Not StoreAndSelect_Modul(eModule.Erweiterungen) Then Exit Sub
 
                     If Not _Zusatzmodule Is Nothing Then
                         _Zusatzmodule.AddInType = eAddInType.Eurosolar_alt
@@ -157,7 +157,7 @@ Partial Public Class frmRibbon
                                     "").ToString
 
                     If strGUID_Ort.Trim = "" Then Exit Sub
-                    If Not StoreAndSelect_Modul(eModule.Zusatzmodule) Then Exit Sub
+                    If Not StoreAndSelect_Modul(eModule.Erweiterungen) Then Exit Sub
 
                     If Not _Zusatzmodule Is Nothing Then
                         _Zusatzmodule.AddInType = ID_AddIn
@@ -185,16 +185,16 @@ Partial Public Class frmRibbon
         Dim strURL As String
 
         Select Case NavBarControlEx.SelectedPage
-            Case eModule.Eingabe
+            Case eModule.EingabeRapidfeuer
                 ' The switch to the browser comes first. If it is refused the method ends, and
                 ' otherwise the species is read from the input module.
-                StoreAndSelect_Modul(eModule.AppBrowser)
-                If NavBarControlEx.SelectedPage <> eModule.AppBrowser Then Exit Sub
+                StoreAndSelect_Modul(eModule.Browser)
+                If NavBarControlEx.SelectedPage <> eModule.Browser Then Exit Sub
                 If nArt = 0 Then nArt = _Eingabe?.ID_Art
                 If nArt = 0 Then Exit Sub
 
 
-            Case eModule.Liste
+            Case eModule.Datensaetze_Kategorien
                 If Not _Liste Is Nothing Then
                     ' With exactly one selected row, that row's species replaces any nArt passed
                     ' in. With none or several selected, nArt stays as passed.
@@ -203,7 +203,7 @@ Partial Public Class frmRibbon
                     End If
                 End If
 
-            Case eModule.MasterData
+            Case eModule.Stammdaten
                 ' Master data fills nArt only when no species was passed in.
                 If nArt = 0 Then
                     If Not _Stammdaten Is Nothing Then
@@ -224,7 +224,7 @@ Partial Public Class frmRibbon
                     End If
                 End If
 
-            Case eModule.ReferenzEditor
+            Case eModule.Referenzlistenpflege
                 If Not _Referenzpflege Is Nothing Then
                     Dim objData = _Referenzpflege.ArtNode
                     If Not objData Is Nothing Then
@@ -252,8 +252,8 @@ Partial Public Class frmRibbon
                 clsProzess.Oeffnen(strURL)
 
             Case eBrowserType.BrowserIntern
-                StoreAndSelect_Modul(eModule.AppBrowser)
-                If NavBarControlEx.SelectedPage <> eModule.AppBrowser Then Exit Sub
+                StoreAndSelect_Modul(eModule.Browser)
+                If NavBarControlEx.SelectedPage <> eModule.Browser Then Exit Sub
 
                 ' Navigation happens only when the address differs from the current page. Tag
                 ' takes the species id even when the page stays the same.
@@ -337,7 +337,7 @@ Partial Public Class frmRibbon
         Cursor.Current = Cursors.Default
 
         Select Case NavBarControlEx.SelectedPage
-            Case eModule.Eingabe
+            Case eModule.EingabeRapidfeuer
                 If Not _Eingabe Is Nothing Then
                     With _MapGlobal
                         .AllowEdit = bCanEdit
@@ -347,7 +347,7 @@ Partial Public Class frmRibbon
                     End With
                 End If
 
-            Case eModule.Gruppe
+            Case eModule.Gruppenansicht
                 If Not _Gruppe Is Nothing Then
                     With _MapGlobal
                         .AllowEdit = bCanEdit
@@ -358,7 +358,7 @@ Partial Public Class frmRibbon
                     End With
                 End If
 
-            Case eModule.Liste, eModule.OrtUndGebiet, eModule.FFHMonitoring
+            Case eModule.Datensaetze_Kategorien, eModule.OrteUndGebiete, eModule.FFHMonitoring
                 ' Read-only views show the map only when there is something to display. Modules
                 ' not listed here show nothing.
                 If bWithPosition = False Then Exit Sub
@@ -387,7 +387,7 @@ Partial Public Class frmRibbon
     End Sub
 
     Private Sub _Eingabe_FilterArt(ByVal ID_Art As Integer) Handles _Eingabe.FilterArt
-        StoreAndSelect_Modul(eModule.Liste)
+        StoreAndSelect_Modul(eModule.Datensaetze_Kategorien)
         _Liste?.SetFilter(clsBeobachtungenList.eFilterModus.ArtFilter, ID_Art.ToString, "", "", False)
     End Sub
 

@@ -63,8 +63,8 @@ Partial Public Class frmRibbon
           StoreAndSelect_Modul(eModule.Suche)
         End If
       Case Keys.Control Or Keys.E
-        If NavBarControlEx.SelectedPage <> eModule.Eingabe Then
-          StoreAndSelect_Modul(eModule.Eingabe)
+        If NavBarControlEx.SelectedPage <> eModule.EingabeRapidfeuer Then
+          StoreAndSelect_Modul(eModule.EingabeRapidfeuer)
         End If
       Case Keys.Control Or Keys.O
         If NavBarControlEx.SelectedPage <> eModule.Uebersicht Then
@@ -75,15 +75,15 @@ Partial Public Class frmRibbon
           StoreAndSelect_Modul(eModule.Einfuegen)
         End If
       Case Keys.Alt Or Keys.D
-        If NavBarControlEx.SelectedPage <> eModule.Attachments Then
-          StoreAndSelect_Modul(eModule.Attachments)
+        If NavBarControlEx.SelectedPage <> eModule.BilderUndDokumente Then
+          StoreAndSelect_Modul(eModule.BilderUndDokumente)
         End If
       Case Keys.Control Or Keys.B
         ' When BirdBase is hidden, the key is reported as unhandled, so it is not swallowed.
         If Not NavBarControlEx.Get_ModulVisible(eModule.BirdBase) Then Return False
         StoreAndSelect_Modul(eModule.BirdBase)
       Case Keys.Control Or Keys.L
-        StoreAndSelect_Modul(eModule.Listen)
+        StoreAndSelect_Modul(eModule.Datensaetze_Kategorien)
       Case Keys.Control Or Keys.M
         StoreAndSelect_Modul(eModule.MapResult)
       Case Keys.Control Or Keys.T
@@ -130,7 +130,7 @@ Partial Public Class frmRibbon
       Return
     End If
 
-    If NavBarControlEx.SelectedPage = eModule.Eingabe Then
+    If NavBarControlEx.SelectedPage = eModule.EingabeRapidfeuer Then
       If Control = True Then
         Select Case KeyCode
           ' Ctrl+1 to Ctrl+7 pass the digit straight to Eingabe_New.
@@ -154,7 +154,7 @@ Partial Public Class frmRibbon
       End Select
     End If
 
-    If NavBarControlEx.SelectedPage = eModule.Gruppe Then
+    If NavBarControlEx.SelectedPage = eModule.Gruppenansicht Then
       If Control = True Then
         Select Case KeyCode
           Case Keys.D1 : Eingabe_New(1) : Return
@@ -224,9 +224,9 @@ Partial Public Class frmRibbon
         Dim GUIDGroup As String = ""
         ' The group GUID is read from the list's selected row before switching away from the list
         ' module.
-        If NavBarControlEx.SelectedPage = eModule.Listen Then If _Liste IsNot Nothing Then GUIDGroup = _Liste.SelectedValues("GUID_Group").ToString
+        If NavBarControlEx.SelectedPage = eModule.Datensaetze_Kategorien Then If _Liste IsNot Nothing Then GUIDGroup = _Liste.SelectedValues("GUID_Group").ToString
         ' If the group module cannot be selected, the GUID is discarded.
-        If Not StoreAndSelect_Modul(eModule.Gruppe) Then Return
+        If Not StoreAndSelect_Modul(eModule.Gruppenansicht) Then Return
         If GUIDGroup <> "" And _Gruppe IsNot Nothing Then
           _Gruppe.GUID_Group = GUIDGroup
         End If
@@ -298,10 +298,10 @@ Partial Public Class frmRibbon
     ' While an import runs, the entry, group, bar chart and map modules are replaced by
     ' Statistics. Other modules stay as they are.
     Select Case NavBarControlEx.SelectedPage
-      Case eModule.Eingabe : StoreAndSelect_Modul(eModule.Statistics)
-      Case eModule.Gruppe : StoreAndSelect_Modul(eModule.Statistics)
-      Case eModule.Barchart : StoreAndSelect_Modul(eModule.Statistics)
-      Case eModule.MapResult : StoreAndSelect_Modul(eModule.Statistics)
+      Case eModule.EingabeRapidfeuer : StoreAndSelect_Modul(eModule.Statistiken)
+      Case eModule.Gruppenansicht : StoreAndSelect_Modul(eModule.Statistiken)
+      Case eModule.Barchart : StoreAndSelect_Modul(eModule.Statistiken)
+      Case eModule.MapResult : StoreAndSelect_Modul(eModule.Statistiken)
     End Select
   End Sub
 
@@ -504,7 +504,7 @@ Partial Public Class frmRibbon
     Cursor = Cursors.WaitCursor
     UseWaitCursor = True
     System.Windows.Forms.Application.DoEvents()
-    Select_Modul(eModule.Listen, Nothing, "")
+    Select_Modul(eModule.Datensaetze_Kategorien, Nothing, "")
     For Each GUID As String In GUIDs_Import
       If GUIDs.Length > 0 Then GUIDs.Append(",")
       GUIDs.Append(clsGlobalFunctions.FormatGUID(GUID, _App.Database.OLEDBConnection, ",", True))
@@ -523,7 +523,7 @@ Partial Public Class frmRibbon
     Cursor = Cursors.WaitCursor
     UseWaitCursor = True
     System.Windows.Forms.Application.DoEvents()
-    Select_Modul(eModule.Listen, Nothing, "")
+    Select_Modul(eModule.Datensaetze_Kategorien, Nothing, "")
     For Each GUID As String In GUIDs_Import
       If GUIDs.Length > 0 Then GUIDs.Append(",")
       GUIDs.Append(clsGlobalFunctions.FormatGUID(GUID, _App.Database.OLEDBConnection, ",", True))
@@ -542,7 +542,7 @@ Partial Public Class frmRibbon
     Cursor = Cursors.WaitCursor
     UseWaitCursor = True
     System.Windows.Forms.Application.DoEvents()
-    Select_Modul(eModule.Listen, Nothing, "")
+    Select_Modul(eModule.Datensaetze_Kategorien, Nothing, "")
     For Each GUID As String In GUIDs_Import
       If GUIDs.Length > 0 Then GUIDs.Append(",")
       GUIDs.Append(clsGlobalFunctions.FormatGUID(GUID, _App.Database.OLEDBConnection, ",", True))
@@ -561,7 +561,7 @@ Partial Public Class frmRibbon
     Cursor = Cursors.WaitCursor
     UseWaitCursor = True
     System.Windows.Forms.Application.DoEvents()
-    Select_Modul(eModule.Listen, Nothing, "")
+    Select_Modul(eModule.Datensaetze_Kategorien, Nothing, "")
     For Each GUID As String In GUIDs_Import
       If GUIDs.Length > 0 Then GUIDs.Append(",")
       GUIDs.Append(clsGlobalFunctions.FormatGUID(GUID, _App.Database.OLEDBConnection, ",", True))
@@ -583,7 +583,7 @@ Partial Public Class frmRibbon
     Cursor = Cursors.WaitCursor
     UseWaitCursor = True
     System.Windows.Forms.Application.DoEvents()
-    Select_Modul(eModule.Attachments, Nothing, "")
+    Select_Modul(eModule.BilderUndDokumente, Nothing, "")
     For Each GUID As String In GUIDs_Import
       If GUIDs.Length > 0 Then GUIDs.Append(",")
       GUIDs.Append(clsGlobalFunctions.FormatGUID(GUID, _App.Database.OLEDBConnection, ",", True))

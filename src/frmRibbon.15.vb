@@ -25,7 +25,7 @@ Partial Public Class frmRibbon
 
         ' The module is switched first so that _FileManager refers to the file manager when
         ' the filter is applied below.
-        Select_Modul(ShortcutBar.eModule.FileManager, Nothing, "")
+        Select_Modul(ShortcutBar.eModule.BilderUndDokumente, Nothing, "")
 
         'Die GUIDs_ParentData bilden
         For Each sGUID_Import As String In GUIDs_Import
@@ -83,7 +83,7 @@ Partial Public Class frmRibbon
             Exit Sub
         End If
 
-        Select_Modul(ShortcutBar.eModule.FileManager, Nothing, "")
+        Select_Modul(ShortcutBar.eModule.BilderUndDokumente, Nothing, "")
 
         'Die Where-Klausel für das Untermodul Beobachtungen bilden
         GUIDsList_Herkunft = New List(Of String)
@@ -123,7 +123,7 @@ Partial Public Class frmRibbon
 
     Private Sub _Stammdaten_SearchBeobachtungen(WhereClause As String) Handles _Stammdaten.SearchBeobachtungen
 
-        Select_Modul(ShortcutBar.eModule.Beobachtungen, Nothing, "")
+        Select_Modul(ShortcutBar.eModule.Datensaetze_Kategorien, Nothing, "")
         If _Liste IsNot Nothing Then
             _Liste.IsShowSQLFilter = True
             ' The displayed text carries the WHERE prefix, while SetFilter receives the bare
@@ -203,7 +203,7 @@ Partial Public Class frmRibbon
 
                 Case Else
                     '2 und mehr Beobachtungen gefunden
-                    Select_Modul(ShortcutBar.eModule.Beobachtungen, Nothing, "")
+                    Select_Modul(ShortcutBar.eModule.Datensaetze_Kategorien, Nothing, "")
 
                     If _Liste IsNot Nothing Then
                         _Liste.IsShowSQLFilter = True
@@ -271,7 +271,7 @@ Partial Public Class frmRibbon
 
                 Case Else
                     '2 und mehr Beobachtungen gefunden
-                    Select_Modul(ShortcutBar.eModule.Beobachtungen, Nothing, "")
+                    Select_Modul(ShortcutBar.eModule.Datensaetze_Kategorien, Nothing, "")
 
                     If _Liste IsNot Nothing Then
                         _Liste.IsShowSQLFilter = True
@@ -327,7 +327,7 @@ Partial Public Class frmRibbon
                                  Microsoft.Samples.TaskDialogCommonButtons.Ok)
 
                 Case 1
-                    Select_Modul(ShortcutBar.eModule.Orte, Nothing, "")
+                    Select_Modul(ShortcutBar.eModule.OrteUndGebiete, Nothing, "")
 
                     If _OrteUndGebiete IsNot Nothing Then
                         _OrteUndGebiete.DisplayType = clsEnums.eOrteDisplayType.Grid
@@ -339,7 +339,7 @@ Partial Public Class frmRibbon
 
                 Case Else
                     '2 und mehr Orte gefunden
-                    Select_Modul(ShortcutBar.eModule.Orte, Nothing, "")
+                    Select_Modul(ShortcutBar.eModule.OrteUndGebiete, Nothing, "")
 
                     If _OrteUndGebiete IsNot Nothing Then
                         _OrteUndGebiete.DisplayType = clsEnums.eOrteDisplayType.Tree
@@ -403,7 +403,7 @@ Partial Public Class frmRibbon
                                  Microsoft.Samples.TaskDialogCommonButtons.Ok)
 
                 Case 1
-                    Select_Modul(ShortcutBar.eModule.Orte, Nothing, "")
+                    Select_Modul(ShortcutBar.eModule.OrteUndGebiete, Nothing, "")
 
                     If _OrteUndGebiete IsNot Nothing Then
                         _OrteUndGebiete.DisplayType = clsEnums.eOrteDisplayType.Grid
@@ -413,7 +413,7 @@ Partial Public Class frmRibbon
 
                 Case Else
                     '2 und mehr Orte gefunden
-                    Select_Modul(ShortcutBar.eModule.Orte, Nothing, "")
+                    Select_Modul(ShortcutBar.eModule.OrteUndGebiete, Nothing, "")
 
                     If _OrteUndGebiete IsNot Nothing Then
                         _OrteUndGebiete.DisplayType = clsEnums.eOrteDisplayType.Tree
@@ -495,7 +495,7 @@ Partial Public Class frmRibbon
 
                 ' If switching to the observations module fails, the filter table stays filled
                 ' but no filter is applied. The Finally block still resets the cursor.
-                If Not StoreAndSelect_Modul(ShortcutBar.eModule.Beobachtungen) Then Exit Sub
+                If Not StoreAndSelect_Modul(ShortcutBar.eModule.Datensaetze_Kategorien) Then Exit Sub
 
                 If _Liste IsNot Nothing Then
                     _Liste.IsShowSQLFilter = True

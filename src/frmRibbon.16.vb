@@ -103,7 +103,7 @@ Partial Public Class frmRibbon
     Private Sub _Stammdaten_ShowInMapView(IDs_GeographicItems As List(Of String)) Handles _Stammdaten.ShowInMapView
         ' The map module is selected first, then the items are added, then the map is redrawn
         ' once.
-        Select_Modul(ShortcutBar.eModule.MapView, Nothing, "")
+        Select_Modul(ShortcutBar.eModule.WebTileKarte, Nothing, "")
         _WebTileKarte?.Add_GeographicItems(IDs_GeographicItems)
         _WebTileKarte?.RefreshMap(True, True, False)
     End Sub
@@ -125,7 +125,7 @@ Partial Public Class frmRibbon
         If _FFHMonitoring Is Nothing Then Exit Sub
         ' If the registered tool control for FFH monitoring is missing or of another type, an
         ' error is logged and the selection controls stay unassigned.
-        Dim nBar = TryCast(NavBarControlEx.GetModuleControl(ShortcutBar.eModule.FFHMonitoring), DevEx.NavBarFFHMonitoring)
+        Dim nBar = TryCast(NavBarControlEx.GetModuleControl(ShortcutBar.eModule.FFHMonitoring), NavBarFFHMonitoring)
         If nBar Is Nothing Then
             ' cRegistryName serves as the log source for this entry.
             _App?.AddApplicationLog(cRegistryName, "SetMonitoringAuswahl", eLogEntryType.Fehler, "Der Werkzeugbereich des FFH-Monitorings ist nicht registriert.")
@@ -236,7 +236,7 @@ Partial Public Class frmRibbon
         ' module is selected.
         _DrawOnlyMarkierte = True
         _RefreshFundpunkte = True
-        Select_Modul(ShortcutBar.eModule.OverviewMap, Nothing, "")
+        Select_Modul(ShortcutBar.eModule.Karte, Nothing, "")
         CloseProgressBar()
     End Sub
     Private Sub _Liste_ShowMasterDataSQL() Handles _Liste.ShowMasterDataSQL
@@ -248,7 +248,7 @@ Partial Public Class frmRibbon
         Me.Cursor = Cursors.WaitCursor
         UseWaitCursor = True
         ' The labels module is selected before the null check on _Etiketten.
-        Select_Modul(ShortcutBar.eModule.Labels, Nothing, "")
+        Select_Modul(ShortcutBar.eModule.Etikettendruck, Nothing, "")
 
         ' If the labels module is still not available, no records are added and only the cursor is
         ' reset.
@@ -257,7 +257,7 @@ Partial Public Class frmRibbon
                 _Etiketten.Add_GUID_Daten(nGUID)
             Next
             ' The module is selected again after the records have been added.
-            Select_Modul(ShortcutBar.eModule.Labels, Nothing, "")
+            Select_Modul(ShortcutBar.eModule.Etikettendruck, Nothing, "")
         End If
 
         Me.Cursor = Cursors.Default
@@ -277,7 +277,7 @@ Partial Public Class frmRibbon
         If ID_TableType = clsEnums.eTableTypes.Beobachtungen Then
             ' The filter is set only if switching to the observations module succeeded and the
             ' list exists.
-            If Select_Modul(ShortcutBar.eModule.Beobachtungen, Nothing, "") Then
+            If Select_Modul(ShortcutBar.eModule.Datensaetze_Kategorien, Nothing, "") Then
                 If _Liste IsNot Nothing Then
                     _Liste.FilterText = SQLStatement
                     _Liste.SetFilter(clsBeobachtungenList.eFilterModus.SQLStatement, SQLStatement, "", "", False)
@@ -311,7 +311,7 @@ Partial Public Class frmRibbon
             Case eAddInType.BatBase : nTypeIDforMark = eMenuConstants.Shortcuts_PopupBar_BatBase
             Case eAddInType.FFHMonitoring : nTypeIDforMark = eMenuConstants.Shortcuts_PopupBar_FFHMonitoring
             Case eAddInType.BirdBase : nTypeIDforMark = eMenuConstants.Shortcuts_PopupBar_BirdBase
-            Case eAddInType.MonitoringWolf : nTypeIDforMark = eMenuConstants.Shortcuts_PopupBar_MonitoringWolf
+            Case eAddInType.WolfMonitoring : nTypeIDforMark = eMenuConstants.Shortcuts_PopupBar_MonitoringWolf
             Case eAddInType.Fischkataster, eAddInType.Fischkataster_Vorkommen : nTypeIDforMark = eMenuConstants.Shortcuts_PopupBar_Fischkataster
             Case eAddInType.WFS : nTypeIDforMark = eMenuConstants.Shortcuts_PopupBar_WFSClient
             Case Else : nTypeIDforMark = eMenuConstants.Shortcuts_PopupBar_UserAddIns
@@ -320,7 +320,7 @@ Partial Public Class frmRibbon
 
         ' The add-in caption is refreshed only while the add-in page is shown. Otherwise only the
         ' shortcut mark changes.
-        If NavBarControlEx.SelectedPage = ShortcutBar.eModule.AddInModule Then
+        If NavBarControlEx.SelectedPage = ShortcutBar.eModule.Erweiterungen Then
             ModulBeschriftungZusatzmodule("")
         End If
     End Sub

@@ -7,6 +7,7 @@ Imports NORNERIO.MultiBaseCS.Assistents
 Imports NORNERIO.MultiBaseCS.Assistents.DevEx
 Imports NORNERIO.MultiBaseCS.Assistents.UserControls
 Imports NORNERIO.MultiBaseCS.BaseClasses
+Imports NORNERIO.MultiBaseCS.BaseClasses.clsEnums
 Imports NORNERIO.MultiBaseCS.Forms
 Imports NORNERIO.MultiBaseCS.Forms.DevEx
 Imports NORNERIO.MultiBaseCS.Tables
@@ -106,13 +107,13 @@ Partial Public Class frmRibbon
 				' earlier query cannot mix in.
 				mSpatialQuery.ClearFilterTable()
 				Select Case mAssiSpatialQuery.DataSourceModus
-					Case eDataSourceMode.Beobachtungen
+					Case eDataSourceMode.Datenbank
 						mErrorMessage = "30"
 						'Aktuelle Selektion übermittelt
 
 						mOK = mSpatialQuery.Filter_Database()
 
-					Case eDataSourceMode.FilterItems
+					Case eDataSourceMode.Liste_Alle_Eintraege
 						mErrorMessage = "40"
 
 						ShowWaitBar("Datensätze werden zusammengestellt... Bitte warten...")
@@ -124,7 +125,7 @@ Partial Public Class frmRibbon
 						'Filter über List Daten def. Geometrien
 						mOK = mSpatialQuery.Filter_All_GUID_Daten()
 
-					Case eDataSourceMode.SelectedItems
+					Case eDataSourceMode.ausgewaehlteBeobachtungen
 						mErrorMessage = "60"
 
 						'GUIDs aller Beobachtungsdatendatensätze ermitteln
@@ -177,7 +178,7 @@ Partial Public Class frmRibbon
 						' Daten auf WebTile visualisieren
 						ShowWaitBar("Daten werden an die WebTile-Karte übertragen... Bitte warten...")
 
-						Init_Modul(ShortcutBar.eModule.WebTilekarte2, False, False)
+						Init_Modul(ShortcutBar.eModule.WebTileKarte, False, False)
 
 						If mAssiSpatialQuery.IsClearWebTileMap Then _WebTileKarte.ClearOverlays()
 						mErrorMessage = "100"
@@ -196,7 +197,7 @@ Partial Public Class frmRibbon
 							End If
 						End If
 
-						If mAssiSpatialQuery.IsAddWebTileMapBeobachtungen Then ShowFundPunkte("Beobachtungen", ShortcutBar.eModule.WebTilekarte2, eDataSourceMode.FilterItems)
+						If mAssiSpatialQuery.IsAddWebTileMapBeobachtungen Then ShowFundPunkte("Beobachtungen", ShortcutBar.eModule.WebTileKarte, eDataSourceMode.Liste_Alle_Eintraege)
 
 						mErrorMessage = "110"
 
@@ -206,7 +207,7 @@ Partial Public Class frmRibbon
 
 						'WebTilekarte nur anzeigen, wenn nicht Artenliste erstellt wird
 						If mAssiSpatialQuery.IsCreateArtenliste = False Then
-							Select_Modul(ShortcutBar.eModule.WebTilekarte2, Nothing, "")
+							Select_Modul(ShortcutBar.eModule.WebTileKarte, Nothing, "")
 						End If
 
 					End If
@@ -215,7 +216,7 @@ Partial Public Class frmRibbon
 						mErrorMessage = "120"
 
 						ShowWaitBar("Gruppierte Artenliste wird erstellt... Bitte warten...")
-						Init_Modul(ShortcutBar.eModule.Analysen, False, False)
+						Init_Modul(ShortcutBar.eModule.Auswertungen, False, False)
 
 						'Einstellungen der Gruppenlistenfelder setzen
 						mGroupListFields.Artengruppe = True
@@ -237,7 +238,7 @@ Partial Public Class frmRibbon
 
 						If Not _Auswertungen Is Nothing And Not _Liste Is Nothing Then
 							With _Auswertungen
-								.DataSourceMode = eDataSourceMode.FilterItems
+								.DataSourceMode = eDataSourceMode.Liste_Alle_Eintraege
 								.ShowProgress = False
 								' The GUIDs are read after the new filter is set, so the species
 								' list covers the spatially filtered observations.
@@ -254,7 +255,7 @@ Partial Public Class frmRibbon
 				End If
 			End Using
 
-			Select_Modul(ShortcutBar.eModule.Filterliste, Nothing, "")
+			Select_Modul(ShortcutBar.eModule.Datensaetze_Kategorien, Nothing, "")
 
 		Catch ex As Exception
 			' The error is logged with the last marker, then rethrown with the original as inner
@@ -467,7 +468,7 @@ Partial Public Class frmRibbon
 
 					If mAKTaskDialogResult = NORNERIO.Standard.Components.clsGlobalFunctions.AKTaskDialogCommonButtons.Yes Then
 
-						Select_Modul(ShortcutBar.eModule.Filterliste, Nothing, "")
+						Select_Modul(ShortcutBar.eModule.Datensaetze_Kategorien, Nothing, "")
 						If _Liste IsNot Nothing Then _Liste.SetFilter(clsBeobachtungenList.eFilterModus.Liste_WiedervorlageErreicht, "", "", "", False)
 					End If
 				Case Else
@@ -479,7 +480,7 @@ Partial Public Class frmRibbon
 																  Microsoft.Samples.TaskDialogCommonButtons.Yes Or Microsoft.Samples.TaskDialogCommonButtons.No,
 																  "", 200UI, "", Microsoft.Samples.TaskDialogIcon.Information)
 					If mAKTaskDialogResult = NORNERIO.Standard.Components.clsGlobalFunctions.AKTaskDialogCommonButtons.Yes Then
-						Select_Modul(ShortcutBar.eModule.Filterliste, Nothing, "")
+						Select_Modul(ShortcutBar.eModule.Datensaetze_Kategorien, Nothing, "")
 						If _Liste IsNot Nothing Then _Liste.SetFilter(clsBeobachtungenList.eFilterModus.Liste_WiedervorlageErreicht, "", "", "", False)
 					End If
 			End Select
@@ -491,8 +492,8 @@ Partial Public Class frmRibbon
 			' BusyItems are compared in upper case. The two moves cancel each other, so the
 			' pointer ends where it started but mouse movement is still generated.
 			If _App.BusyItems.Contains("Import".ToUpper) Or _App.BusyItems.Contains("Export".ToUpper) Then
-				Cursor.Position = New Point(Control.MousePosition.X + 1, Control.MousePosition.Y)
-				Cursor.Position = New Point(Control.MousePosition.X - 1, Control.MousePosition.Y)
+				Cursor.Position = New System.Drawing.Point(Control.MousePosition.X + 1, Control.MousePosition.Y)
+				Cursor.Position = New System.Drawing.Point(Control.MousePosition.X - 1, Control.MousePosition.Y)
 			End If
 		End If
 

@@ -31,7 +31,7 @@ Partial Public Class frmRibbon
         Dim nDS_Count As Int32
 
         Select Case ExportModus
-            Case clsEnums.eDataSourceMode.FilterMode
+            Case clsEnums.eDataSourceMode.Liste_Alle_Eintraege
                 If _Liste IsNot Nothing Then
                     nDS_Count = _Liste.NumRecordsAll
                     ' The confirmation is asked only in filter mode, where every filtered record
@@ -62,7 +62,7 @@ Partial Public Class frmRibbon
 
     Private Sub ShowFundPunkte(sLayer As String, _
                                ZielModul As ShortcutBar.eModule, _
-                               Optional nDataSourceMode As clsEnums.eDataSourceMode = clsEnums.eDataSourceMode.FilterMode, _
+                               Optional nDataSourceMode As clsEnums.eDataSourceMode = clsEnums.eDataSourceMode.Liste_Alle_Eintraege, _
                                Optional Color As eFundpunkte = eFundpunkte.Viele, _
                                Optional GisColor As Drawing.Color = Nothing, _
                                Optional nSize As Int32 = 10, _
@@ -90,7 +90,7 @@ Partial Public Class frmRibbon
                 Select Case ZielModul
                     Case ShortcutBar.eModule.Karte
                         If _Karte Is Nothing Then Exit Sub
-                    Case ShortcutBar.eModule.WebKarte
+                    Case ShortcutBar.eModule.WebTileKarte
                         If _WebTileKarte Is Nothing Then Exit Sub
                     Case ShortcutBar.eModule.Kartenexport
                         If _ExportMap Is Nothing Then Exit Sub
@@ -98,14 +98,14 @@ Partial Public Class frmRibbon
 
                 nStep = "30"
                 Select Case nDataSourceMode
-                    Case clsEnums.eDataSourceMode.FilterMode
+                    Case clsEnums.eDataSourceMode.Liste_Alle_Eintraege
                         ' The wait bar is shown only for the filter path. The selected list is
                         ' fetched without one.
                         If IsShowWaitBar = True Then
                             Call ShowWaitBar("Datensätze werden zusammengestellt... Bitte warten...")
                         End If
                         DS_List = _Liste.FilterItems
-                    Case clsEnums.eDataSourceMode.SelectMode
+                    Case clsEnums.eDataSourceMode.ausgewaehlteBeobachtungen
                         DS_List = _Liste.SelectedListItems
                 End Select
 
@@ -121,7 +121,7 @@ Partial Public Class frmRibbon
                                 _Karte.Caption_Text = ""
                             End If
                         End If
-                    Case ShortcutBar.eModule.WebKarte
+                    Case ShortcutBar.eModule.WebTileKarte
                         Call _WebTileKarte.ClearOverlay(sLayer)
                     Case ShortcutBar.eModule.Kartenexport
                         ' The export map has no per-layer clearing. All of its data is removed.
@@ -255,7 +255,7 @@ Partial Public Class frmRibbon
 
                                 End With
 
-                            Case ShortcutBar.eModule.WebKarte
+                            Case ShortcutBar.eModule.WebTileKarte
                                 sTitel = sLayer
                                 With _WebTileKarte
                                     If .Add_Beobachtungen(sLayer, DS_List, nRecCount) = False Then
@@ -304,7 +304,7 @@ Partial Public Class frmRibbon
                     If _Karte IsNot Nothing Then
                         _Karte.RefreshMap(False)
                     End If
-                Case ShortcutBar.eModule.WebKarte
+                Case ShortcutBar.eModule.WebTileKarte
                     If _WebTileKarte IsNot Nothing Then
                         _WebTileKarte.RefreshMap(True, True, False)
                         ' The view zooms to the geometries after the refresh, so it covers the
@@ -371,7 +371,7 @@ Partial Public Class frmRibbon
         ' warning and nothing opens.
         If nReferenz = clsEnums.eMasterData.Benutzer Then
             Select Case Me._App.User.UserGroup
-                Case clsEnums.eUserGroup.Administrator, clsEnums.eUserGroup.Guest
+                Case clsEnums.eUserGroup.DatabaseAdmin, clsEnums.eUserGroup.Gast
                 Case Else
                     Call ZeigeMeldung("Keine Berechtigung", "Sie besitzen keine Berechtigung für die Benutzerverwaltung.", TaskDialogIcon.Warning, TaskDialogCommonButtons.Ok)
                     Exit Sub
@@ -449,9 +449,9 @@ Partial Public Class frmRibbon
     Private Function AllowSelectModul(ZielModul As ShortcutBar.eModule) As Boolean
         Select Case Me._App.User.UserGroup
             ' Guests may open only master data and the main ribbon module.
-            Case clsEnums.eUserGroup.Guest
+            Case clsEnums.eUserGroup.Gast
                 Select Case ZielModul
-                    Case ShortcutBar.eModule.Stammdaten, ShortcutBar.eModule.clsMainRibbon
+                    Case ShortcutBar.eModule.Stammdaten, ShortcutBar.eModule.Stammdaten
                     Case Else
                         Call ZeigeMeldung("Keine Berechtigung", "Sie besitzen keine Berechtigung, dieses Modul zu öffnen.", TaskDialogIcon.Warning, TaskDialogCommonButtons.Ok)
                         Return False
@@ -480,7 +480,7 @@ Partial Public Class frmRibbon
                 If Optionen.AdminSettings.ExcludeModul_Karte = True Then Return False
             Case ShortcutBar.eModule.Kartenexport
                 If Optionen.AdminSettings.ExcludeModul_Kartenexport = True Then Return False
-            Case ShortcutBar.eModule.Etiketten
+            Case ShortcutBar.eModule.Etikettendruck
                 If Optionen.AdminSettings.ExcludeModul_Etikettendruck = True Then Return False
             Case ShortcutBar.eModule.Erweiterungen
                 If Optionen.AdminSettings.ExcludeModul_Erweiterungen = True Then Return False
@@ -490,7 +490,7 @@ Partial Public Class frmRibbon
                 If Optionen.AdminSettings.ExcludeModul_MonitoringWolf = True Then Return False
             Case ShortcutBar.eModule.FFHMonitoring
                 If Optionen.AdminSettings.ExcludeModul_FFHMonitoring = True Then Return False
-            Case ShortcutBar.eModule.Referenzlisten
+            Case ShortcutBar.eModule.Referenzlistenpflege
                 If Optionen.AdminSettings.ExcludeModul_Referenzlistenpflege = True Then Return False
         End Select
 

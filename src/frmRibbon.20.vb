@@ -34,7 +34,7 @@ Partial Public Class frmRibbon
         Dim strOwner As String
         Dim Panel As Control()
         Dim FilterMode As clsBeobachtungenList.eFilterModus = clsBeobachtungenList.eFilterModus.NurAktuelle
-        Dim DataSource As eDataSourceMode = eDataSourceMode.Aktuelle
+        Dim DataSource As eDataSourceMode = eDataSourceMode.Liste_Alle_Eintraege
         Dim AutoExtent As String = ""
         Dim IsExtend As Boolean = True
         Dim IsWebTileReninit As Boolean = False
@@ -56,7 +56,7 @@ Partial Public Class frmRibbon
                 ' The reference list module needs both an auth-server login and a reference user
                 ' account. Either check failing ends the switch with False before any panel or
                 ' ribbon change.
-                Case ShortcutBar.eModule.Referenzliste
+                Case ShortcutBar.eModule.Referenzlistenpflege
 
                     ShowWaitBar("Referenzlistenpflege wird geladen... Bitte warten...")
                     Application.AuthServer_MeldungFreigeben()
@@ -105,19 +105,19 @@ Partial Public Class frmRibbon
             ' -------------------------------------------------------------------
             Select Case NavBarControlEx.SelectedPage
 
-                Case ShortcutBar.eModule.Start
+                Case ShortcutBar.eModule.Startportal
                     HeaderText = $"{NavBarControlEx.Get_ModulName(Modul)}{HeadingTextAdditional}"
 
                 Case ShortcutBar.eModule.Stammdaten
                     ModulBeschriftungStammdaten(HeadingTextAdditional)
 
-                Case ShortcutBar.eModule.Zusatzmodule
+                Case ShortcutBar.eModule.Erweiterungen
                     ModulBeschriftungZusatzmodule(HeadingTextAdditional)
 
                 Case ShortcutBar.eModule.FFHMonitoring
                     ModulBeschriftungMonitoring(HeadingTextAdditional, "")
 
-                Case ShortcutBar.eModule.Auswertung
+                Case ShortcutBar.eModule.Auswertungen
                     ' A report's title is used as the heading only when no extra heading text is
                     ' given and the title is not blank.
                     If HeadingTextAdditional = "" AndAlso _Auswertungen IsNot Nothing AndAlso _Auswertungen.Title.Trim() <> "" Then
@@ -130,7 +130,7 @@ Partial Public Class frmRibbon
             End Select
             ' Every module except Start shows a loading text. The Finally block always overwrites
             ' it afterwards.
-            If Not NavBarControlEx.SelectedPage = ShortcutBar.eModule.Start Then
+            If Not NavBarControlEx.SelectedPage = ShortcutBar.eModule.Startportal Then
                 HeaderDescription = "Modul wird geladen... Bitte warten..."
             End If
 
@@ -179,19 +179,19 @@ Partial Public Class frmRibbon
                 Case ShortcutBar.eModule.Korrekturliste
                     _HelpContext = eHelpContext.Korrekturliste_Modul
 
-                Case ShortcutBar.eModule.Eingabe
+                Case ShortcutBar.eModule.EingabeRapidfeuer
                     _HelpContext = eHelpContext.Eingabe_Modul
 
-                Case ShortcutBar.eModule.Start
+                Case ShortcutBar.eModule.Startportal
                     _HelpContext = eHelpContext.Start_Modul
 
-                Case ShortcutBar.eModule.Zusatzmodule
+                Case ShortcutBar.eModule.Erweiterungen
                     _HelpContext = eHelpContext.Zusatzmodule_Modul
 
-                Case ShortcutBar.eModule.Import
+                Case ShortcutBar.eModule.Importe
                     _HelpContext = eHelpContext.Import_Modul
 
-                Case ShortcutBar.eModule.Monitoring
+                Case ShortcutBar.eModule.MonitoringWolf
                     _HelpContext = eHelpContext.FFHMonitoringPhysalis_Modul
 
                 Case ShortcutBar.eModule.Gruppenansicht
@@ -208,15 +208,15 @@ Partial Public Class frmRibbon
                     End Select
                 Case ShortcutBar.eModule.WebTileKarte
                     _HelpContext = eHelpContext.WebTileKarten_Modul
-                Case ShortcutBar.eModule.Dateiexplorer
+                Case ShortcutBar.eModule.Explorer
                     _HelpContext = eHelpContext.Daten_Importieren
                 Case ShortcutBar.eModule.Briefe
                     _HelpContext = eHelpContext.Briefe_Module
                 Case ShortcutBar.eModule.Stammdaten
                     _HelpContext = eHelpContext.Stammdaten_Modul
-                Case ShortcutBar.eModule.ImportBirdBase
+                Case ShortcutBar.eModule.ImportBewegungsdaten
                     _HelpContext = eHelpContext.Import_Modul_BirdBase
-                Case ShortcutBar.eModule.FileManager
+                Case ShortcutBar.eModule.BilderUndDokumente
                     _HelpContext = eHelpContext.FileManager_Modul
 
             End Select
@@ -240,7 +240,7 @@ Partial Public Class frmRibbon
             ' -------------------------------------------------------------------
             Select Case Modul
 
-                Case ShortcutBar.eModule.Start
+                Case ShortcutBar.eModule.Startportal
                     ' -------------------------------------------------------------------
                     '               WEB BROWSER, Startseite 
                     ' -------------------------------------------------------------------
@@ -273,7 +273,7 @@ Partial Public Class frmRibbon
                         Panel(0).Controls.Add(_Browser)
                     End If
 
-                Case ShortcutBar.eModule.Dateiexplorer
+                Case ShortcutBar.eModule.Explorer
                     ' -------------------------------------------------------------------
                     '               DATEIEXPLORER
                     ' -------------------------------------------------------------------
@@ -287,7 +287,7 @@ Partial Public Class frmRibbon
                         _Explorer.Navigiere(Environment.GetFolderPath(Environment.SpecialFolder.UserProfile))
                     End If
 
-                Case ShortcutBar.eModule.Eingabe
+                Case ShortcutBar.eModule.EingabeRapidfeuer
                     ' -------------------------------------------------------------------
                     '                      EINGABE Modul, Einmalig  
                     ' -------------------------------------------------------------------
@@ -385,13 +385,13 @@ Partial Public Class frmRibbon
                         ' requested.
                         If _RefreshFundpunkte Then
                             If _DrawOnlyMarkierte Then
-                                DataSource = eDataSourceMode.Markierte
+                                DataSource = eDataSourceMode.ausgewaehlteBeobachtungen
                             Else
                                 If _Liste IsNot Nothing Then
                                     FilterMode = _Liste.FilterModus
                                 End If
                                 If FilterMode = clsBeobachtungenList.eFilterModus.NurAktuelle Then
-                                    DataSource = eDataSourceMode.Aktuelle
+                                    DataSource = eDataSourceMode.Liste_Alle_Eintraege
                                 End If
                             End If
                             ShowFundPunkte("Beobachtungen", ShortcutBar.eModule.WebTileKarte, DataSource, eFundpunkte.FundpunkteMarker, Color.Empty, 2, True)
@@ -413,7 +413,7 @@ Partial Public Class frmRibbon
                         ' The hint only appears when switching from the list without a `Tag`. The
                         ' sleep blocks the UI thread for `cCommandTimeOutVorgabe` milliseconds
                         ' before the hint dialog opens.
-                        If NavBarControlEx.LastShortcut = ShortcutBar.eModule.Liste And Tag Is Nothing Then
+                        If NavBarControlEx.LastShortcut = ShortcutBar.eModule.Datensaetze_Kategorien And Tag Is Nothing Then
                             CloseWaitBar()
                             System.Threading.Thread.Sleep(cCommandTimeOutVorgabe)
                             _App.MsgBoxCheckBox(clsApplication.eMsgBoxCheckBox.HintShowWebTileMap, "")
@@ -468,7 +468,7 @@ Partial Public Class frmRibbon
 
                     End If
 
-                Case ShortcutBar.eModule.Orte
+                Case ShortcutBar.eModule.OrteUndGebiete
                     ' -------------------------------------------------------------------
                     '                      ORTE, Einmalig
                     ' -------------------------------------------------------------------
@@ -522,7 +522,7 @@ Partial Public Class frmRibbon
                         _App.RemoveRefreshItem(clsApplication.eRefreshItems.Beobachtungen)
                     End If
 
-                Case ShortcutBar.eModule.FileManager
+                Case ShortcutBar.eModule.BilderUndDokumente
                     ' -------------------------------------------------------------------
                     '                      FileManager, Einmalig 
                     ' -------------------------------------------------------------------
@@ -580,7 +580,7 @@ Partial Public Class frmRibbon
                         Panel(0).Controls.Add(_Briefe)
                     End If
 
-                Case ShortcutBar.eModule.Import
+                Case ShortcutBar.eModule.Importe
                     If _Importe Is Nothing Then
                         ShowWaitBar("Importe werden geladen... Bitte warten...")
                         Panel(0).Controls.Clear()
@@ -610,7 +610,7 @@ Partial Public Class frmRibbon
                         _App.RemoveRefreshItem(clsApplication.eRefreshItems.Beobachtungen)
                     End If
 
-                Case ShortcutBar.eModule.ImportBirdBase
+                Case ShortcutBar.eModule.ImportBewegungsdaten
                     If _ImportBirdBase Is Nothing Then
                         ShowWaitBar("Import-Modul wird geladen... Bitte warten...")
                         Panel(0).Controls.Clear()
@@ -623,7 +623,7 @@ Partial Public Class frmRibbon
                     Else
                     End If
 
-                Case ShortcutBar.eModule.Monitoring
+                Case ShortcutBar.eModule.MonitoringWolf
                     ' -------------------------------------------------------------------
                     '                      FFHMonitoring Wolf, Einmalig !
                     ' -------------------------------------------------------------------
@@ -717,24 +717,24 @@ Partial Public Class frmRibbon
                         End Select
                     End If
 
-                Case ShortcutBar.eModule.Zusatzmodule
-                    Init_Modul(ShortcutBar.eModule.Zusatzmodule, False, True)
+                Case ShortcutBar.eModule.Erweiterungen
+                    Init_Modul(ShortcutBar.eModule.Erweiterungen, False, True)
 
                 Case ShortcutBar.eModule.Abfragegenerator
                     Init_Modul(ShortcutBar.eModule.Abfragegenerator, False, True)
                     AbfragegeneratorBeschriftung()
 
-                Case ShortcutBar.eModule.ExportCenter
-                    Init_Modul(ShortcutBar.eModule.ExportCenter, False, True)
+                Case ShortcutBar.eModule.Kartenexport
+                    Init_Modul(ShortcutBar.eModule.Kartenexport, False, True)
 
-                Case ShortcutBar.eModule.Auswertung
-                    Init_Modul(ShortcutBar.eModule.Auswertung, False, True)
+                Case ShortcutBar.eModule.Auswertungen
+                    Init_Modul(ShortcutBar.eModule.Auswertungen, False, True)
 
-                Case ShortcutBar.eModule.PlugIn
-                    Init_Modul(ShortcutBar.eModule.PlugIn, False, True)
+                Case ShortcutBar.eModule.Erweiterungen
+                    Init_Modul(ShortcutBar.eModule.Erweiterungen, False, True)
 
-                Case ShortcutBar.eModule.Referenzliste
-                    Init_Modul(ShortcutBar.eModule.Referenzliste, False, True)
+                Case ShortcutBar.eModule.Referenzlistenpflege
+                    Init_Modul(ShortcutBar.eModule.Referenzlistenpflege, False, True)
 
 
                 Case ShortcutBar.eModule.FFHMonitoring
@@ -744,9 +744,9 @@ Partial Public Class frmRibbon
 
                     Init_Modul(ShortcutBar.eModule.FFHMonitoring, False, True)
 
-                Case ShortcutBar.eModule.Liste
+                Case ShortcutBar.eModule.Datensaetze_Kategorien
 
-                    Init_Modul(ShortcutBar.eModule.Liste, False, True)
+                    Init_Modul(ShortcutBar.eModule.Datensaetze_Kategorien, False, True)
                 ' Every other module goes through `Init_Modul` with the last argument False. All
                 ' named modules above pass True.
                 Case Else
@@ -774,10 +774,10 @@ Partial Public Class frmRibbon
             Select Case Modul
                 ' This relies on `Init_Modul` having created `_Liste` and `_Zusatzmodule`. A
                 ' Nothing reference here ends up in the Catch block and its fallback.
-                Case ShortcutBar.eModule.Liste
+                Case ShortcutBar.eModule.Datensaetze_Kategorien
                     _Liste.RefreshDesign()
 
-                Case ShortcutBar.eModule.Zusatzmodule
+                Case ShortcutBar.eModule.Erweiterungen
                     _Zusatzmodule.RefreshDesign()
 
                 Case ShortcutBar.eModule.WebTileKarte
@@ -801,7 +801,7 @@ Partial Public Class frmRibbon
 
                 ' The input form is reloaded on every switch, not only on creation. This happens
                 ' after the panel is visible.
-                Case ShortcutBar.eModule.Eingabe
+                Case ShortcutBar.eModule.EingabeRapidfeuer
                     ' Refresh Data
                     _Eingabe?.ReloadData(True)
                 Case ShortcutBar.eModule.FFHMonitoring
@@ -838,7 +838,7 @@ Partial Public Class frmRibbon
             ' `SelectedPage` may then still be the previous module, and the header description
             ' follows whatever page is actually selected.
             Select Case NavBarControlEx.SelectedPage
-                Case ShortcutBar.eModule.Start
+                Case ShortcutBar.eModule.Startportal
 
                     Select Case cAppType
                         Case eAppType.MultiBaseCS
@@ -853,7 +853,7 @@ Partial Public Class frmRibbon
                             HeaderDescription = ""
 
                     End Select
-                Case ShortcutBar.eModule.Liste
+                Case ShortcutBar.eModule.Datensaetze_Kategorien
                     ' On the list page, the description shows the list's hit text.
                     If Not _Liste Is Nothing Then HeaderDescription = _Liste.TrefferText
 
@@ -882,7 +882,7 @@ Partial Public Class frmRibbon
             Cursor.Current = Cursors.Default
             ' A pending filter hint is shown once, only after the list is the selected page and
             ' layout has resumed.
-            If _FilterHinweisOffen AndAlso (NavBarControlEx.SelectedPage = ShortcutBar.eModule.Liste) Then
+            If _FilterHinweisOffen AndAlso (NavBarControlEx.SelectedPage = ShortcutBar.eModule.Datensaetze_Kategorien) Then
                 _FilterHinweisOffen = False
                 FilterHinweisNachDemZeichnen()
             End If

@@ -109,7 +109,7 @@ Partial Public Class frmRibbon
 
         ' Site errors apply only in the FFHML module with a loaded instance. Otherwise the empty
         ' value hides the button.
-        Dim Ortsfehler = If(Me.NavBarControlEx.SelectedPage = NORNERIO.MultiBaseCS.UserControls.ShortcutBar.eModule.FFHML AndAlso _FFHMonitoring IsNot Nothing, _FFHMonitoring.Ortsfehler.Trim(), "")
+        Dim Ortsfehler = If(Me.NavBarControlEx.SelectedPage = NORNERIO.MultiBaseCS.UserControls.ShortcutBar.eModule.FFHMonitoring AndAlso _FFHMonitoring IsNot Nothing, _FFHMonitoring.Ortsfehler.Trim(), "")
 
         If Ortsfehler = "" Then
             _OrtsfehlerButton.Visible = False
@@ -268,9 +268,9 @@ Partial Public Class frmRibbon
     Private Function SuchfeldImModul(Modul As NORNERIO.MultiBaseCS.UserControls.ShortcutBar.eModule) As Boolean
         ' And binds tighter than OrElse. The field shows only for these three modules, and only
         ' while that module's instance exists.
-        Return Modul = NORNERIO.MultiBaseCS.UserControls.ShortcutBar.eModule.BBEinzelSuche AndAlso _Eingabe IsNot Nothing OrElse
-            Modul = NORNERIO.MultiBaseCS.UserControls.ShortcutBar.eModule.FledermausDatenbank AndAlso _BatBase IsNot Nothing OrElse
-            Modul = NORNERIO.MultiBaseCS.UserControls.ShortcutBar.eModule.Vogeldatenbank AndAlso _BirdBase IsNot Nothing
+        Return Modul = NORNERIO.MultiBaseCS.UserControls.ShortcutBar.eModule.EingabeRapidfeuer AndAlso _Eingabe IsNot Nothing OrElse
+            Modul = NORNERIO.MultiBaseCS.UserControls.ShortcutBar.eModule.BatBase AndAlso _BatBase IsNot Nothing OrElse
+            Modul = NORNERIO.MultiBaseCS.UserControls.ShortcutBar.eModule.BirdBase AndAlso _BirdBase IsNot Nothing
     End Function 'SuchfeldImModul()
 
     Private Sub SuchfeldZeigen()
@@ -308,15 +308,15 @@ Partial Public Class frmRibbon
         Dim sTooltip As String
 
         Select Case Modul
-            Case NORNERIO.MultiBaseCS.UserControls.ShortcutBar.eModule.FledermausDatenbank
+            Case NORNERIO.MultiBaseCS.UserControls.ShortcutBar.eModule.BatBase
                 sPromptText = "Ringnummer, ID oder GUID"
                 sTooltip = "Zeigt die Beringung zur eingegebenen Ringnummer oder zur ID bzw. GUID einer ihrer Beobachtungen."
 
-            Case NORNERIO.MultiBaseCS.UserControls.ShortcutBar.eModule.Vogeldatenbank
+            Case NORNERIO.MultiBaseCS.UserControls.ShortcutBar.eModule.BirdBase
                 sPromptText = "Ring, Aktenzeichen, ID oder GUID"
                 sTooltip = "Zeigt die Beringung zur GUID, ID oder zum Aktenzeichen einer Beobachtung oder zum Ring, eingegeben als Ringserie und Nummer oder als Zentrale, Ringserie und Nummer."
 
-            Case Else ' z.B. NORNERIO.MultiBaseCS.UserControls.ShortcutBar.eModule.BBEinzelSuche
+            Case Else ' z.B. NORNERIO.MultiBaseCS.UserControls.ShortcutBar.eModule.EingabeRapidfeuer
                 sPromptText = "ID oder GUID"
                 sTooltip = "Lädt die Beobachtung mit der eingegebenen ID oder GUID."
         End Select
@@ -472,7 +472,7 @@ Partial Public Class frmRibbon
 
     Private Function ModulBelegtKuerzel(KeyData As Keys) As Boolean
         Select Case NavBarControlEx.SelectedPage
-            Case ShortcutBar.eModule.FledermausDatenbank, ShortcutBar.eModule.Vogeldatenbank
+            Case ShortcutBar.eModule.BatBase, ShortcutBar.eModule.BirdBase
                 Return KeyData = (Keys.Control Or Keys.B) OrElse KeyData = (Keys.Control Or Keys.W)
 
             Case ShortcutBar.eModule.Papierkorb
@@ -592,7 +592,7 @@ Partial Public Class frmRibbon
         ' With NewProgress, only the ProgressBar module is selected and the remaining arguments
         ' are not used.
         If NewProgress Then
-            Select_Modul(ShortcutBar.eModule.ProgressBar, Nothing, "")
+            Select_Modul(ShortcutBar.eModule.Fortschritt, Nothing, "")
         Else
 
             If _ProgressBar Is Nothing Then

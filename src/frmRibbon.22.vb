@@ -263,7 +263,7 @@ Partial Public Class frmRibbon
         ' In reference maintenance only that editor's state is changed. Everywhere else the global
         ' state selection changes.
         Select Case NavBarControlEx.SelectedPage
-            Case ShortcutBar.eModule.Referenzpflege
+            Case ShortcutBar.eModule.Referenzlistenpflege
                 If _Referenzpflege IsNot Nothing Then _Referenzpflege.ID_Bundesland = nBundesland
             Case Else
                 Bundesland = nBundesland
@@ -279,7 +279,7 @@ Partial Public Class frmRibbon
         Dim nAnalysisType As eAnalysisTypeBatBase
 
         ' The analysis module is created on first use. If that fails, nothing runs.
-        If _Auswertungen Is Nothing Then Select_Modul(ShortcutBar.eModule.Analysen, Nothing, "")
+        If _Auswertungen Is Nothing Then Select_Modul(ShortcutBar.eModule.Auswertungen, Nothing, "")
         If _Auswertungen Is Nothing Then Exit Sub
         With _Auswertungen
             ' Default source before the assistant runs; the assistant may change it and the Select
@@ -300,7 +300,7 @@ Partial Public Class frmRibbon
                     ShowWaitBar("Datensätze werden zusammengestellt... Bitte warten...")
                     .GUIDs = _App.NetObjects.Functions.AllGUIDsToGUIDCollection(_App, Nothing)
                     CloseWaitBar()
-                Case eDataSourceMode.Selektion
+                Case eDataSourceMode.ausgewaehlteBeobachtungen
                     If Not Init_Modul(ShortcutBar.eModule.Tierkartei,
                                       True, True) Then Return
                     .GUIDs = _App.NetObjects.Functions.BeobachtungDataToGUIDCollection(_App,
@@ -310,12 +310,12 @@ Partial Public Class frmRibbon
             If .DoAnalysis_BatBase(nAnalysisType) Then
                 .RefreshStyle()
                 If _Auswertungen.Title.Trim <> "" Then
-                    Select_Modul(ShortcutBar.eModule.Analysen, Nothing,
+                    Select_Modul(ShortcutBar.eModule.Auswertungen, Nothing,
                                  ": " & _Auswertungen.Title.Trim)
                 Else
-                    Select_Modul(ShortcutBar.eModule.Analysen, Nothing, "")
+                    Select_Modul(ShortcutBar.eModule.Auswertungen, Nothing, "")
                 End If
-                HeaderText = NavBarControlEx.Get_ModulName(ShortcutBar.eModule.Analysen) & ": " & _Auswertungen.Title.Trim
+                HeaderText = NavBarControlEx.Get_ModulName(ShortcutBar.eModule.Auswertungen) & ": " & _Auswertungen.Title.Trim
             Else
                 ZeigeMeldung("Die Auswertung konnte nicht erstellt werden",
                                 If(.LastErrorMsg.Trim <> "",
@@ -331,7 +331,7 @@ Partial Public Class frmRibbon
         Dim bCountGUIDs As Boolean = False
         Dim nCountGUIDs As Integer = 0
 
-        If Not Init_Modul(ShortcutBar.eModule.Analysen, True, True) Then Exit Sub
+        If Not Init_Modul(ShortcutBar.eModule.Auswertungen, True, True) Then Exit Sub
         Select Case AnalysisType
             Case eAnalysisType.ExportArtenliste_pro_UG_WebExcel,
                     eAnalysisType.ExportQuerungsliste_pro_TK25_WebExcel,
@@ -359,7 +359,7 @@ Partial Public Class frmRibbon
                             Else
                                 .ClearGUIDs()
                             End If
-                        Case eDataSourceMode.Selektion
+                        Case eDataSourceMode.ausgewaehlteBeobachtungen
                             If Not Init_Modul(ShortcutBar.eModule.Tierkartei,
                                               True, True) Then Return
                             .GUIDs = _App.NetObjects.Functions.BeobachtungDataToGUIDCollection(_App,
@@ -371,12 +371,12 @@ Partial Public Class frmRibbon
                     SetChartSeries()
                     .RefreshStyle()
                     If _Auswertungen.Title.Trim <> "" Then
-                        Select_Modul(ShortcutBar.eModule.Analysen, Nothing,
+                        Select_Modul(ShortcutBar.eModule.Auswertungen, Nothing,
                                      ": " & _Auswertungen.Title.Trim)
                     Else
-                        Select_Modul(ShortcutBar.eModule.Analysen, Nothing, "")
+                        Select_Modul(ShortcutBar.eModule.Auswertungen, Nothing, "")
                     End If
-                    HeaderText = NavBarControlEx.Get_ModulName(ShortcutBar.eModule.Analysen) & ": " & _Auswertungen.Title.Trim
+                    HeaderText = NavBarControlEx.Get_ModulName(ShortcutBar.eModule.Auswertungen) & ": " & _Auswertungen.Title.Trim
                 Else
                     ' Failure with no message shows nothing here, unlike the bat analysis, which
                     ' falls back to a generic hint.
@@ -406,7 +406,7 @@ Partial Public Class frmRibbon
                 sTitel_Kontext = sTitel
             End If
         End If
-        If Not Init_Modul(ShortcutBar.eModule.Analysen, True, True) Then Exit Sub
+        If Not Init_Modul(ShortcutBar.eModule.Auswertungen, True, True) Then Exit Sub
         If IsParameterAendern Then
             bEinstellungenOK = _Auswertungen.FFHParameterAendern()
         Else
@@ -418,8 +418,8 @@ Partial Public Class frmRibbon
         End If
         ' Cancelled or invalid settings leave the module and header unchanged.
         If Not bEinstellungenOK Then Exit Sub
-        Select_Modul(ShortcutBar.eModule.Analysen, Nothing, ": " & _Auswertungen.Title.Trim)
-        HeaderText = NavBarControlEx.Get_ModulName(ShortcutBar.eModule.Analysen) & ": " & _Auswertungen.Title.Trim
+        Select_Modul(ShortcutBar.eModule.Auswertungen, Nothing, ": " & _Auswertungen.Title.Trim)
+        HeaderText = NavBarControlEx.Get_ModulName(ShortcutBar.eModule.Auswertungen) & ": " & _Auswertungen.Title.Trim
         RefreshButtons()
         _Auswertungen.FFHAusfuehren()
         RefreshButtons()
@@ -453,7 +453,7 @@ Partial Public Class frmRibbon
                 ' This is declared inside the loop, so each closure reads its own site. Declared
                 ' outside the loop, every closure would read the last site.
                 Dim indFFHUG_LRT = oFFHLRTMonitoring.FFHUGs_LRT(i)
-                oUGBasen.Add(Tuple.Create(indFFHUG_LRT.Ort.GUID_Ort,
+                oUGBasen.Add(Tuple.Create(Of String, String, Func(Of Integer, Integer))(indFFHUG_LRT.Ort.GUID_Ort,
                                           If(indFFHUG_LRT.Ort.ID_Ort_FFH_BfN, ""),
                     Function(nJahr As Integer)
                         Return CInt(clsGlobalFunctions.NZ(indFFHUG_LRT.Bewertung_LRT_Pro_Jahr(nJahr), 0))
@@ -464,7 +464,7 @@ Partial Public Class frmRibbon
             oFFHMonitoring = New clsFFHMonitoring(_App, nID, eFFHMode.Bewertung)
             For i As Integer = 0 To oFFHMonitoring.FFHUGs_Art.Count - 1
                 Dim indFFHUG_Art = oFFHMonitoring.FFHUGs_Art(i)
-                oUGBasen.Add(Tuple.Create(indFFHUG_Art.Ort.GUID_Ort,
+                oUGBasen.Add(Tuple.Create(Of String, String, Func(Of Integer, Integer))(indFFHUG_Art.Ort.GUID_Ort,
                                           If(indFFHUG_Art.Ort.ID_Ort_FFH_BfN, ""),
                     Function(nJahr As Integer)
                         Return CInt(clsGlobalFunctions.NZ(indFFHUG_Art.Bewertung_Art_Pro_Jahr(nJahr), 0))

@@ -44,11 +44,11 @@ Partial Public Class frmRibbon
 
       Select Case objCheckData.DatasourceModus_Intern
 
-        Case eDataSourceMode.Alle
+        Case eDataSourceMode.Liste_Alle_Eintraege
           ' The filter and selection modes read from _Liste, so the edit module has to be
           ' initialised first. Database mode does not need the list.
-          If Not Init_Modul(ShortcutBar.eModule.Listenbezogen, True) Then Exit Sub
-          objCheckData.Datasource_DataSourceMode = eDataSourceMode.Alle
+          If Not Init_Modul(ShortcutBar.eModule.Datensaetze_Kategorien, True) Then Exit Sub
+          objCheckData.Datasource_DataSourceMode = eDataSourceMode.Liste_Alle_Eintraege
           objCheckData.QueryString = _Liste.WhereClause
           objCheckData.IDs_Daten = _App.NetObjects.Functions.BeobachtungDataToIDList(_App, _Liste.FilterItems)
           strTitle = "Beobachtungen prüfen: Aktueller Filter"
@@ -59,7 +59,7 @@ Partial Public Class frmRibbon
           strTitle = "Beobachtungen prüfen: Gesamte Datenbank"
 
         Case eDataSourceMode.ausgewaehlteBeobachtungen
-          If Not Init_Modul(ShortcutBar.eModule.Listenbezogen, True) Then Exit Sub
+          If Not Init_Modul(ShortcutBar.eModule.Datensaetze_Kategorien, True) Then Exit Sub
           objCheckData.Datasource_DataSourceMode = eDataSourceMode.ausgewaehlteBeobachtungen
           objCheckData.QueryString = "Ausgewählte Elemente"
           objCheckData.IDs_Daten = _App.NetObjects.Functions.BeobachtungDataToIDList(_App, _Liste.SelectedListItems)
@@ -352,7 +352,7 @@ Partial Public Class frmRibbon
   Private Sub DoInitDataBase()
 
     ' User groups are compared by rank, so every group below Admin is rejected.
-    If _App.User.UserGroup < eUserGroup.Admin Then
+    If _App.User.UserGroup < eUserGroup.DatabaseAdmin Then
       ZeigeMeldung("Keine Berechtigung", "Sie besitzen keine Rechte zum Initialisieren von Server-Datenbanken.", TaskDialogIcon.Warning)
       Exit Sub
     End If
@@ -375,7 +375,7 @@ Partial Public Class frmRibbon
     ' Only the server database needs admin rights; LocalDB is open to every user.
     Select Case DataBaseType
       Case eCreateDataBaseType.MSSQLServerDB
-        If _App.User.UserGroup < eUserGroup.Admin Then
+        If _App.User.UserGroup < eUserGroup.DatabaseAdmin Then
           ZeigeMeldung("Keine Berechtigung", "Sie besitzen keine Rechte zum Anlegen von neuen SQL Server-Datenbanken.", TaskDialogIcon.Warning)
           Exit Sub
         End If

@@ -44,7 +44,7 @@ Partial Public Class frmRibbon
       End If
 
       Select Case nModul
-         Case eModule.ImportBirdbase
+         Case eModule.ImportBewegungsdaten
             If _ImportBirdBase IsNot Nothing Then
                ' Closing is refused while the import is still working, so the control is never
                ' disposed during a running import.
@@ -63,14 +63,14 @@ Partial Public Class frmRibbon
       End If
 
       Select Case nModul
-         Case eModule.QueryCreator
+         Case eModule.Abfragegenerator
             If Not _Abfragegenerator Is Nothing Then
                _Abfragegenerator.Dispose()
                _Abfragegenerator = Nothing
             End If
             ' Only the pane is hidden for PrintRing, Wizard and ControlFishcadaster, because no
             ' control field is kept for them here.
-            NavBarControlEx.HidePane(eModule.QueryCreator)
+            NavBarControlEx.HidePane(eModule.Abfragegenerator)
          Case eModule.PrintRing
             NavBarControlEx.HidePane(eModule.PrintRing)
          Case eModule.BatBase
@@ -92,7 +92,7 @@ Partial Public Class frmRibbon
                _Briefe = Nothing
                NavBarControlEx.HidePane(eModule.Briefe)
             End If
-         Case eModule.Eingabe
+         Case eModule.EingabeRapidfeuer
             If Not _Eingabe Is Nothing Then
                _Eingabe.Dispose()
                _Eingabe = Nothing
@@ -108,13 +108,13 @@ Partial Public Class frmRibbon
             End If
          Case eModule.Wizard
             NavBarControlEx.HidePane(eModule.Wizard)
-         Case eModule.ControlFishcadaster
-            NavBarControlEx.HidePane(eModule.ControlFishcadaster)
-         Case eModule.ExportMap
+         Case eModule.Fischkataster
+            NavBarControlEx.HidePane(eModule.Fischkataster)
+         Case eModule.Kartenexport
             If Not _ExportMap Is Nothing Then
                _ExportMap.Dispose()
                _ExportMap = Nothing
-               NavBarControlEx.HidePane(eModule.ExportMap)
+               NavBarControlEx.HidePane(eModule.Kartenexport)
             End If
          Case eModule.FFHMonitoring
             If Not _FFHMonitoring Is Nothing Then
@@ -122,11 +122,11 @@ Partial Public Class frmRibbon
                _FFHMonitoring = Nothing
                If Not Optionen.AddInSettings.IsShowModul_Monitoring Then NavBarControlEx.HidePane(eModule.FFHMonitoring)
             End If
-         Case eModule.FileManager
+         Case eModule.BilderUndDokumente
             If Not _FileManager Is Nothing Then
                _FileManager.Dispose()
                _FileManager = Nothing
-               NavBarControlEx.HidePane(eModule.FileManager)
+               NavBarControlEx.HidePane(eModule.BilderUndDokumente)
             End If
          Case eModule.Fischkataster
             If Not _Fischkataster Is Nothing Then
@@ -135,12 +135,12 @@ Partial Public Class frmRibbon
                _Fischkataster = Nothing
                If Not Optionen.AddInSettings.IsShowModul_Fischkataster Then NavBarControlEx.HidePane(eModule.Fischkataster)
             End If
-         Case eModule.Gruppe
+         Case eModule.Gruppenansicht
             If Not _Gruppe Is Nothing Then
-               Remove_Modul(eModule.Gruppe, _Gruppe)
+               Remove_Modul(eModule.Gruppenansicht, _Gruppe)
                _Gruppe.Dispose()
                _Gruppe = Nothing
-               If Not Optionen.AddInSettings.IsShowModul_Gruppenansicht Then NavBarControlEx.HidePane(eModule.Gruppe)
+               If Not Optionen.AddInSettings.IsShowModul_Gruppenansicht Then NavBarControlEx.HidePane(eModule.Gruppenansicht)
             End If
          Case eModule.Importe
             If Not _Importe Is Nothing Then
@@ -148,11 +148,11 @@ Partial Public Class frmRibbon
                _Importe = Nothing
                NavBarControlEx.HidePane(eModule.Importe)
             End If
-         Case eModule.ImportBirdbase
+         Case eModule.ImportBewegungsdaten
             If Not _ImportBirdBase Is Nothing Then
                _ImportBirdBase.Dispose()
                _ImportBirdBase = Nothing
-               NavBarControlEx.HidePane(eModule.ImportBirdbase)
+               NavBarControlEx.HidePane(eModule.ImportBewegungsdaten)
             End If
          Case eModule.Karte
             If Not _Karte Is Nothing Then
@@ -160,23 +160,23 @@ Partial Public Class frmRibbon
                _Karte = Nothing
                If Not Optionen.AddInSettings.IsShowModul_Karte Then NavBarControlEx.HidePane(eModule.Karte) ' Wenn True, wird es unter den angeheftenen Modulen angezeigt
             End If
-         Case eModule.KorrekturElemente
+         Case eModule.Korrekturliste
             If Not _KorrekturElemente Is Nothing Then
                _KorrekturElemente.Dispose()
                _KorrekturElemente = Nothing
-               NavBarControlEx.HidePane(eModule.KorrekturElemente)
+               NavBarControlEx.HidePane(eModule.Korrekturliste)
             End If
-         Case eModule.Liste
+         Case eModule.Datensaetze_Kategorien
             If Not _Liste Is Nothing Then
                _Liste.Dispose()
                _Liste = Nothing
             End If
-         Case eModule.MonitoringLuchs
+         Case eModule.MonitoringWolf
             If Not _MonitoringWolf Is Nothing Then
-               Remove_Modul(eModule.MonitoringLuchs, _MonitoringWolf)
+               Remove_Modul(eModule.MonitoringWolf, _MonitoringWolf)
                _MonitoringWolf.Dispose()
                _MonitoringWolf = Nothing
-               If Not Optionen.AddInSettings.IsShowModul_MonitoringWolf Then NavBarControlEx.HidePane(eModule.MonitoringLuchs)
+               If Not Optionen.AddInSettings.IsShowModul_MonitoringWolf Then NavBarControlEx.HidePane(eModule.MonitoringWolf)
             End If
          Case eModule.OrteUndGebiete
             If Not _OrteUndGebiete Is Nothing Then
@@ -184,11 +184,11 @@ Partial Public Class frmRibbon
                _OrteUndGebiete = Nothing
                If Not Optionen.AddInSettings.IsShowModul_OrteUndGebiete Then NavBarControlEx.HidePane(eModule.OrteUndGebiete)
             End If
-         Case eModule.Referenz
+         Case eModule.Referenzlistenpflege
             If Not _Referenzpflege Is Nothing Then
                _Referenzpflege.Dispose()
                _Referenzpflege = Nothing
-               NavBarControlEx.HidePane(eModule.Referenz)
+               NavBarControlEx.HidePane(eModule.Referenzlistenpflege)
             End If
          Case eModule.Regionen
             If Not _Regionen Is Nothing Then
@@ -256,12 +256,12 @@ Partial Public Class frmRibbon
       Select Case Modul
          Case eModule.Fehler
             Get_ModulCanClose = False
-         Case eModule.Liste, eModule.QueryCreator,
-            eModule.PrintRing, eModule.Fischkataster, eModule.Karte, eModule.WebTileKarte, eModule.Eingabe, eModule.Gruppe,
+         Case eModule.Datensaetze_Kategorien, eModule.Abfragegenerator,
+            eModule.PrintRing, eModule.Fischkataster, eModule.Karte, eModule.WebTileKarte, eModule.EingabeRapidfeuer, eModule.Gruppenansicht,
             eModule.Wizard, eModule.BirdBase, eModule.BatBase, eModule.Stammdaten, eModule.Regionen, eModule.Briefe,
-            eModule.Erweiterungen, eModule.ImportBirdbase, eModule.MonitoringLuchs, eModule.Importe, eModule.FileManager,
-            eModule.ExportMap, eModule.OrteUndGebiete, eModule.FFHMonitoring, eModule.Referenz, eModule.KorrekturElemente,
-            eModule.ControlFishcadaster
+            eModule.Erweiterungen, eModule.ImportBewegungsdaten, eModule.MonitoringWolf, eModule.Importe, eModule.BilderUndDokumente,
+            eModule.Kartenexport, eModule.OrteUndGebiete, eModule.FFHMonitoring, eModule.Referenzlistenpflege, eModule.Korrekturliste,
+            eModule.Fischkataster
             Get_ModulCanClose = True
          Case Else
             Get_ModulCanClose = False
@@ -315,7 +315,7 @@ Partial Public Class frmRibbon
          End Select
 
          Select Case NavBarControlEx.SelectedPage
-            Case eModule.Eingabe
+            Case eModule.EingabeRapidfeuer
                ' There is no null check here. The Eingabe page is assumed to always have a live
                ' _Eingabe while it is selected.
                _Eingabe.RefreshDetailInfos()
@@ -491,7 +491,7 @@ Partial Public Class frmRibbon
          With frmQueryBuilder
             .Application = _App
             Select Case Modul
-               Case eModule.Liste
+               Case eModule.Datensaetze_Kategorien
                   If _Liste Is Nothing Then Return
                   .FilterEntity = CType(eFilterEntity.Beobachtungen, eFilterEntity)
                   ' A cancelled dialog or an empty query leaves the current filter unchanged.

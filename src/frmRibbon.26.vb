@@ -280,7 +280,7 @@ Partial Public Class frmRibbon
 		' A page other than the three below skips the module search and returns False without a
 		' message.
 		Select Case NavBarControlEx.SelectedPage
-			Case eModule.Eingabe
+			Case eModule.EingabeRapidfeuer
 				If _Eingabe Is Nothing Then Return False
 
 				If bIsGUID Then

@@ -220,7 +220,7 @@ Partial Public Class frmRibbon
     End Using
     Me.CloseWaitBar()
     Me.CloseProgressBar()
-    If StoreAndSelect_Modul(eModule.Beobachtungen) = False Then Exit Sub
+    If StoreAndSelect_Modul(eModule.Datensaetze_Kategorien) = False Then Exit Sub
     If Not _Liste Is Nothing Then _Liste.SetFilter(clsBeobachtungenList.eFilterModus.filt_Rubrik_Duplikate, "", "ORDER BY tblDatenDuplikate.ID_Duplikat ASC", "", False)
 
   End Sub
@@ -248,13 +248,13 @@ Partial Public Class frmRibbon
       SetOptionenToApplication(True)
       NavBarControlEx.CheckButtons()
       RefreshButtons()
-      CloseModul(eModule.GISAnsicht_openStreetMap, True, False)
-      CloseModul(eModule.Map, True, False)
+      CloseModul(eModule.WebTileKarte, True, False)
+      CloseModul(eModule.Karte, True, False)
       If _App.Version.AppEdition <> clsEnums.eAppEdition.Vollversion Then NavBarControlEx.HidePane(eModule.VerwaltungsFlaechen)
 
       If OptionsMap.ChangeMapSettings Then
         _RefreshFundpunkte = True
-        If NavBarControlEx.SelectedPage = eModule.Uebersichtskarte Then
+        If NavBarControlEx.SelectedPage = eModule.Karte Then
           If Not _Karte Is Nothing Then _Karte.RefreshMap(False)
         End If
       End If
@@ -271,10 +271,10 @@ Partial Public Class frmRibbon
     Dim AnzahlDatensaetze As Integer = 0
 
     Select Case NavBarControlEx.SelectedPage
-      Case eModule.Beobachtungen
+      Case eModule.Datensaetze_Kategorien
         If Not _App Is Nothing Then AnzahlDatensaetze = _App.NetObjects.Access.DCount(_App.Database.OLEDBConnection, "*", "tblDaten", "", _App.Database.CommandTimeOut, _App.Database.OLEDBTransaction, True)
         Call ZeigeMeldung("Anzahl Beobachtungen", "Die Datenbank enthält " & AnzahlDatensaetze.ToString("#,###0") & " Beobachtungen.", Microsoft.Samples.TaskDialogIcon.Information, Microsoft.Samples.TaskDialogCommonButtons.Ok)
-      Case eModule.Orte
+      Case eModule.OrteUndGebiete
         If Not _App Is Nothing Then AnzahlDatensaetze = _App.NetObjects.Access.DCount(_App.Database.OLEDBConnection, "*", "tblGeometrie", "", _App.Database.CommandTimeOut, _App.Database.OLEDBTransaction, True)
         Call ZeigeMeldung("Anzahl Orte", "Die Datenbank enthält " & AnzahlDatensaetze.ToString("#,###0") & " Orte.", Microsoft.Samples.TaskDialogIcon.Information, Microsoft.Samples.TaskDialogCommonButtons.Ok)
     End Select
@@ -284,7 +284,7 @@ Partial Public Class frmRibbon
     If Not _Explorer Is Nothing Then _Explorer.Aktualisieren()
   End Sub
   Private Sub EditIniFile()
-    If Me.Application.User.UserGroup <> clsEnums.eUserGroup.Administrator Then
+    If Me.Application.User.UserGroup <> clsEnums.eUserGroup.DatabaseAdmin Then
       Call ZeigeMeldung("Keine Berechtigung", "Nur Datenbankadministratoren dürfen die Konfigurationsdatei bearbeiten.", Microsoft.Samples.TaskDialogIcon.Warning, Microsoft.Samples.TaskDialogCommonButtons.Ok)
       Exit Sub
     End If

@@ -83,7 +83,7 @@ Partial Public Class frmRibbon
 
             ' These are the defaults for every type. The Select below overrides them per type, and
             ' types not listed there keep them.
-            _Import = New clsImport
+            _Import = New NORNERIO.MultiBaseCS.Interfaces.clsImport
             With _Import
                 .Eigentuemer = Me
                 .Application = _App
@@ -449,10 +449,10 @@ Partial Public Class frmRibbon
                     ' Counts rows flagged by the last import. The queries module is opened only
                     ' when at least one row carries the flag.
                     If _App.NetObjects.Access.DCount(_App.Database.OLEDBConnection, "*", "tblDaten", "Flag_LastImport=1", _App.Database.CommandTimeOut, _App.Database.OLEDBTransaction) > 0 Then
-                        Select_Modul(UserControls.ShortcutBar.eModule.eModuleQueries)
+                        Select_Modul(UserControls.ShortcutBar.eModule.Abfragegenerator)
 
                         ' The filter is applied only if the module switch actually took effect.
-                        If NavBarControlEx.SelectedPage = UserControls.ShortcutBar.eModule.eModuleQueries Then
+                        If NavBarControlEx.SelectedPage = UserControls.ShortcutBar.eModule.Abfragegenerator Then
                             _Liste.SetFilter(clsBeobachtungenList.eFilterModus.eFilterModusImport, "", "", "")
                         End If
                     End If

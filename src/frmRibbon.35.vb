@@ -328,7 +328,7 @@ Partial Public Class frmRibbon
 		Dim nCells As Integer
 
 		Select Case NavBarControlEx.SelectedPage
-			Case ShortcutBar.eModule.Liste
+			Case ShortcutBar.eModule.Datensaetze_Kategorien
 				nCells = _Liste.NumRows * _Liste.NumColumns
 			Case ShortcutBar.eModule.Auswertungen
 				nCells = _Auswertungen.NumRows * _Auswertungen.NumColumns
@@ -339,11 +339,11 @@ Partial Public Class frmRibbon
 				nCells = _Importe.NumRows * _Importe.NumColumns
 			Case ShortcutBar.eModule.OrteUndGebiete
 				nCells = _OrteUndGebiete.List_NumRows * _OrteUndGebiete.List_NumColumns
-			Case ShortcutBar.eModule.KorrekturElemente
+			Case ShortcutBar.eModule.Korrekturliste
 				nCells = _KorrekturElemente.NumRows * _KorrekturElemente.NumColumns
-			Case ShortcutBar.eModule.FileManager
+			Case ShortcutBar.eModule.BilderUndDokumente
 				nCells = _FileManager.NumRows * _FileManager.NumColumns
-			Case ShortcutBar.eModule.Zusatzmodule
+			Case ShortcutBar.eModule.Erweiterungen
 				' This module reports no size, so a fixed count keeps it in the wait-cursor band.
 				nCells = 1000
 		End Select
@@ -371,7 +371,7 @@ Partial Public Class frmRibbon
 		nMaxWidth = _App.Optionen.ViewSettings.MaxColumnWidthResizeToFit
 
 		Select Case NavBarControlEx.SelectedPage
-			Case ShortcutBar.eModule.Liste
+			Case ShortcutBar.eModule.Datensaetze_Kategorien
 				Call _Liste.SetColumnWidthsResizeToFit(nMaxWidth, bFast)
 			Case ShortcutBar.eModule.Auswertungen
 				Call _Auswertungen.SetColumnWidthsResizeToFit(nMaxWidth, bFast)
@@ -381,11 +381,11 @@ Partial Public Class frmRibbon
 				Call _Importe.SetColumnWidthsResizeToFit(nMaxWidth, bFast)
 			Case ShortcutBar.eModule.OrteUndGebiete
 				Call _OrteUndGebiete.SetColumnWidthsResizeToFit(nMaxWidth, bFast)
-			Case ShortcutBar.eModule.KorrekturElemente
+			Case ShortcutBar.eModule.Korrekturliste
 				Call _KorrekturElemente.SetColumnWidthsResizeToFit(nMaxWidth, bFast)
-			Case ShortcutBar.eModule.FileManager
+			Case ShortcutBar.eModule.BilderUndDokumente
 				Call _FileManager.SetColumnWidthsResizeToFit(nMaxWidth, bFast)
-			Case ShortcutBar.eModule.Zusatzmodule
+			Case ShortcutBar.eModule.Erweiterungen
 				Call _Zusatzmodule.SetColumnWidthsResizeToFit(nMaxWidth, bFast)
 		End Select
 
@@ -402,7 +402,7 @@ Partial Public Class frmRibbon
 	Private Sub _Testlauf_SetFilter(FilterText As String, NoMessage As Boolean) Handles _Testlauf.SetFilter
 
 		' Switch to the list module first so the filter applies to the list that is shown.
-		Call Select_Modul(ShortcutBar.eModule.Liste, Nothing, "")
+		Call Select_Modul(ShortcutBar.eModule.Datensaetze_Kategorien, Nothing, "")
 
 		Call _Liste?.SetFilter(clsBeobachtungenList.eFilterModus.Filter_bUndAll, FilterText, "", "", NoMessage)
 

@@ -347,7 +347,7 @@ Partial Public Class frmRibbon
                     _App.Optionen.ViewSettings.Store()
 
                 Case Else
-                    NavBarControlEx.HidePane(ShortcutBar.eModule.GIS_WebTileKarte)
+                    NavBarControlEx.HidePane(ShortcutBar.eModule.WebTileKarte)
 
             End Select
 

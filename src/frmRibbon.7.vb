@@ -256,7 +256,7 @@ Partial Public Class frmRibbon
         ' Login is skipped as soon as one of these checks passes, in this order: app type, server
         ' DBMS, login switched off, then the two legacy tables.
         Select Case _App.Version.AppType
-            Case eAppType.eAppType_Enterprise, eAppType.eAppType_Terminal
+            Case eAppType.Enterprise, eAppType.Terminal
                 ' Beide haben eigene Logins!
                 IsValid = True
             Case Else
@@ -376,7 +376,7 @@ Partial Public Class frmRibbon
 
         Select Case _App.Version.AppType
 
-            Case eAppType.eAppType_Server
+            Case eAppType.Server
 
                 ' The session id is cleared first, so on the server both licence checks below
                 ' always run, and the second runs only if the first left the id at 0.
@@ -438,7 +438,7 @@ Partial Public Class frmRibbon
                 SplashSetVisible(True)
                 ' Ende der Serverabfragen -----
 
-            Case eAppType.eAppType_Enterprise, eAppType.eAppType_Terminal
+            Case eAppType.Enterprise, eAppType.Terminal
                 ' In dieser Version wird pro User lizenziert, die Lizenz ist dem User zugeordnet
 
                 ' In der Terminal-Version ist automatischer Login gestattet, da bei Terminal der User ausgetauscht werden kann!

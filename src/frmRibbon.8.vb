@@ -71,7 +71,7 @@ Partial Public Class frmRibbon
 
         Select Case Modul
 
-            Case ShortcutBar.eModule.Listenbezogen
+            Case ShortcutBar.eModule.Datensaetze_Kategorien
 
                 If _Liste Is Nothing Then
                     If IsShowWaitBar Then ShowWaitBar("Liste wird geladen... Bitte warten...")
@@ -158,7 +158,7 @@ Partial Public Class frmRibbon
                     _Zusatzmodule.RefreshList(True)
                 End If
 
-            Case ShortcutBar.eModule.FFH_Monitoring
+            Case ShortcutBar.eModule.FFHMonitoring
 
                 If _FFHMonitoring Is Nothing Then
                     If IsShowWaitBar Then ShowWaitBar("FFH-Monitoring wird geladen... Bitte warten...")
@@ -186,7 +186,7 @@ Partial Public Class frmRibbon
                     ControlArray(0).Controls.Add(_Abfragegenerator)
                 End If
 
-            Case ShortcutBar.eModule.ReferenzListen
+            Case ShortcutBar.eModule.Referenzlistenpflege
 
                 If _Referenzpflege Is Nothing Then
 
@@ -294,7 +294,7 @@ Partial Public Class frmRibbon
 
                 End If
 
-            Case ShortcutBar.eModule.KartenAusgabe 'Karten
+            Case ShortcutBar.eModule.Kartenexport 'Karten
 
                 If _ExportMap Is Nothing Then
 
@@ -314,7 +314,7 @@ Partial Public Class frmRibbon
                 End If
 
 
-            Case ShortcutBar.eModule.Etiketten
+            Case ShortcutBar.eModule.Etikettendruck
 
                 If _Etiketten Is Nothing Then
 
@@ -329,7 +329,7 @@ Partial Public Class frmRibbon
 
                     ' If the labels tool area is not registered, the error is logged and the
                     ' control is still built without the stored settings.
-                    NBEtikettendruck = TryCast(NavBarControlEx.GetModuleControl(ShortcutBar.eModule.Etiketten), NavBarEtiketten)
+                    NBEtikettendruck = TryCast(NavBarControlEx.GetModuleControl(ShortcutBar.eModule.Etikettendruck), NavBarEtiketten)
 
                     If NBEtikettendruck Is Nothing Then
                         _App?.AddApplicationLog(cRegistryName, "Init_Modul", "Fehler", "Der Werkzeugbereich des Etikettendrucks ist nicht registriert.")

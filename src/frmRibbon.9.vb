@@ -27,7 +27,7 @@ Partial Public Class frmRibbon
 		Dim sRet As String = ""
 
 		Select Case Modul
-			Case NORNERIO.MultiBaseCS.UserControls.ShortcutBar.eModule.Listenmodul
+			Case NORNERIO.MultiBaseCS.UserControls.ShortcutBar.eModule.Datensaetze_Kategorien
 				If _Liste IsNot Nothing Then
 					eRet = _Liste.AdditionalFields_Store()
 					' Optional: Fehlermeldung ausgeben oder einfach zulassen, dass der Benutzer weiterarbeitet
@@ -42,7 +42,7 @@ Partial Public Class frmRibbon
 						End If
 					End If
 				End If
-			Case NORNERIO.MultiBaseCS.UserControls.ShortcutBar.eModule.ctlZusatzmodule
+			Case NORNERIO.MultiBaseCS.UserControls.ShortcutBar.eModule.Erweiterungen
 				If _Zusatzmodule IsNot Nothing Then
 					eRet = _Zusatzmodule.Aufnahme_Store(sRet)
 					If Not eRet Then
@@ -68,7 +68,7 @@ Partial Public Class frmRibbon
 					End If
 				End If
 
-			Case NORNERIO.MultiBaseCS.UserControls.ShortcutBar.eModule.Eingabemodul
+			Case NORNERIO.MultiBaseCS.UserControls.ShortcutBar.eModule.EingabeRapidfeuer
 				If _Eingabe IsNot Nothing Then
 					' Kombinationsfelder ggf. manuell abschließen
 					_Eingabe.CloseCombos()
@@ -106,7 +106,7 @@ Partial Public Class frmRibbon
 					End If
 				End If
 
-			Case NORNERIO.MultiBaseCS.UserControls.ShortcutBar.eModule.Transektmodul
+			Case NORNERIO.MultiBaseCS.UserControls.ShortcutBar.eModule.Gruppenansicht
 				If _Gruppe IsNot Nothing Then
 					' Kombinationsfelder ggf. manuell abschließen
 					_Gruppe.CloseCombos()
@@ -140,7 +140,7 @@ Partial Public Class frmRibbon
 				End If
 
 
-			Case NORNERIO.MultiBaseCS.UserControls.ShortcutBar.eModule.ctlBatBase
+			Case NORNERIO.MultiBaseCS.UserControls.ShortcutBar.eModule.BatBase
 
 				If _BatBase IsNot Nothing Then
 					' Kombinationsfelder ggf. manuell abschließen
@@ -162,7 +162,7 @@ Partial Public Class frmRibbon
 				End If
 
 
-			Case NORNERIO.MultiBaseCS.UserControls.ShortcutBar.eModule.ctlMontoringWolf
+			Case NORNERIO.MultiBaseCS.UserControls.ShortcutBar.eModule.MonitoringWolf
 				If _MonitoringWolf IsNot Nothing Then
 					' Kombinationfelder ggf. manuell abschließen
 					_MonitoringWolf.CloseCombos()
@@ -195,7 +195,7 @@ Partial Public Class frmRibbon
 				End If
 
 
-			Case NORNERIO.MultiBaseCS.UserControls.ShortcutBar.eModule.ctlFischkataster
+			Case NORNERIO.MultiBaseCS.UserControls.ShortcutBar.eModule.Fischkataster
 				If _Fischkataster IsNot Nothing Then
 					' Kombinationsfelder ggf. manuell abschließen
 					_Fischkataster.CloseCombos()
@@ -231,7 +231,7 @@ Partial Public Class frmRibbon
 				End If
 
 
-			Case NORNERIO.MultiBaseCS.UserControls.ShortcutBar.eModule.ctlFFHMonitoring
+			Case NORNERIO.MultiBaseCS.UserControls.ShortcutBar.eModule.FFHMonitoring
 				If _FFHMonitoring IsNot Nothing Then
 					_FFHMonitoring.FFH_Bewertungen_Store()
 				End If

@@ -214,8 +214,8 @@ Partial Public Class frmRibbon
 
                 Case eExportTypes.eBirdBase_Stammdaten
                     If Not ExportBirdBaseStammdaten Then
-                        If NavBarControlEx.SelectedPage <> eModule.Dokumentation Then
-                            Select_Modul(eModule.Dokumentation, Nothing, "")
+                        If NavBarControlEx.SelectedPage <> eModule.Datensaetze_Kategorien Then
+                            Select_Modul(eModule.Datensaetze_Kategorien, Nothing, "")
                         End If
                     End If
 
@@ -223,14 +223,14 @@ Partial Public Class frmRibbon
                     Select Case TableExportType
                         Case eInterfaceTableType.T_Beob
                         Case Else
-                            If NavBarControlEx.SelectedPage <> eModule.Dokumentation Then
-                                Select_Modul(eModule.Dokumentation, Nothing, "")
+                            If NavBarControlEx.SelectedPage <> eModule.Datensaetze_Kategorien Then
+                                Select_Modul(eModule.Datensaetze_Kategorien, Nothing, "")
                             End If
                     End Select
 
                 Case Else
-                    If NavBarControlEx.SelectedPage <> eModule.Dokumentation Then
-                        Select_Modul(eModule.Dokumentation, Nothing, "")
+                    If NavBarControlEx.SelectedPage <> eModule.Datensaetze_Kategorien Then
+                        Select_Modul(eModule.Datensaetze_Kategorien, Nothing, "")
                     End If
             End Select
 
@@ -254,7 +254,7 @@ Partial Public Class frmRibbon
                 ' types except CSV_BirdBase.
                 If bSoftwareTest Then
                     .FileName = sTestFileName
-                    .DataSourceMode = eDataSourceMode.DataGridCheck
+                    .DataSourceMode = eDataSourceMode.Liste_Alle_Eintraege
                     .IsShowExportLogsForm = False
                 End If
 
@@ -316,17 +316,17 @@ Partial Public Class frmRibbon
                 ShowWaitBar("Datensätze werden zusammengestellt... Bitte warten...")
 
                 Select Case _Export.DataSourceMode
-                    Case eDataSourceMode.DataGridCheck
+                    Case eDataSourceMode.Liste_Alle_Eintraege
                         bFilterItems = _Liste.FilterItems
                         ' An empty result from the list ends the export silently, with no message.
                         ' The wait bar is closed in Finally.
                         If bFilterItems Is Nothing Then Return False
 
-                    Case eDataSourceMode.DataGridSelection
+                    Case eDataSourceMode.ausgewaehlteBeobachtungen
                         bFilterItems = _Liste.SelectedListItems
                         If bFilterItems Is Nothing Then Return False
 
-                    Case eDataSourceMode.DataBase
+                    Case eDataSourceMode.Datenbank
                         Select Case ExportType
                             Case eExportTypes.JSON_Bats_FS
                                 If bExport_ID_Mode Then
@@ -350,17 +350,17 @@ Partial Public Class frmRibbon
                 If bFilterItems IsNot Nothing Then
                     Select Case ExportType
                         Case eExportTypes.FELDORNI_Observations
-                            _Export.GUID_Parents.GUIDs = (From e In bFilterItems Select e.ToString).ToList
+                            _Export.GUID_Parents.GUIDs = (From e In bFilterItems Select s = e.ToString).ToList
 
                         Case eExportTypes.JSON_Bats_FS
                             If bExport_ID_Mode Then
                                 _Export.Observations_IDs = (From e In bFilterItems Select e.ToInteger).ToList
                             Else
-                                _Export.Observations.GUIDs = (From e In bFilterItems Select e.ToString).ToList
+                                _Export.Observations.GUIDs = (From e In bFilterItems Select s = e.ToString).ToList
                             End If
 
                         Case Else
-                            _Export.Observations.GUIDs = (From e In bFilterItems Select e.ToString).ToList
+                            _Export.Observations.GUIDs = (From e In bFilterItems Select s = e.ToString).ToList
 
                     End Select
 

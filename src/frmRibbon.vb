@@ -73,7 +73,7 @@ Partial Public Class frmRibbon
     Private Const cKeineAuswahl As String = "- Keine Auswahl -"
     Private Const cUserMapReset As String = "#UserMapReset#"
 
-    Private _BackCommand As String
+    Private _BackCommand As String = ""
     Private _BackButton As GroupBoxButton
     Private _CloseButton As GroupBoxButton
     Private _OrtsfehlerButton As GroupBoxButton
@@ -143,7 +143,7 @@ Partial Public Class frmRibbon
 #Region "Konstantendeklarationen"
 
     Private Const cAppEdition As eAppEdition = eAppEdition.MultiBaseCSProX64
-    Private Const cAppType As clsEnums.eAppType = clsEnums.eAppType.FrmMainProfessional64bit
+    Private Const cAppType As clsEnums.eAppType = clsEnums.eAppType.MultiBaseCS
     Private Const cHelpPathWeb As String = "https://hilfe.example/professional/"
     Private Const cAppTitle As String = "MultiBaseCS"
     Private Const cIsNightyBuild As Boolean = True

@@ -641,7 +641,7 @@ Public Class NavBar
                     oPage.GroupStyle = DevExpress.XtraNavBar.NavBarGroupStyle.ControlContainer
                     oPage.ControlContainer.Controls.Add(_NavBarBatBase)
 
-                Case eModule.Birdbase
+                Case eModule.BirdBase
                     _NavBarBirdBase = New NavBarBirdBase()
                     _NavBarBirdBase.Dock = DockStyle.Fill
                     _NavBarBirdBase.Application = _App
@@ -696,7 +696,7 @@ Public Class NavBar
                 Return _App.NetObjects.RessourcenFiles.GetImage(NORNERIO.Standard.RessourcenFiles.eIcons16.Karte)
             Case eModule.BatBase
                 Return _App.NetObjects.RessourcenFiles.GetImage(NORNERIO.Standard.RessourcenFiles.eIcons16.Beringung_bearbeiten)
-            Case eModule.Birdbase
+            Case eModule.BirdBase
                 Return _App.NetObjects.RessourcenFiles.GetImage(NORNERIO.Standard.RessourcenFiles.eIcons16.Beobachtung_bearbeiten)
             Case eModule.Stammdaten
                 Return _App.NetObjects.RessourcenFiles.GetImage(NORNERIO.Standard.RessourcenFiles.eIcons16.Table_Setting)
@@ -712,7 +712,7 @@ Public Class NavBar
                 Return _App.NetObjects.RessourcenFiles.GetImage(NORNERIO.Standard.RessourcenFiles.eIcons16.Fisch_Katster)
             Case eModule.FFHMonitoring
                 Return _App.NetObjects.RessourcenFiles.GetImage(NORNERIO.Standard.RessourcenFiles.eIcons16.FFH_Monitoring)
-            Case eModule.Abfragen
+            Case eModule.Auswertungen
                 Return _App.NetObjects.RessourcenFiles.GetImage(NORNERIO.Standard.RessourcenFiles.eIcons16.Suche)
             Case eModule.Kartenexport
                 Return _App.NetObjects.RessourcenFiles.GetImage(NORNERIO.Standard.RessourcenFiles.eIcons16.GeoInfoDok)
@@ -764,7 +764,7 @@ Public Class NavBar
                 Return "Karte"
             Case eModule.BatBase
                 Return "BatBase"
-            Case eModule.Birdbase
+            Case eModule.BirdBase
                 Return "BirdBase"
             Case eModule.Stammdaten
                 Return "Stammdaten"
@@ -778,7 +778,7 @@ Public Class NavBar
                 Return "Erweiterungen"
             Case eModule.Etikettendruck
                 Return "Etikettendruck"
-            Case eModule.Abfragen
+            Case eModule.Auswertungen
                 Return "Auswertung"
             Case eModule.MonitoringWolf
                 Return "Monitoring Wolf"
@@ -843,7 +843,7 @@ Public Class NavBar
                     Case BaseClasses.clsEnums.eAppEdition.BirdBase : Return _App.Optionen.AddInSettings.IsShowModul_Karte
                 End Select
                 Return _App.Optionen.AddInSettings.IsShowModul_Karte
-            Case eModule.Abfragen
+            Case eModule.Auswertungen
                 Return False
             Case eModule.Kartenexport
                 Return False
@@ -856,7 +856,7 @@ Public Class NavBar
                     Case BaseClasses.clsEnums.eAppEdition.BirdBase : Return False
                 End Select
                 Return _App.Optionen.AddInSettings.IsShowModul_BatBase
-            Case eModule.Birdbase
+            Case eModule.BirdBase
                 ' Shown only in the BirdBase edition.
                 Return (_App.Version.AppEdition = BaseClasses.clsEnums.eAppEdition.BirdBase)
             Case eModule.Erweiterungen
@@ -982,7 +982,7 @@ Public Class NavBar
                 Return "Orte und Gebiete"
             Case eModule.BatBase
                 Return "Neue Beringung anlegen"
-            Case eModule.Birdbase
+            Case eModule.BirdBase
                 Return "Neue Beringung anlegen"
             Case eModule.FFHMonitoring
                 Return "FFH-Monitoring"
@@ -990,7 +990,7 @@ Public Class NavBar
                 Return "Erweiterung auswählen"
             Case eModule.Etikettendruck
                 Return "Etikettendruck"
-            Case eModule.Abfragen
+            Case eModule.Auswertungen
                 Return "Auswertungen"
             Case eModule.Kartenexport
                 Return "Kartenexport"

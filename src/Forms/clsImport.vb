@@ -1,0 +1,370 @@
+Imports NORNERIO.MultiBaseCS.BaseClasses
+Imports NORNERIO.MultiBaseCS.BaseClasses.clsEnums
+Imports NORNERIO.MultiBaseCS.Interfaces.clsEnums
+Imports NORNERIO.MultiBaseCS.Forms
+
+Namespace Global.NORNERIO.MultiBaseCS.Interfaces
+
+    ''' <summary>
+    ''' Import engine. Observations come from an Excel file (.xlsx, first sheet, first row = column
+    ''' names), a CSV file or a MultiBaseCS exchange database (.mbs, its tblDaten); columns whose
+    ''' names match a column of tblDaten are taken over. Every run writes one tblImporte record;
+    ''' the imported rows carry its GUID_Import and Flag_LastImport = 1. Reference list files
+    ''' (a SQLite file) update the reference tables the database has.
+    ''' </summary>
+    Public Class clsImport
+
+        ''' <summary>One error of a run.</summary>
+        Public Class clsImportError
+            Public Property ErrorMsg As String = ""
+            Public Sub New(Msg As String)
+                ErrorMsg = Msg
+            End Sub
+        End Class
+
+        Public Class clsImport_MBCS_Properties
+            ''' <summary>Kept for the MultiBaseCS import types; the rows are always stored as observations.</summary>
+            Public Property ImportStorageAsDataset As Boolean = True
+        End Class
+
+        Public Class clsImport_Insectis_Properties
+            Public Property Type As eTypeInsectis
+        End Class
+
+        Public Class clsImport_Table_Properties
+            Public Property Table_Type As eInterfaceTableType
+        End Class
+
+        Public Event ShowWaitBar(Caption As String)
+        Public Event CloseWaitBar()
+        Public Event ShowMsgBox_Info(Hauptanweisung As String, InfoText As String)
+        Public Event ShowMsgBox_Error(Hauptanweisung As String, ErrorText As String)
+
+        Public Property Eigentuemer As Form
+        Public Property Application As clsApplication
+        Public Property Type As eImportTypes
+        Public Property ShowImportErrors As Boolean = True
+        Public Property ShowImportStat As Boolean = True
+        Public Property ShowImportResultMsgBox As Boolean = True
+        ''' <summary>Stops at the first faulty row and rolls the whole run back.</summary>
+        Public Property FailOnError As Boolean = True
+        Public Property UseTransaction As Boolean = True
+        Public Property FileName As String = ""
+        Public Property FileNames As String()
+        Public ReadOnly Property Properties_Import_MBCS_MultiBaseCS As New clsImport_MBCS_Properties
+        Public ReadOnly Property Properties_Import_Insectis As New clsImport_Insectis_Properties
+        Public ReadOnly Property Properties_Import_Table As New clsImport_Table_Properties
+        Public ReadOnly Property IsCanceled As Boolean
+        Public ReadOnly Property ImportErrors As New List(Of clsImportError)
+        ''' <summary>Number of observations written by the last run.</summary>
+        Public ReadOnly Property ImportedCount As Integer
+        Private _Uebersprungen As Integer
+
+        Private Function Dateien() As String()
+            If FileNames IsNot Nothing AndAlso FileNames.Length > 0 Then Return FileNames
+            Return {FileName}
+        End Function
+
+        Private Function IstReferenzImport() As Boolean
+            Return Type = eImportTypes.Referenzlisten OrElse Type = eImportTypes.eImportTypeReferenceListUpdate
+        End Function
+
+        ''' <summary>
+        ''' Shows which columns of the file are taken over; False when the user cancels. Without a
+        ''' window to show it on (test run) it returns True at once.
+        ''' </summary>
+        Public Function ShowAssistent() As Boolean
+            If Application Is Nothing Then Return False
+            If IstReferenzImport() OrElse Application.TestLauf OrElse Application.TestLaufUnbeaufsichtigt Then Return True
+            Dim Ziel = DbColumns(Application, "tblDaten")
+            Dim Zeilen As New List(Of String)
+            Try
+                For Each Datei In Dateien()
+                    Dim dt = LeseDatei(Datei)
+                    Dim Treffer = dt.Columns.Cast(Of DataColumn).Where(Function(c) Ziel.Contains(c.ColumnName)).Select(Function(c) c.ColumnName).ToList
+                    Dim Rest = dt.Columns.Cast(Of DataColumn).Where(Function(c) Not Ziel.Contains(c.ColumnName)).Select(Function(c) c.ColumnName).ToList
+                    Zeilen.Add(IO.Path.GetFileName(Datei) & ": " & dt.Rows.Count & " Zeilen")
+                    Zeilen.Add("  übernommen: " & If(Treffer.Count = 0, "-", String.Join(", ", Treffer)))
+                    If Rest.Count > 0 Then Zeilen.Add("  nicht zugeordnet: " & String.Join(", ", Rest))
+                Next
+            Catch ex As Exception
+                RaiseEvent ShowMsgBox_Error("Die Datei kann nicht gelesen werden", ex.Message)
+                Return False
+            End Try
+            Using f As New Form
+                Dim Felder = InitDialog(f, "Import", 520, 360, "Importieren")
+                AddField(Felder, "Folgende Daten werden importiert:", New TextBox With {.Multiline = True, .ReadOnly = True, .Height = 240,
+                                                                                        .ScrollBars = ScrollBars.Vertical, .Text = String.Join(vbCrLf, Zeilen)})
+                AddHandler OkButton(f).Click, Sub() f.DialogResult = DialogResult.OK
+                If f.ShowDialog(Eigentuemer) <> DialogResult.OK Then
+                    _IsCanceled = True
+                    Return False
+                End If
+            End Using
+            Return True
+        End Function
+
+        Private Shared Function LeseDatei(Datei As String) As DataTable
+            Select Case IO.Path.GetExtension(Datei).ToLowerInvariant
+                Case ".xlsx", ".xlsm"
+                    Return ReadExcel(Datei)
+                Case ".csv", ".txt"
+                    Return ReadCsv(Datei)
+                Case ".mbs", ".db", ".sqlite"
+                    Return ReadSQLiteTable(Datei, "tblDaten")
+                Case Else
+                    Throw New NotSupportedException("Das Dateiformat " & IO.Path.GetExtension(Datei) & " wird nicht unterstützt.")
+            End Select
+        End Function
+
+        ''' <summary>Runs the import of all files in one transaction (if UseTransaction).</summary>
+        Public Function StartImport() As eImportResult
+            ImportErrors.Clear()
+            _ImportedCount = 0
+            _Uebersprungen = 0
+            If Application Is Nothing Then Return eImportResult.eImportFailed
+            Dim Transaktion As Boolean = UseTransaction
+            RaiseEvent ShowWaitBar("Daten werden importiert... Bitte warten...")
+            Try
+                If Transaktion Then DbBeginTransaction(Application)
+                Dim Ok As Boolean
+                If IstReferenzImport() Then
+                    Ok = ImportiereReferenzen(Dateien()(0), False)
+                Else
+                    Ok = ImportiereBeobachtungen()
+                End If
+                If Transaktion Then DbEndTransaction(Ok)
+                Transaktion = False
+                RaiseEvent CloseWaitBar()
+                Meldungen(Ok)
+                Return If(Ok, eImportResult.eImportSucceed, eImportResult.eImportFailed)
+            Catch ex As Exception
+                If Transaktion Then DbEndTransaction(False)
+                RaiseEvent CloseWaitBar()
+                ImportErrors.Add(New clsImportError(ex.Message))
+                Meldungen(False)
+                Return eImportResult.eImportFailed
+            End Try
+        End Function
+
+        Private Sub Meldungen(Ok As Boolean)
+            If ShowImportErrors AndAlso ImportErrors.Count > 0 Then
+                RaiseEvent ShowMsgBox_Error("Fehler beim Import", String.Join(vbCrLf, ImportErrors.Take(20).Select(Function(e) e.ErrorMsg)) &
+                                            If(ImportErrors.Count > 20, vbCrLf & "... (" & ImportErrors.Count & " Fehler)", ""))
+            End If
+            If Ok AndAlso ShowImportResultMsgBox AndAlso Not IstReferenzImport() Then
+                RaiseEvent ShowMsgBox_Info("Import abgeschlossen", ImportedCount & " Beobachtungen wurden importiert." &
+                                           If(ShowImportStat AndAlso _Uebersprungen > 0, vbCrLf & _Uebersprungen & " Beobachtungen waren schon vorhanden und wurden übersprungen.", "") &
+                                           If(ShowImportStat AndAlso ImportErrors.Count > 0, vbCrLf & ImportErrors.Count & " Zeilen wurden wegen Fehlern übersprungen.", ""))
+            End If
+        End Sub
+
+        Private Function ImportiereBeobachtungen() As Boolean
+            Dim Ziel As DataTable = DbQuery(Application, "SELECT * FROM tblDaten WHERE 1=0")
+            Dim Spalten = Ziel.Columns.Cast(Of DataColumn).Where(Function(c) Not c.ColumnName.Equals("ID_Daten", StringComparison.OrdinalIgnoreCase)).ToList
+            Dim HatLastImport = Ziel.Columns.Contains("Flag_LastImport")
+
+            Dim Import As New BaseClasses.clsImport(Application) With {
+                .ID_Importtyp = CInt(Type), .DateImport = Now, .Flag_Commit = False,
+                .FileName = String.Join(";", Dateien().Select(Function(d) IO.Path.GetFileName(d)))}
+            Try
+                Import.GUID_User = CStr(If(Application.User.GUID_User, ""))
+            Catch
+            End Try
+            Import.Store()
+
+            If HatLastImport Then DbExecute(Application, "UPDATE tblDaten SET Flag_LastImport=0 WHERE Flag_LastImport<>0")
+
+            For Each Datei In Dateien()
+                Dim Quelle = LeseDatei(Datei)
+                Dim Zeilennummer As Integer = 1
+                For Each Zeile As DataRow In Quelle.Rows
+                    Zeilennummer += 1
+                    Try
+                        If SchreibeZeile(Zeile, Spalten, HatLastImport, Import.GUID_Import) Then _ImportedCount += 1
+                    Catch ex As Exception
+                        ImportErrors.Add(New clsImportError(IO.Path.GetFileName(Datei) & ", Zeile " & Zeilennummer & ": " & ex.Message))
+                        If FailOnError Then Return False
+                    End Try
+                Next
+            Next
+
+            Import.Flag_Commit = True
+            Import.Store()
+            Return True
+        End Function
+
+        ''' <summary>Inserts one source row; False when its GUID_Daten is already in the database.</summary>
+        Private Function SchreibeZeile(Zeile As DataRow, Spalten As List(Of DataColumn), HatLastImport As Boolean, GUID_Import As String) As Boolean
+            Dim Werte As New Dictionary(Of String, Object)(StringComparer.OrdinalIgnoreCase)
+            For Each c In Spalten
+                If Not Zeile.Table.Columns.Contains(c.ColumnName) Then Continue For
+                Dim v = Zeile(c.ColumnName)
+                If v Is DBNull.Value OrElse v Is Nothing Then Continue For
+                Werte(c.ColumnName) = Umwandeln(v, c.DataType, c.ColumnName)
+            Next
+            If Werte.Count = 0 Then Return False
+            Dim Guid_Daten As String = If(Werte.ContainsKey("GUID_Daten"), CStr(Werte("GUID_Daten")), "")
+            If Guid_Daten <> "" Then
+                If CInt(If(DbScalar(Application, "SELECT COUNT(*) FROM tblDaten WHERE GUID_Daten=@g", "@g", Guid_Daten), 0)) > 0 Then
+                    _Uebersprungen += 1
+                    Return False
+                End If
+            ElseIf Spalten.Any(Function(c) c.ColumnName.Equals("GUID_Daten", StringComparison.OrdinalIgnoreCase)) Then
+                Werte("GUID_Daten") = "{" & Guid.NewGuid.ToString.ToUpperInvariant & "}"
+            End If
+            If Spalten.Any(Function(c) c.ColumnName.Equals("GUID_Import", StringComparison.OrdinalIgnoreCase)) Then Werte("GUID_Import") = GUID_Import
+            If HatLastImport Then Werte("Flag_LastImport") = 1
+
+            Dim Namen = Werte.Keys.ToList
+            Dim Parameter As New List(Of Object)
+            For i = 0 To Namen.Count - 1
+                Parameter.Add("@p" & i) : Parameter.Add(Werte(Namen(i)))
+            Next
+            DbExecute(Application, "INSERT INTO tblDaten (" & String.Join(", ", Namen) & ") VALUES (" &
+                      String.Join(", ", Enumerable.Range(0, Namen.Count).Select(Function(i) "@p" & i)) & ")", Parameter.ToArray)
+            Return True
+        End Function
+
+        ''' <summary>Converts a file value to the type of the target column (numbers and dates in German or invariant notation).</summary>
+        Friend Shared Function Umwandeln(v As Object, Ziel As Type, Spalte As String) As Object
+            If Ziel Is GetType(Object) OrElse Ziel Is v.GetType Then Return v
+            Dim s As String = If(TypeOf v Is String, CStr(v).Trim, Nothing)
+            Try
+                If Ziel Is GetType(String) Then
+                    If TypeOf v Is Date Then Return CDate(v).ToString("yyyy-MM-dd HH:mm:ss")
+                    If TypeOf v Is Double Then Return CDbl(v).ToString(Globalization.CultureInfo.InvariantCulture)
+                    Return v.ToString
+                End If
+                If Ziel Is GetType(Date) Then
+                    If s Is Nothing Then
+                        If TypeOf v Is Double Then Return Date.FromOADate(CDbl(v))
+                        Return Convert.ToDateTime(v)
+                    End If
+                    Dim d As Date
+                    If Date.TryParse(s, Globalization.CultureInfo.GetCultureInfo("de-DE"), Globalization.DateTimeStyles.None, d) OrElse
+                       Date.TryParse(s, Globalization.CultureInfo.InvariantCulture, Globalization.DateTimeStyles.None, d) Then Return d
+                    Throw New FormatException()
+                End If
+                If Ziel Is GetType(Boolean) Then
+                    If s IsNot Nothing Then Return s = "1" OrElse s.ToLower = "true" OrElse s.ToLower = "ja" OrElse s.ToLower = "wahr"
+                    Return Convert.ToBoolean(v)
+                End If
+                If s IsNot Nothing Then
+                    Dim d As Double
+                    If Not Double.TryParse(s, Globalization.NumberStyles.Float, Globalization.CultureInfo.InvariantCulture, d) AndAlso
+                       Not Double.TryParse(s, Globalization.NumberStyles.Float, Globalization.CultureInfo.GetCultureInfo("de-DE"), d) Then Throw New FormatException()
+                    v = d
+                End If
+                Return Convert.ChangeType(v, Ziel, Globalization.CultureInfo.InvariantCulture)
+            Catch ex As Exception When TypeOf ex Is FormatException OrElse TypeOf ex Is InvalidCastException OrElse TypeOf ex Is OverflowException
+                Throw New FormatException("Der Wert """ & v.ToString & """ passt nicht in das Feld " & Spalte & ".")
+            End Try
+        End Function
+
+        ''' <summary>
+        ''' Reference list update from a SQLite file: every table of the file whose name starts with
+        ''' "tbl" and that the database has (except observations and imports) is taken over; rows are
+        ''' replaced by key (first column) or, with Truncate, the table is emptied first.
+        ''' </summary>
+        Friend Function ImportiereReferenzen(Datei As String, Truncate As Boolean) As Boolean
+            If Not IO.File.Exists(Datei) Then
+                ImportErrors.Add(New clsImportError("Die Referenzlisten-Datei " & Datei & " wurde nicht gefunden."))
+                Return False
+            End If
+            Dim Ausgenommen As String() = {"tblDaten", "tblImporte", "tblUser", "tblParameter", "tblWorkerItems"}
+            Dim Tabellen As New List(Of String)
+            Using con = OpenSQLite(Datei)
+                Using cmd = con.CreateCommand()
+                    cmd.CommandText = "SELECT name FROM sqlite_master WHERE type='table' AND name LIKE 'tbl%'"
+                    Using r = cmd.ExecuteReader()
+                        While r.Read()
+                            Tabellen.Add(r.GetString(0))
+                        End While
+                    End Using
+                End Using
+            End Using
+            For Each Tabelle In Tabellen
+                If Ausgenommen.Contains(Tabelle, StringComparer.OrdinalIgnoreCase) Then Continue For
+                Dim Ziel = DbColumns(Application, Tabelle)
+                If Ziel.Count = 0 Then Continue For
+                Dim Quelle = ReadSQLiteTable(Datei, Tabelle)
+                Dim Spalten = Quelle.Columns.Cast(Of DataColumn).Where(Function(c) Ziel.Contains(c.ColumnName)).Select(Function(c) c.ColumnName).ToList
+                If Spalten.Count = 0 Then Continue For
+                If Truncate Then DbExecute(Application, "DELETE FROM " & Tabelle)
+                For Each Zeile As DataRow In Quelle.Rows
+                    If Not Truncate Then DbExecute(Application, "DELETE FROM " & Tabelle & " WHERE " & Spalten(0) & "=@k", "@k", Zeile(Spalten(0)))
+                    Dim Parameter As New List(Of Object)
+                    For i = 0 To Spalten.Count - 1
+                        Parameter.Add("@p" & i) : Parameter.Add(Zeile(Spalten(i)))
+                    Next
+                    DbExecute(Application, "INSERT INTO " & Tabelle & " (" & String.Join(", ", Spalten) & ") VALUES (" &
+                              String.Join(", ", Enumerable.Range(0, Spalten.Count).Select(Function(i) "@p" & i)) & ")", Parameter.ToArray)
+                Next
+            Next
+            Return True
+        End Function
+
+    End Class
+
+    ''' <summary>Reference list update from a .mbrefx file into the database of Application.</summary>
+    Public Class clsImport_MBRef_Referenzlistenupdate
+
+        Private ReadOnly _App As clsApplication
+
+        Public Property FileName As String = ""
+        Public Property ShowProgress As Boolean = False
+        ''' <summary>Empties each reference table before filling it.</summary>
+        Public Property UseTruncateTable As Boolean = False
+
+        Public Sub New(oApp As clsApplication)
+            _App = oApp
+        End Sub
+
+        Public Function StartImport() As Boolean
+            Dim Engine As New clsImport With {.Application = _App, .Type = eImportTypes.Referenzlisten, .FileName = FileName}
+            DbBeginTransaction(_App)
+            Dim Ok As Boolean = False
+            Try
+                Ok = Engine.ImportiereReferenzen(FileName, UseTruncateTable)
+            Finally
+                DbEndTransaction(Ok)
+            End Try
+            Return Ok
+        End Function
+
+    End Class
+
+    ''' <summary>Prepares MultiBaseCS exchange files for the import.</summary>
+    Public Class clsMbceUmwandlung
+
+        ''' <summary>
+        ''' Returns the paths to import: every file must exist and be a SQLite database (.mbs, or a
+        ''' .mbce/.mbcex exchange file that is one). Nothing (after a message) when one is not.
+        ''' </summary>
+        Public Shared Function BereiteImportVor(Eigentuemer As Form, AppTitle As String, Dateien As String()) As String()
+            If Dateien Is Nothing Then Return Nothing
+            For Each Datei In Dateien
+                Dim Fehler As String = ""
+                If Not IO.File.Exists(Datei) Then
+                    Fehler = "Die Datei " & Datei & " wurde nicht gefunden."
+                ElseIf Not {".mbs", ".mbce", ".mbcex", ".db"}.Contains(IO.Path.GetExtension(Datei).ToLowerInvariant) Then
+                    Continue For
+                Else
+                    Dim Kopf(15) As Byte
+                    Using fs = IO.File.OpenRead(Datei)
+                        fs.Read(Kopf, 0, 16)
+                    End Using
+                    If System.Text.Encoding.ASCII.GetString(Kopf, 0, 15) <> "SQLite format 3" Then Fehler = "Die Datei " & Datei & " ist keine MultiBaseCS-Datenbank."
+                End If
+                If Fehler <> "" Then
+                    MessageBox.Show(Eigentuemer, Fehler, AppTitle, MessageBoxButtons.OK, MessageBoxIcon.Warning)
+                    Return Nothing
+                End If
+            Next
+            Return Dateien
+        End Function
+
+    End Class
+
+End Namespace

@@ -1,0 +1,77 @@
+Imports NORNERIO.MultiBaseCS.BaseClasses
+Imports NORNERIO.MultiBaseCS.Forms
+
+Namespace Global.NORNERIO.MultiBaseCS.Forms.DevEx
+
+    ''' <summary>
+    ''' Options dialog: one page per section of Application.Optionen, each edited in a property
+    ''' grid. OK stores every section; ShowDialogEx returns True when something was changed.
+    ''' </summary>
+    Public Class frmOptions
+        Inherits Form
+
+        Private ReadOnly tabs As New TabControl With {.Dock = DockStyle.Fill}
+        Private _Geaendert As Boolean = False
+
+        Public Property Application As clsApplication
+        ''' <summary>Shows the server name of the connection in the title.</summary>
+        Public Property ShowServerName As Boolean = False
+        ''' <summary>The page shown first.</summary>
+        Public Property Section As clsOptionen.eOptionSection
+        ''' <summary>True after OK when a map setting was changed.</summary>
+        Public ReadOnly Property ChangeMapSettings As Boolean
+        ''' <summary>True after OK when the species display was changed.</summary>
+        Public ReadOnly Property RefreshArtenliste As Boolean
+
+        Public Sub New()
+            Controls.Remove(InitDialog(Me, "Optionen", 560, 520, "OK"))
+            Controls.Add(tabs)
+            tabs.BringToFront()
+            AddHandler OkButton(Me).Click, AddressOf btnOK_Click
+        End Sub
+
+        ''' <summary>Shows the dialog; True if the user confirmed a change.</summary>
+        Public Function ShowDialogEx(oOwner As IWin32Window) As Boolean
+            FillPages()
+            Return ShowDialog(oOwner) = DialogResult.OK AndAlso _Geaendert
+        End Function
+
+        Private Sub FillPages()
+            tabs.TabPages.Clear()
+            If Application Is Nothing Then Return
+            Dim Opt As Object = Application.Optionen
+            If ShowServerName Then Text = "Optionen - " & Application.Database.DataBaseName
+            AddPage("Allgemein", Opt.Options, clsOptionen.eOptionSection.ViewSettings, False)
+            AddPage("Ansicht", Opt.ViewSettings, clsOptionen.eOptionSection.ViewSettings, True)
+            AddPage("Karte", Opt.MapViewSettings, Nothing, False)
+            AddPage("Anwendung", Opt.AppSettings, Nothing, False)
+            AddPage("Module", Opt.AddInSettings, clsOptionen.eOptionSection.Modulauswahl, True)
+            AddPage("Benutzerverwaltung", Opt.UserManagementSettings, clsOptionen.eOptionSection.UserManagement, True)
+        End Sub
+
+        Private Sub AddPage(Titel As String, Einstellungen As Object, PageSection As Object, SelectIfSection As Boolean)
+            If Einstellungen Is Nothing Then Return
+            Dim Seite As New TabPage(Titel) With {.Tag = Einstellungen}
+            Dim Grid As New PropertyGrid With {.Dock = DockStyle.Fill, .SelectedObject = Einstellungen, .ToolbarVisible = False}
+            AddHandler Grid.PropertyValueChanged,
+                Sub(s, e)
+                    _Geaendert = True
+                    If Titel = "Karte" Then _ChangeMapSettings = True
+                    If e.ChangedItem IsNot Nothing AndAlso e.ChangedItem.Label = "ArtDisplayModus" Then _RefreshArtenliste = True
+                End Sub
+            Seite.Controls.Add(Grid)
+            tabs.TabPages.Add(Seite)
+            If SelectIfSection AndAlso PageSection IsNot Nothing AndAlso CInt(PageSection) = CInt(Section) Then tabs.SelectedTab = Seite
+        End Sub
+
+        Private Sub btnOK_Click(sender As Object, e As EventArgs)
+            For Each Seite As TabPage In tabs.TabPages
+                Dim Einstellungen As Object = Seite.Tag
+                Einstellungen.Store()
+            Next
+            DialogResult = DialogResult.OK
+        End Sub
+
+    End Class
+
+End Namespace

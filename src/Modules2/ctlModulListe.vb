@@ -1,0 +1,233 @@
+' Shared plumbing of the module controls in Modules2: parameterised SQL on the open connection
+' and a grid base class for the list-like modules.
+Imports NORNERIO.MultiBaseCS.BaseClasses
+
+Namespace Global.NORNERIO.MultiBaseCS.Forms
+
+    ''' <summary>Parameterised SQL on the application's connection; values are bound as @p0, @p1, ...</summary>
+    Public NotInheritable Class clsModulDaten
+        Private Sub New()
+        End Sub
+
+        Private Shared Function Befehl(App As clsApplication, Sql As String, Werte() As Object) As IDbCommand
+            Dim Cmd As IDbCommand = CType(App.Database.OLEDBConnection, IDbConnection).CreateCommand()
+            Cmd.CommandText = Sql
+            If App.Database.OLEDBTransaction IsNot Nothing Then Cmd.Transaction = CType(App.Database.OLEDBTransaction, IDbTransaction)
+            If App.Database.CommandTimeOut > 0 Then Cmd.CommandTimeout = App.Database.CommandTimeOut
+            For i As Integer = 0 To Werte.Length - 1
+                Dim P As IDbDataParameter = Cmd.CreateParameter()
+                P.ParameterName = "@p" & i
+                P.Value = If(Werte(i), DBNull.Value)
+                Cmd.Parameters.Add(P)
+            Next
+            Return Cmd
+        End Function
+
+        Public Shared Function Verbunden(App As clsApplication) As Boolean
+            Return App IsNot Nothing AndAlso App.Database IsNot Nothing AndAlso App.Database.OLEDBConnection IsNot Nothing
+        End Function
+
+        ''' <summary>Rows of a SELECT; at most MaxZeilen rows when MaxZeilen &gt; 0. Columns stay editable.</summary>
+        Public Shared Function Tabelle(App As clsApplication, MaxZeilen As Integer, Sql As String, ParamArray Werte() As Object) As DataTable
+            Dim Dt As New DataTable
+            If Not Verbunden(App) Then Return Dt
+            Using Cmd = Befehl(App, Sql, Werte), R = Cmd.ExecuteReader()
+                For i As Integer = 0 To R.FieldCount - 1
+                    Dim Typ As Type = R.GetFieldType(i)
+                    Dt.Columns.Add(R.GetName(i), If(Typ, GetType(Object)))
+                Next
+                While R.Read() AndAlso (MaxZeilen <= 0 OrElse Dt.Rows.Count < MaxZeilen)
+                    Dim Werte2(R.FieldCount - 1) As Object
+                    R.GetValues(Werte2)
+                    Dt.Rows.Add(Werte2)
+                End While
+            End Using
+            Dt.AcceptChanges()
+            Return Dt
+        End Function
+
+        Public Shared Function Ausfuehren(App As clsApplication, Sql As String, ParamArray Werte() As Object) As Integer
+            If Not Verbunden(App) Then Return 0
+            Using Cmd = Befehl(App, Sql, Werte)
+                Return Cmd.ExecuteNonQuery()
+            End Using
+        End Function
+
+        Public Shared Function Wert(App As clsApplication, Sql As String, ParamArray Werte() As Object) As Object
+            If Not Verbunden(App) Then Return Nothing
+            Using Cmd = Befehl(App, Sql, Werte)
+                Dim O As Object = Cmd.ExecuteScalar()
+                Return If(O Is DBNull.Value, Nothing, O)
+            End Using
+        End Function
+
+        ''' <summary>Writes the added, changed and deleted rows of Dt to the table (key column Schluessel).
+        ''' Only columns of Dt that are listed in Spalten are written. New rows without a key get a new GUID.</summary>
+        Public Shared Function Speichern(App As clsApplication, TabellenName As String, Schluessel As String, Dt As DataTable, ParamArray Spalten() As String) As Boolean
+            If Dt Is Nothing OrElse Not Verbunden(App) Then Return False
+            For Each Zeile As DataRow In Dt.Rows
+                Select Case Zeile.RowState
+                    Case DataRowState.Deleted
+                        Ausfuehren(App, "DELETE FROM " & TabellenName & " WHERE " & Schluessel & " = @p0", Zeile(Schluessel, DataRowVersion.Original))
+                    Case DataRowState.Added, DataRowState.Modified
+                        If Zeile.RowState = DataRowState.Added AndAlso (Zeile.IsNull(Schluessel) OrElse CStr(Zeile(Schluessel)) = "") Then
+                            Zeile(Schluessel) = Guid.NewGuid().ToString("B").ToUpperInvariant()
+                        End If
+                        Dim Werte As New List(Of Object)
+                        For Each S In Spalten
+                            Werte.Add(Zeile(S))
+                        Next
+                        Werte.Add(Zeile(Schluessel))
+                        Dim Sql As String
+                        If Zeile.RowState = DataRowState.Added Then
+                            Sql = "INSERT INTO " & TabellenName & " (" & String.Join(", ", Spalten) & ", " & Schluessel & ") VALUES (" &
+                                  String.Join(", ", Enumerable.Range(0, Spalten.Length + 1).Select(Function(i) "@p" & i)) & ")"
+                        Else
+                            Sql = "UPDATE " & TabellenName & " SET " & String.Join(", ", Spalten.Select(Function(S, i) S & " = @p" & i)) &
+                                  " WHERE " & Schluessel & " = @p" & Spalten.Length
+                        End If
+                        Ausfuehren(App, Sql, Werte.ToArray())
+                End Select
+            Next
+            Dt.AcceptChanges()
+            Return True
+        End Function
+
+        Public Shared Function NeueGUID() As String
+            Return Guid.NewGuid().ToString("B").ToUpperInvariant()
+        End Function
+    End Class
+
+    ''' <summary>Base of the list-like module controls: a grid, row counts, column fitting and a context menu.</summary>
+    Public Class ctlModulListe
+        Inherits UserControl
+
+        Protected WithEvents Grid As New DataGridView With {
+            .Dock = DockStyle.Fill, .ReadOnly = True, .AllowUserToAddRows = False, .AllowUserToDeleteRows = False,
+            .SelectionMode = DataGridViewSelectionMode.FullRowSelect, .RowHeadersVisible = False, .ContextMenuStrip = New ContextMenuStrip()}
+        Protected _App As clsApplication
+
+        Public Sub New()
+            Controls.Add(Grid)
+        End Sub
+
+        Public Overridable Property Application As clsApplication
+            Get
+                Return _App
+            End Get
+            Set(value As clsApplication)
+                _App = value
+            End Set
+        End Property
+
+        Public ReadOnly Property NumRows As Integer
+            Get
+                Return Grid.Rows.Count
+            End Get
+        End Property
+
+        Public ReadOnly Property NumColumns As Integer
+            Get
+                Return Grid.Columns.Count
+            End Get
+        End Property
+
+        Public ReadOnly Property NumSelected As Integer
+            Get
+                Return Grid.SelectedRows.Count
+            End Get
+        End Property
+
+        Public Sub SetColumnWidthsResizeToFit(nMaxWidth As Integer, bFast As Boolean)
+            Grid.AutoResizeColumns(If(bFast, DataGridViewAutoSizeColumnsMode.DisplayedCells, DataGridViewAutoSizeColumnsMode.AllCells))
+            If nMaxWidth <= 0 Then Return
+            For Each Spalte As DataGridViewColumn In Grid.Columns
+                If Spalte.Width > nMaxWidth Then Spalte.Width = nMaxWidth
+            Next
+        End Sub
+
+        Protected ReadOnly Property Daten As DataTable
+            Get
+                Return TryCast(Grid.DataSource, DataTable)
+            End Get
+        End Property
+
+        Protected Sub Zeige(Dt As DataTable)
+            Grid.DataSource = Dt
+        End Sub
+
+        ''' <summary>Distinct non-empty values of a column in the selected rows (optionally only rows where Bedingung holds).</summary>
+        Protected Function Auswahl(Spalte As String, Optional Bedingung As Func(Of DataRow, Boolean) = Nothing) As List(Of String)
+            Dim Liste As New List(Of String)
+            For Each Zeile As DataGridViewRow In Grid.SelectedRows
+                Dim R = TryCast(Zeile.DataBoundItem, DataRowView)
+                If R Is Nothing OrElse R.Row.IsNull(Spalte) Then Continue For
+                If Bedingung IsNot Nothing AndAlso Not Bedingung(R.Row) Then Continue For
+                Dim S As String = CStr(R.Row(Spalte))
+                If S <> "" AndAlso Not Liste.Contains(S) Then Liste.Add(S)
+            Next
+            Return Liste
+        End Function
+
+        Protected Sub Menue(Text As String, Aktion As Action)
+            Grid.ContextMenuStrip.Items.Add(Text, Nothing, Sub() Aktion())
+        End Sub
+
+        ''' <summary>Lets the user choose the visible columns.</summary>
+        Public Sub ShowSpaltenkonfiguration()
+            Using F As New Form With {.Text = "Spaltenkonfiguration", .Width = 320, .Height = 420, .StartPosition = FormStartPosition.CenterParent}
+                Dim Liste As New CheckedListBox With {.Dock = DockStyle.Fill, .CheckOnClick = True}
+                Dim Spalten = Grid.Columns.Cast(Of DataGridViewColumn).Where(Function(c) Not c.Name.StartsWith("_")).ToList()
+                For Each Spalte In Spalten
+                    Liste.Items.Add(Spalte.HeaderText, Spalte.Visible)
+                Next
+                Dim Ok As New Button With {.Text = "OK", .DialogResult = DialogResult.OK, .Dock = DockStyle.Bottom}
+                F.Controls.Add(Liste)
+                F.Controls.Add(Ok)
+                If F.ShowDialog(Me) <> DialogResult.OK Then Return
+                For i As Integer = 0 To Spalten.Count - 1
+                    Spalten(i).Visible = Liste.GetItemChecked(i)
+                Next
+            End Using
+        End Sub
+
+        ''' <summary>Writes the visible columns of the grid to a CSV file (semicolon separated); "" asks for the file.</summary>
+        Public Function SaveTable(FileName As String) As Boolean
+            If String.IsNullOrEmpty(FileName) Then FileName = Dateiwahl(True, "CSV-Dateien|*.csv", "Liste.csv")
+            If FileName = "" OrElse Grid.Columns.Count = 0 Then Return False
+            Dim Spalten = Grid.Columns.Cast(Of DataGridViewColumn).Where(Function(c) c.Visible).OrderBy(Function(c) c.DisplayIndex).ToList()
+            Dim Zeilen As New List(Of String) From {String.Join(";", Spalten.Select(Function(c) c.HeaderText))}
+            For Each Zeile As DataGridViewRow In Grid.Rows
+                Zeilen.Add(String.Join(";", Spalten.Select(Function(c) Convert.ToString(Zeile.Cells(c.Index).FormattedValue).Replace(";", ","))))
+            Next
+            System.IO.File.WriteAllLines(FileName, Zeilen, System.Text.Encoding.UTF8)
+            Return True
+        End Function
+
+        ''' <summary>File chooser; "" = cancelled.</summary>
+        Protected Function Dateiwahl(IsSpeichern As Boolean, Filter As String, Vorschlag As String) As String
+            Using D As FileDialog = If(IsSpeichern, CType(New SaveFileDialog, FileDialog), New OpenFileDialog)
+                D.Filter = Filter
+                D.FileName = Vorschlag
+                Return If(D.ShowDialog(Me) = DialogResult.OK, D.FileName, "")
+            End Using
+        End Function
+
+        ''' <summary>Tells the user that a function has no implementation in this edition.</summary>
+        Protected Sub NichtVerfuegbar(Funktion As String)
+            MessageBox.Show(Me, "«" & Funktion & "» ist in dieser Ausgabe nicht verfügbar.", Funktion, MessageBoxButtons.OK, MessageBoxIcon.Information)
+        End Sub
+
+        Protected Sub Hinweis(Titel As String, Text As String)
+            MessageBox.Show(Me, Text, Titel, MessageBoxButtons.OK, MessageBoxIcon.Information)
+        End Sub
+
+        Private Sub Grid_SelectionChanged(sender As Object, e As EventArgs) Handles Grid.SelectionChanged
+            AuswahlGeaendert()
+        End Sub
+
+        Protected Overridable Sub AuswahlGeaendert()
+        End Sub
+    End Class
+
+End Namespace

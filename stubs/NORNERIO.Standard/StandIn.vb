@@ -1,1 +1,0 @@
-' Stand-in for the maker's general library NORNERIO.Standard.
