@@ -23,7 +23,7 @@ Namespace Global.NORNERIO.MultiBaseCS.BaseClasses
         Public ReadOnly Property ID_User As Integer
         Public ReadOnly Property Login As String = ""
         Public ReadOnly Property UserName As String = ""
-        Public ReadOnly Property UserGroup As eUserGroup = eUserGroup.Gast
+        Public ReadOnly Property UserGroup As eUserGroup
         ''' <summary>Row limit of lists for this user; 0 = no limit.</summary>
         Public ReadOnly Property MaxListe As Integer
         ''' <summary>The user must change his password now.</summary>
@@ -55,7 +55,7 @@ Namespace Global.NORNERIO.MultiBaseCS.BaseClasses
 
         Private Sub Uebernehmen(r As DataRow)
             If r Is Nothing Then
-                _GUID_User = "" : _ID_User = 0 : _Login = "" : _UserName = "" : _UserGroup = eUserGroup.Gast : _MaxListe = 0 : _ChangePWD = False : _UserSQL = ""
+                _GUID_User = "" : _ID_User = 0 : _Login = "" : _UserName = "" : _UserGroup = Nothing : _MaxListe = 0 : _ChangePWD = False : _UserSQL = ""
             Else
                 _GUID_User = CStr(clsGlobalFunctions.NZ(r("GUID_User"), ""))
                 _ID_User = CInt(clsGlobalFunctions.NZ(r("ID_User"), 0))

@@ -379,7 +379,7 @@ CREATE TABLE IF NOT EXISTS tblUser (
     Login TEXT NOT NULL,
     UserName TEXT,
     Password TEXT,
-    ID_UserGroup INTEGER NOT NULL DEFAULT 1,
+    ID_UserGroup INTEGER NOT NULL DEFAULT 2,
     MaxListe INTEGER NOT NULL DEFAULT 0,
     ChangePWD INTEGER NOT NULL DEFAULT 0,
     WindowsLogin TEXT,

@@ -63,6 +63,7 @@ Namespace Global.NORNERIO.MultiBaseCS.BaseClasses
             For Each sAnw As String In Anweisungen(LeseSkript(cSchemaResource))
                 If sAnw.StartsWith("CREATE INDEX", StringComparison.OrdinalIgnoreCase) Then Continue For
                 Ausfuehren(App, Connection, Transaction, FuerDBMS(sAnw, DBMS))
+                ErgaenzeSpalten(App, Connection, Transaction, DBMS, sAnw)
             Next
             CreateIndexes(App, Connection, Transaction, DBMS, "")
             If App.NetObjects.Access.DCount(Connection, "*", "tblArten", "", 0, Transaction, True) = 0 Then
@@ -81,6 +82,35 @@ Namespace Global.NORNERIO.MultiBaseCS.BaseClasses
                                                             {"@p3", clsApplication_User.PasswortHash(sGUID, "")}, {"@p4", CInt(clsEnums.eUserGroup.DatabaseAdmin)},
                                                             {"@p5", Environment.UserName}}, Transaction)
             End If
+        End Sub
+
+        ''' <summary>
+        ''' Adds the columns of a CREATE TABLE statement that an existing (older) table lacks, as
+        ''' plain nullable columns with their default (keys and constraints are not added later).
+        ''' </summary>
+        Private Shared Sub ErgaenzeSpalten(App As clsApplication, Connection As DbConnection, Transaction As DbTransaction, DBMS As eDBMS, CreateTable As String)
+            Dim m As Match = Regex.Match(CreateTable, "^CREATE TABLE IF NOT EXISTS\s+(\w+)\s*\((.*)\)\s*$", RegexOptions.Singleline Or RegexOptions.IgnoreCase)
+            If Not m.Success Then Return
+            Dim sTabelle As String = m.Groups(1).Value
+            Dim hVorhanden As New HashSet(Of String)(StringComparer.OrdinalIgnoreCase)
+            Using cmd = Connection.CreateCommand()
+                cmd.Transaction = Transaction
+                cmd.CommandText = "SELECT * FROM " & sTabelle & " WHERE 1=0"
+                Using r = cmd.ExecuteReader()
+                    For i As Integer = 0 To r.FieldCount - 1
+                        hVorhanden.Add(r.GetName(i))
+                    Next
+                End Using
+            End Using
+            For Each sDef As String In m.Groups(2).Value.Split(","c)
+                Dim sSpalte As String = sDef.Trim
+                If sSpalte = "" Then Continue For
+                Dim sName As String = sSpalte.Split(New Char() {" "c, ControlChars.Tab, ControlChars.Lf}, StringSplitOptions.RemoveEmptyEntries)(0)
+                If hVorhanden.Contains(sName) Then Continue For
+                sSpalte = Regex.Replace(sSpalte, "\b(PRIMARY\s+KEY|AUTOINCREMENT|UNIQUE)\b", "", RegexOptions.IgnoreCase)
+                If Not Regex.IsMatch(sSpalte, "\bDEFAULT\b", RegexOptions.IgnoreCase) Then sSpalte = Regex.Replace(sSpalte, "\bNOT\s+NULL\b", "", RegexOptions.IgnoreCase)
+                Ausfuehren(App, Connection, Transaction, FuerDBMS("ALTER TABLE " & sTabelle & " ADD COLUMN " & sSpalte.Trim, DBMS))
+            Next
         End Sub
 
         ''' <summary>Creates the indexes of the schema that are missing (SchemaPrefix e.g. "public.").</summary>

@@ -1051,16 +1051,17 @@ Namespace Global.NORNERIO.MultiBaseCS.BaseClasses
             Kacheln = 8
         End Enum
 
-        ' Ordered by rights: Gast < User < ZH < DatabaseAdmin (callers test < User and > Gast). Stored as a number in the user table.
+        ' Ordered by rights: Gast < User < ZH < DatabaseAdmin (callers test < User and > Gast). Stored as a number in the user table;
+        ' 0 is no member: no user logged in yet (AllowSelectModul refuses modules to a Gast only).
         Public Enum eUserGroup As Integer
             <Description("Gast")>
-            Gast = 0
+            Gast = 1
             <Description("Benutzer")>
-            User = 1
+            User = 2
             <Description("Zentrale Hauptbearbeitung")>
-            ZH = 2
+            ZH = 3
             <Description("Datenbank-Administrator")>
-            DatabaseAdmin = 3
+            DatabaseAdmin = 4
         End Enum
 
         ' Single rights of a user (tblUserRights).

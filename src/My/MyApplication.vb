@@ -20,6 +20,7 @@ Namespace My
         End Sub
 
         Private Sub MyApplication_Startup(sender As Object, e As StartupEventArgs) Handles Me.Startup
+            If Type.GetType("Mono.Runtime") IsNot Nothing Then System.Windows.Forms.Application.AddMessageFilter(New WebView2Paint())
             mdlMain.frmSplash = New frmSplashScreen()
             mdlMain.frmSplash.Show()
             mdlMain.frmSplash.Refresh()

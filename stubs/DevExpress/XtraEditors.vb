@@ -401,8 +401,6 @@ Namespace DevExpress.XtraEditors
             AddHandler Box.KeyUp, Sub(s, e) OnKeyUp(e)
             AddHandler Box.DoubleClick, Sub(s, e) OnDoubleClick(e)
             AddHandler Box.MouseUp, Sub(s, e) OnMouseUp(e)
-            AddHandler Box.Enter, Sub(s, e) OnEnter(e)
-            AddHandler Box.Leave, Sub(s, e) OnLeave(e)
         End Sub
 
         Private ReadOnly _properties As RepositoryItemTextEdit

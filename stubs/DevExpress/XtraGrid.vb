@@ -225,13 +225,23 @@ Namespace DevExpress.XtraGrid.Views.Grid
             End Get
         End Property
 
+        Private _pendingFocus As Integer = -1
+
         Public Property FocusedRowHandle As Integer
             Get
-                If Dgv Is Nothing OrElse Dgv.CurrentRow Is Nothing Then Return -1
+                If Dgv Is Nothing Then Return -1
+                If Not Dgv.IsHandleCreated Then Return If(_pendingFocus < Dgv.Rows.Count, _pendingFocus, -1)
+                If Dgv.CurrentRow Is Nothing Then Return -1
                 Return Dgv.CurrentRow.Index
             End Get
             Set(value As Integer)
                 If Dgv Is Nothing OrElse value < 0 OrElse value >= Dgv.Rows.Count Then Return
+                If Not Dgv.IsHandleCreated Then
+                    ' The grid takes a current cell only once it exists on screen; it is set then.
+                    _pendingFocus = value
+                    Return
+                End If
+                _pendingFocus = -1
                 Dim col = Dgv.Columns.Cast(Of DataGridViewColumn).FirstOrDefault(Function(c) c.Visible)
                 If col Is Nothing Then Return
                 Dgv.CurrentCell = Dgv.Rows(value).Cells(col.Index)
@@ -239,6 +249,13 @@ Namespace DevExpress.XtraGrid.Views.Grid
                 Dgv.Rows(value).Selected = True
             End Set
         End Property
+
+        Friend Sub OnGridHandleCreated()
+            If _pendingFocus >= 0 Then
+                Dim v = _pendingFocus
+                Dgv.BeginInvoke(New MethodInvoker(Sub() FocusedRowHandle = v))
+            End If
+        End Sub
 
         Public Function IsDataRow(rowHandle As Integer) As Boolean
             Return rowHandle >= 0 AndAlso rowHandle < _rows.Count
@@ -325,6 +342,7 @@ Namespace DevExpress.XtraGrid.Views.Grid
             Try
                 _rows.Clear()
                 _sourceIndex.Clear()
+                _pendingFocus = -1
                 Dim items = _grid.SourceRows()
                 Dim order = Enumerable.Range(0, items.Count).ToList()
                 Dim sortCols = Columns.Where(Function(c) c.GroupIndex >= 0).OrderBy(Function(c) c.GroupIndex).
@@ -428,6 +446,7 @@ Namespace DevExpress.XtraGrid
         Public Sub New()
             Controls.Add(Table)
             AddHandler Table.SelectionChanged, Sub() _mainView?.OnGridSelectionChanged()
+            AddHandler Table.HandleCreated, Sub() _mainView?.OnGridHandleCreated()
             AddHandler Table.DoubleClick, Sub(s, e) _mainView?.OnGridDoubleClick(e)
             AddHandler Table.KeyDown, Sub(s, e) _mainView?.OnGridKeyDown(e)
             AddHandler Table.MouseUp, Sub(s, e) OnMouseUp(New MouseEventArgs(e.Button, e.Clicks, e.X + Table.Left, e.Y + Table.Top, e.Delta))
