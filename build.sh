@@ -7,7 +7,9 @@ dotnet build MultiBaseCS.slnx -nologo -v:q
 runner="${NUGET_PACKAGES:-$HOME/.nuget/packages}/xunit.runner.console/2.9.3/tools/net472/xunit.console.exe"
 log=$(mktemp)
 set +e
-xvfb-run -a mono "$runner" tests/MultiBaseCS.Tests/bin/Debug/net48/MultiBaseCS.Tests.dll -noshadow | tee "$log"
+# The tests keep their settings, options and registry in a home of their own.
+home=$(mktemp -d)
+HOME="$home" XDG_CONFIG_HOME="$home/.config" timeout 1200 xvfb-run -a mono "$runner" tests/MultiBaseCS.Tests/bin/Debug/net48/MultiBaseCS.Tests.dll -noshadow | tee "$log"
 rc=${PIPESTATUS[0]}
 set -e
 summary=$(grep -E "Total: [0-9]+, Errors: [0-9]+, Failed: [0-9]+, Skipped: [0-9]+" "$log" | tail -1)

@@ -1,0 +1,42 @@
+Imports System.IO
+Imports System.Reflection
+Imports Xunit
+
+<Assembly: CollectionBehavior(DisableTestParallelization:=True)>
+
+''' <summary>
+''' The main window started as the program starts it (New frmRibbon, then PrepareStart) on a new,
+''' empty database file, shared by the tests of one class.
+''' </summary>
+Public Class GestartetesProgramm
+    Implements IDisposable
+
+    Public ReadOnly Datei As String = Path.Combine(Path.GetTempPath(), "MultiBaseCS_Test_" & Guid.NewGuid.ToString("N") & ".mbs")
+    Public ReadOnly Hauptfenster As Global.MultiBaseCS.frmRibbon
+    Public ReadOnly Gestartet As Boolean
+
+    Public Sub New()
+        File.WriteAllBytes(Datei, {})
+        Hauptfenster = New Global.MultiBaseCS.frmRibbon()
+        Global.MultiBaseCS.mdlMain.frmRibbon = Hauptfenster
+        ' The runner's own arguments name no database: the file goes where the command line's would.
+        GetType(Global.MultiBaseCS.frmRibbon).GetField("_ConnectionDataBase", BindingFlags.NonPublic Or BindingFlags.Instance).SetValue(Hauptfenster, Datei)
+        Gestartet = Hauptfenster.PrepareStart()
+    End Sub
+
+    ''' <summary>Calls a private member of the main window, as its own ribbon and events do.</summary>
+    Public Function Rufe(Name As String, ParamArray Argumente As Object()) As Object
+        Return GetType(Global.MultiBaseCS.frmRibbon).GetMethod(Name, BindingFlags.NonPublic Or BindingFlags.Public Or BindingFlags.Instance).Invoke(Hauptfenster, Argumente)
+    End Function
+
+    Public Function Feld(Name As String) As Object
+        Return GetType(Global.MultiBaseCS.frmRibbon).GetField(Name, BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(Hauptfenster)
+    End Function
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        Hauptfenster.Application?.Database.DisposeConnection()
+        Hauptfenster.Dispose()
+        File.Delete(Datei)
+    End Sub
+
+End Class
