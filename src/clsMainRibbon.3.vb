@@ -95,10 +95,9 @@ Partial Public Class clsMainRibbon
             If cAppType > eAppType.Plugin Then _Ribbon.AddDropMenuItem(_DropButtonModulauswahl, "Monitoring Wolf", eMenus.MonitoringWolf, , eIcons16.Tier, "Öffnet das Modul «Monitoring Wolf».", Keys.Control Or Keys.Shift Or Keys.W, "W", , , , , True, False, DevExpress.XtraBars.BarButtonStyle.DropDown, Menu_Clicked)
             _Ribbon.AddDropMenuItem(_DropButtonModulauswahl, "FFH-Monitoring", eMenus.FFH_Monitoring, , eIcons16.Nature, "Öffnet das Modul «FFH-Monitoring».", Keys.Control Or Keys.Shift Or Keys.M, "X", , , , , True, False, DevExpress.XtraBars.BarButtonStyle.DropDown, Menu_Clicked)
             If cAppType > eAppType.Plugin Then _Ribbon.AddDropMenuItem(_DropButtonModulauswahl, "Referenzlistenpflege", eMenus.Referenzlisten, , eIcons16.Kwikord_menu, "Öffnet das Modul «Referenzlistenpflege».", Keys.Control Or Keys.Shift Or Keys.T, "Y", , , , , True, False, DevExpress.XtraBars.BarButtonStyle.DropDown, Menu_Clicked)
-            ' This test is stricter than the others: only Kernapp gets this entry, so another
-            ' edition ranked above Plugin still lacks it. Its key tip is "AG" because the single
-            ' letters A to Z are already taken.
-            If cAppType = eAppType.Kernapp Then _Ribbon.AddDropMenuItem(_DropButtonModulauswahl, "Abfragegenerator", eMenus.Abfragegenerator, , eIcons16.database_key, "Öffnet das Modul «Abfragegenerator».", , "AG", , , , , True, False, DevExpress.XtraBars.BarButtonStyle.DropDown, Menu_Clicked)
+            ' The app types from Kernapp on get this entry, as the navigation bar its group. Its
+            ' key tip is "AG" because the single letters A to Z are already taken.
+            If cAppType >= eAppType.Kernapp Then _Ribbon.AddDropMenuItem(_DropButtonModulauswahl, "Abfragegenerator", eMenus.Abfragegenerator, , eIcons16.database_key, "Öffnet das Modul «Abfragegenerator».", , "AG", , , , , True, False, DevExpress.XtraBars.BarButtonStyle.DropDown, Menu_Clicked)
             ' This entry stays last and uses the Default button style, unlike the module entries,
             ' which use DropDown.
             _Ribbon.AddDropMenuItem(_DropButtonModulauswahl, "Modulauswahl anpassen",                   eMenus.ModulauswahlAnpassen, , eIcons16.modul, "Öffnet die Modulkonfiguration.", , "Z", , , , , True, False, DevExpress.XtraBars.BarButtonStyle.Default, Menu_Clicked)

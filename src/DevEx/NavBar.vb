@@ -492,8 +492,8 @@ Public Class NavBar
 
         For Each Punkt In Liste
 
-            ' The query generator is created only for the Server app type.
-            If (Punkt = eModule.Abfragegenerator) AndAlso (_App.Version.AppType <> BaseClasses.clsEnums.eAppType.Server) Then Continue For
+            ' The query generator is created for the app types from Kernapp on, as its ribbon entry.
+            If (Punkt = eModule.Abfragegenerator) AndAlso (_App.Version.AppType < BaseClasses.clsEnums.eAppType.Kernapp) Then Continue For
 
             Select Case _App.Version.AppType
 

@@ -22,6 +22,13 @@ Public Class GestartetesProgramm
         ' The runner's own arguments name no database: the file goes where the command line's would.
         GetType(Global.MultiBaseCS.frmRibbon).GetField("_ConnectionDataBase", BindingFlags.NonPublic Or BindingFlags.Instance).SetValue(Hauptfenster, Datei)
         Gestartet = Hauptfenster.PrepareStart()
+        ' From here on the program's messages go to its text log instead of waiting for a click.
+        Hauptfenster.Application.TestLaufUnbeaufsichtigt = True
+    End Sub
+
+    ''' <summary>Clicks the ribbon item with this id, as a user does.</summary>
+    Public Sub Klicke(Id As Integer)
+        Hauptfenster.RibbonControl.Items.First(Function(i) i.Id = Id).PerformClick()
     End Sub
 
     ''' <summary>Calls a private member of the main window, as its own ribbon and events do.</summary>

@@ -52,12 +52,17 @@ Public Class StartTests
     End Sub
 
     <Fact>
-    Public Sub Erscheinungsbild_WirdInDenOptionenGespeichert()
-        ' a skin item of the ribbon (negative id) applies the style and stores it as an option
-        P.Rufe("SetRibbonStyle", -10004, True)
-        Dim Gespeichert As New clsOptionen()
-        Assert.Equal(P.Hauptfenster.Application.Optionen.ViewSettings.VisualTheme, Gespeichert.ViewSettings.VisualTheme)
+    Public Sub Ribbon_ErscheinungsbildBundeslandUndModulWerdenUebernommen()
+        ' a skin item (negative id) applies the style and stores it in the options file
+        P.Rufe("Menu_Clicked", Nothing, New DevExpress.XtraBars.ItemClickEventArgs(New DevExpress.XtraBars.BarButtonItem With {.Id = -10004}, Nothing))
         Assert.Equal(-10004, CInt(P.Rufe("ErscheinungsbildAusOptionen")))
+        Assert.Equal(P.Hauptfenster.Application.Optionen.ViewSettings.VisualTheme, New clsOptionen().ViewSettings.VisualTheme)
+        ' a Bundesland item of the Bundesland menu
+        P.Klicke(clsEnums.eMenus.Bayern)
+        Assert.Equal(eBundeslaender.Bayern, P.Hauptfenster.Application.System.Bundesland)
+        ' a module item of the module menu
+        P.Klicke(clsEnums.eMenus.Eingabe)
+        Assert.Equal(eModule.EingabeRapidfeuer, CType(P.Rufe("get_NavBarControlEx"), Global.MultiBaseCS.DevEx.NavBar).SelectedPage)
     End Sub
 
     <Fact>
