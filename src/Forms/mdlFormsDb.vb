@@ -50,6 +50,7 @@ Namespace Global.NORNERIO.MultiBaseCS.Forms
             Using cmd = NeuerBefehl(oApp, Sql, Parameter)
                 Using r = cmd.ExecuteReader()
                     Dim dt As New DataTable
+                    Call New DataSet With {.EnforceConstraints = False}.Tables.Add(dt)
                     dt.Load(r)
                     Return dt
                 End Using

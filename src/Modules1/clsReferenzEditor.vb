@@ -86,6 +86,7 @@ Public Class clsReferenzEditor
                 cmd.Parameters.Add(p)
             Next
             Dim dt As New DataTable
+            Call New DataSet With {.EnforceConstraints = False}.Tables.Add(dt)
             Using rd = cmd.ExecuteReader()
                 dt.Load(rd)
             End Using

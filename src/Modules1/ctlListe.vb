@@ -165,7 +165,7 @@ Public Class ctlListe
             Return True
         Catch ex As Exception
             If ShowError AndAlso Not NoMessage Then
-                MessageBox.Show(Me, "Die Liste konnte nicht geladen werden." & vbCrLf & ex.Message, "Beobachtungen", MessageBoxButtons.OK, MessageBoxIcon.Warning)
+                Application.ShowTaskDialog(Me, "Beobachtungen", "Die Liste konnte nicht geladen werden.", Microsoft.Samples.TaskDialogIcon.Warning, ex.Message)
             End If
             Return False
         End Try

@@ -23,6 +23,8 @@ Friend Module mdlModData
 
     Public Function GetTable(app As clsApplication, sql As String, ParamArray args() As Object) As DataTable
         Dim dt As New DataTable
+        ' A join's schema would bring NOT NULL and key constraints that its rows need not keep.
+        Call New DataSet With {.EnforceConstraints = False}.Tables.Add(dt)
         Using cmd = NewCommand(app, sql, args), rd = cmd.ExecuteReader()
             dt.Load(rd)
         End Using
