@@ -105,6 +105,16 @@ Friend Class clsSQLProfil
 
         Dim oEintrag As clsEintrag = Nothing
 
+        If e IsNot Nothing AndAlso e.Statement Is Nothing AndAlso
+           (e.Flags And SQLiteTraceFlags.SQLITE_TRACE_PROFILE) = SQLiteTraceFlags.SQLITE_TRACE_PROFILE Then
+            ' System.Data.SQLite 2.0 sends the PROFILE event without the statement's text: its
+            ' measured time belongs to the statement begun last.
+            SyncLock _Sperre
+                GemessenAbrechnen(e.Elapsed.GetValueOrDefault() / 1000000000)
+            End SyncLock
+            Exit Sub
+        End If
+
         If e Is Nothing OrElse e.Statement Is Nothing Then
             Exit Sub
         End If
@@ -173,6 +183,30 @@ Friend Class clsSQLProfil
         ' moment of accounting, not just database time.
         oEintrag.Dauer += Now().Subtract(_LetzterBeginn).TotalSeconds
 
+        _LetztesMuster = ""
+    End Sub
+
+    ''' <summary>
+    ''' Charges the pending statement with the time SQLite measured for it. Must be called while
+    ''' holding _Sperre; without a pending statement nothing is counted.
+    ''' </summary>
+    Private Sub GemessenAbrechnen(Sekunden As Double)
+        Dim oEintrag As clsEintrag = Nothing
+
+        If _LetztesMuster.Trim() = "" Then
+            Exit Sub
+        End If
+        If _Eintraege.TryGetValue(_LetztesMuster, oEintrag) = False Then
+            oEintrag = New clsEintrag
+            oEintrag.Muster = _LetztesMuster
+            oEintrag.Beispiel = _LetzteAnweisung
+            _Eintraege.Add(_LetztesMuster, oEintrag)
+        End If
+
+        oEintrag.Anzahl += 1
+        oEintrag.Dauer += Sekunden
+
+        _LetzteAnweisung = ""
         _LetztesMuster = ""
     End Sub
 

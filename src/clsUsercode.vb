@@ -121,11 +121,10 @@ Public Class clsUsercode
         ' the same instance every name recorded earlier is skipped.
         _Count = 0
 
-        Using connection As New SqlConnection(connectionString)
-
-            connection.Open()
-
-            Dim command As New SqlCommand()
+        ' The rows go to the open database of the program (the fixed server above is the
+        ' developer's database); its connection stays open afterwards.
+        Dim connection As System.Data.Common.DbConnection = Application.Database.OLEDBConnection
+        If connection.State <> ConnectionState.Open Then connection.Open()
 
             ' Only assemblies already loaded into the AppDomain are scanned.
             For Each asm As System.Reflection.Assembly In AppDomain.CurrentDomain.GetAssemblies()
@@ -263,7 +262,6 @@ Public Class clsUsercode
 
             Next
 
-        End Using
 
     End Sub
 
@@ -273,7 +271,7 @@ Public Class clsUsercode
 
     End Function
 
-    Private Sub WriteFormToDatabase(connection As SqlConnection, ID As Integer, Type As String, formName As String, assemblyName As String, accessibleName As String, accessibleRole As String, accessibleDescription As String, accessibleDefaultActionDescription As String, Tag As String, AnzahlControls As Integer)
+    Private Sub WriteFormToDatabase(connection As System.Data.Common.DbConnection, ID As Integer, Type As String, formName As String, assemblyName As String, accessibleName As String, accessibleRole As String, accessibleDescription As String, accessibleDefaultActionDescription As String, Tag As String, AnzahlControls As Integer)
 
         ' Deduplication is by uppercased full type name. _Count increases only when a row is
         ' actually inserted, so IDs stay gapless.
@@ -285,25 +283,34 @@ Public Class clsUsercode
         _Count += 1
         Dim sql As String = "INSERT INTO tblControls (ID, Type, FormName, AssemblyName, AccessibleName, AccessibleRole, AccessibleDescription, AccessibleDefaultActionDescription, Tag, AnzahlControls) VALUES (@ID, @Type, @FormName, @AssemblyName, @AccessibleName, @AccessibleRole, @AccessibleDescription, @AccessibleDefaultActionDescription, @Tag, @AnzahlControls)"
 
-        Using command As New SqlCommand(sql, connection)
+        Using command As System.Data.Common.DbCommand = connection.CreateCommand()
+            command.CommandText = sql
 
-            command.Parameters.AddWithValue("@ID", _Count)
-            command.Parameters.AddWithValue("@Type", Type)
-            command.Parameters.AddWithValue("@FormName", formName)
-            command.Parameters.AddWithValue("@AssemblyName", assemblyName)
-            command.Parameters.AddWithValue("@AccessibleName", If(accessibleName, ""))
-            command.Parameters.AddWithValue("@AccessibleRole", If(accessibleRole, ""))
-            command.Parameters.AddWithValue("@AccessibleDescription", If(accessibleDescription, ""))
-            command.Parameters.AddWithValue("@AccessibleDefaultActionDescription", If(accessibleDefaultActionDescription, ""))
-            command.Parameters.AddWithValue("@Tag", Tag)
-            command.Parameters.AddWithValue("@AnzahlControls", AnzahlControls)
+            AddWithValue(command, "@ID", _Count)
+            AddWithValue(command, "@Type", Type)
+            AddWithValue(command, "@FormName", formName)
+            AddWithValue(command, "@AssemblyName", assemblyName)
+            AddWithValue(command, "@AccessibleName", If(accessibleName, ""))
+            AddWithValue(command, "@AccessibleRole", If(accessibleRole, ""))
+            AddWithValue(command, "@AccessibleDescription", If(accessibleDescription, ""))
+            AddWithValue(command, "@AccessibleDefaultActionDescription", If(accessibleDefaultActionDescription, ""))
+            AddWithValue(command, "@Tag", Tag)
+            AddWithValue(command, "@AnzahlControls", AnzahlControls)
 
             command.ExecuteNonQuery()
 
         End Using
     End Sub
 
-    Private Sub ProcessControls(connection As SqlConnection, parent As Control)
+    ''' <summary>Adds a parameter with its value (Nothing as NULL) to the command of any database system.</summary>
+    Private Sub AddWithValue(command As System.Data.Common.DbCommand, name As String, value As Object)
+        Dim p As System.Data.Common.DbParameter = command.CreateParameter()
+        p.ParameterName = name
+        p.Value = If(value, DBNull.Value)
+        command.Parameters.Add(p)
+    End Sub
+
+    Private Sub ProcessControls(connection As System.Data.Common.DbConnection, parent As Control)
 
         ' Each child is written before its descendants, so a child always gets a lower ID than the
         ' controls inside it.
@@ -338,7 +345,7 @@ Public Class clsUsercode
 
     End Sub
 
-    Private Sub WriteControlToDatabase(connection As SqlConnection, control As Control)
+    Private Sub WriteControlToDatabase(connection As System.Data.Common.DbConnection, control As Control)
 
         Dim sql As String = "INSERT INTO tblControls (ID, Type, FormName, AssemblyName, ParentForm, AccessibleName, AccessibleRole, AccessibleDescription, AccessibleDefaultActionDescription, Tag) VALUES (@ID, @Type, @FormName, @AssemblyName, @ParentForm, @AccessibleName, @AccessibleRole, @AccessibleDescription, @AccessibleDefaultActionDescription, @Tag)"
 
@@ -369,19 +376,20 @@ Public Class clsUsercode
 
         _Count += 1
 
-        Using command As New SqlCommand(sql, connection)
+        Using command As System.Data.Common.DbCommand = connection.CreateCommand()
+            command.CommandText = sql
 
-            command.Parameters.AddWithValue("@ID", _Count)
-            command.Parameters.AddWithValue("@Type", GetLastPart(control.GetType().FullName))
-            command.Parameters.AddWithValue("@FormName", control.Name)
+            AddWithValue(command, "@ID", _Count)
+            AddWithValue(command, "@Type", GetLastPart(control.GetType().FullName))
+            AddWithValue(command, "@FormName", control.Name)
             ' Control rows leave AssemblyName blank, and AnzahlControls is not set.
-            command.Parameters.AddWithValue("@AssemblyName", "")
-            command.Parameters.AddWithValue("@ParentForm", parent)
-            command.Parameters.AddWithValue("@AccessibleName", If(control.AccessibleName, ""))
-            command.Parameters.AddWithValue("@AccessibleRole", If(control?.AccessibleRole.ToString(), ""))
-            command.Parameters.AddWithValue("@AccessibleDescription", If(control?.AccessibleDescription, ""))
-            command.Parameters.AddWithValue("@AccessibleDefaultActionDescription", If(control?.AccessibleDefaultActionDescription, ""))
-            command.Parameters.AddWithValue("@Tag", If(control?.Tag, ""))
+            AddWithValue(command, "@AssemblyName", "")
+            AddWithValue(command, "@ParentForm", parent)
+            AddWithValue(command, "@AccessibleName", If(control.AccessibleName, ""))
+            AddWithValue(command, "@AccessibleRole", If(control?.AccessibleRole.ToString(), ""))
+            AddWithValue(command, "@AccessibleDescription", If(control?.AccessibleDescription, ""))
+            AddWithValue(command, "@AccessibleDefaultActionDescription", If(control?.AccessibleDefaultActionDescription, ""))
+            AddWithValue(command, "@Tag", If(control?.Tag, ""))
 
             command.ExecuteNonQuery()
 

@@ -258,7 +258,7 @@ Partial Public Class frmRibbon
                         _MainRibbon.StatusBar_RowNums_Bundesland.Caption = "Anzahl Einträge: " & _Briefe.NumRows.ToString("#,###0") & " (" & _Briefe.NumSelected.ToString("#,###0") & ")"
                     End If
                 End If
-            Case ShortcutBar.eModule.Auswertungen
+            Case ShortcutBar.eModule.Abfragegenerator
                 If Not _Abfragegenerator Is Nothing Then
                     If _Abfragegenerator.NumFilteredRows = 0 Then
                         _MainRibbon.StatusBar_RowNums_Bundesland.Caption = "Keine Einträge"

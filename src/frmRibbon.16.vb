@@ -325,6 +325,19 @@ Partial Public Class frmRibbon
         End If
     End Sub
     Private Sub _Liste_RunUserCode(Prozedur As String) Handles _Liste.RunUserCode
+        ' The user code routines run on the open database; an unknown name runs nothing.
+        Try
+            Select Case Prozedur.Trim.ToLower
+                Case "createbeobachtungen"
+                    Call New clsUsercode().CreateBeobachtungen(_App)
+                Case "detectforms"
+                    Call New clsUsercode().DetectForms(_App)
+                Case Else
+                    _App.AddApplicationLog(cRegistryName, "_Liste_RunUserCode", "Unbekannte Prozedur", Prozedur)
+            End Select
+        Catch ex As Exception
+            ShowErrorMessage(ex, "Prozedur: " & Prozedur)
+        End Try
     End Sub
     Private Sub DoQueryDatumsbereich()
         Using QueryDialog As New NORNERIO.MultiBaseCS.Assistents.DevEx.frmAssiQueryDatumsbereich(Me.Application)

@@ -380,6 +380,9 @@ Partial Public Class frmRibbon
     If Datenbankname.Trim = "" Then Return ""
 
     Select Case Datenbankname.Trim.ToLower
+      Case "sqlite"
+        ' The SQLite test database of clsTestKonfiguration (created empty when missing).
+        ErmittleZielverbindung = SQLiteTestdatenbank()
       Case "oracle"
         ErmittleZielverbindung = clsTestKonfiguration.Pflichtwert("Oracle", clsTestKonfiguration.Oracle)
       Case "postgresql", "postgres"

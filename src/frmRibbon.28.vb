@@ -38,6 +38,10 @@ Partial Public Class frmRibbon
 
         VomAnwenderAbgebrochen = False
 
+        ' Without Windows services (Mono on Linux) there is neither the local SQL Server nor
+        ' LocalDB: the test run uses the SQLite test database of clsTestKonfiguration.
+        If Environment.OSVersion.Platform = PlatformID.Unix Then Return ErmittleZielverbindung("sqlite")
+
         Dim DienstController() As ServiceProcess.ServiceController
         DienstController = ServiceProcess.ServiceController.GetServices()
         For Each DienstSingle As ServiceProcess.ServiceController In DienstController

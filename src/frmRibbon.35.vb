@@ -538,21 +538,237 @@ Partial Public Class frmRibbon
 
 	Private Sub Importtest()
 
+		' The file goes through the program's import engine (clsImport). Success needs
+		' observations that really arrived in tblDaten.
+		TestlaufBeginnen("Importtest")
+		Try
+			If Not IO.File.Exists(_ImporttestDatei) Then
+				TestlaufBeenden(False, "Die Datei " & _ImporttestDatei & " wurde nicht gefunden.")
+				Return
+			End If
+			If _ImporttestGeaendert Then _Testlauf.Protokoll("-importtest-geaendert: Beobachtungen, deren GUID_Daten schon vorhanden ist, werden übersprungen und nicht geändert.")
+			If _ImporttestOhneBulk Then _Testlauf.Protokoll("-importtest-ohnebulk: Jede Zeile wird einzeln geschrieben, ohne gemeinsame Transaktion.")
+
+			Dim nVorher As Integer = TestlaufAnzahl("tblDaten")
+			If Not _ImporttestOhneFortschritt Then _Testlauf.Warten("Importtest: " & IO.Path.GetFileName(_ImporttestDatei))
+			Dim bOk As Boolean = TestlaufImport(_ImporttestDatei)
+			_Testlauf.WartenEnde()
+			Dim nNeu As Integer = TestlaufAnzahl("tblDaten") - nVorher
+
+			If bOk AndAlso nNeu > 0 Then
+				TestlaufBeenden(True, nNeu & " Beobachtungen aus " & _ImporttestDatei & " importiert, " & (nVorher + nNeu) & " in der Datenbank.")
+			ElseIf bOk Then
+				TestlaufBeenden(False, "Aus " & _ImporttestDatei & " wurde keine Beobachtung importiert.")
+			Else
+				TestlaufBeenden(False, "Der Import von " & _ImporttestDatei & " ist fehlgeschlagen.")
+			End If
+		Catch ex As Exception
+			_App.ShowErrorMessage(ex, "Importtest", True)
+			TestlaufBeenden(False, ex.Message)
+		End Try
+
 	End Sub
 
 	Private Sub Birdbasetest()
+
+		' The BirdBase file is imported as observations through the program's import. The
+		' avifauna/avinet variants (-birdbasetest-modus=) and the ringing centre
+		' (-birdbasetest-name=) are named in the log; this import does not tell them apart.
+		TestlaufBeginnen("Birdbasetest")
+		Try
+			If Not IO.File.Exists(_BirdbasetestDatei) Then
+				TestlaufBeenden(False, "Die Datei " & _BirdbasetestDatei & " wurde nicht gefunden.")
+				Return
+			End If
+			_Testlauf.Protokoll("Modus: " & If(String.IsNullOrWhiteSpace(_BirdbasetestModus), "-", _BirdbasetestModus) &
+								", Name: " & If(String.IsNullOrWhiteSpace(_BirdbasetestName), "-", _BirdbasetestName))
+
+			Dim nVorher As Integer = TestlaufAnzahl("tblDaten")
+			If Not _ImporttestOhneFortschritt Then _Testlauf.Warten("Birdbasetest: " & IO.Path.GetFileName(_BirdbasetestDatei))
+			Dim bOk As Boolean = TestlaufImport(_BirdbasetestDatei)
+			_Testlauf.WartenEnde()
+			Dim nNeu As Integer = TestlaufAnzahl("tblDaten") - nVorher
+
+			If bOk AndAlso nNeu > 0 Then
+				TestlaufBeenden(True, nNeu & " Beobachtungen aus " & _BirdbasetestDatei & " importiert.")
+			Else
+				TestlaufBeenden(False, "Aus " & _BirdbasetestDatei & " wurde keine Beobachtung importiert.")
+			End If
+		Catch ex As Exception
+			_App.ShowErrorMessage(ex, "Birdbasetest", True)
+			TestlaufBeenden(False, ex.Message)
+		End Try
 
 	End Sub
 
 	Private Sub Ortetest()
 
+		' Scenarios: "anlegen" writes -ortetest-anzahl= new places (clsOrt) and reads them back,
+		' "lesen" reads that many places of the database (with -ortetest-schreiben each is stored
+		' again and re-read), "alle" does both. -ortetest-herkunft logs the origins of the
+		' observations at the places read.
+		TestlaufBeginnen("Ortetest")
+		Try
+			Dim sSzenario As String = _OrtetestSzenario.Trim.ToLower
+			Dim nAnzahl As Integer = If(_OrtetestAnzahl > 0, _OrtetestAnzahl, 10)
+			Dim nFehler As Integer = 0
+			Dim oGelesen As New List(Of String)
+
+			If sSzenario <> "alle" AndAlso sSzenario <> "anlegen" AndAlso sSzenario <> "lesen" Then
+				TestlaufBeenden(False, "Unbekanntes Szenario """ & _OrtetestSzenario & """ (anlegen, lesen oder alle).")
+				Return
+			End If
+
+			If sSzenario = "alle" OrElse sSzenario = "anlegen" Then
+				For i As Integer = 1 To nAnzahl
+					Dim oOrt As New clsOrt(_App, "", False)
+					oOrt.Ortsbezeichnung = "Testlauf-Ort " & i
+					oOrt.SetNewOrt(7 + i / 1000, 51 + i / 1000, 4326, Nothing)
+					If Not oOrt.Store(True) Then
+						nFehler += 1
+						Continue For
+					End If
+					Dim oWieder As New clsOrt(_App, oOrt.GUID_Ort, True)
+					If oWieder.Ortsbezeichnung <> oOrt.Ortsbezeichnung OrElse Math.Abs(oWieder.xWGS84 - oOrt.xWGS84) > 0.000001 OrElse Math.Abs(oWieder.yWGS84 - oOrt.yWGS84) > 0.000001 Then
+						_Testlauf.Protokoll("FEHLER: Der Ort " & oOrt.GUID_Ort & " wurde anders gelesen, als er geschrieben wurde.", eProgressLogType.Error)
+						nFehler += 1
+					End If
+				Next
+				_Testlauf.Protokoll(nAnzahl & " Orte angelegt, " & nFehler & " Fehler.")
+			End If
+
+			If sSzenario = "alle" OrElse sSzenario = "lesen" Then
+				Dim dt As DataTable = _App.NetObjects.Access.GetDataSet(_App.Database.OLEDBConnection, "SELECT GUID_Ort FROM tblGeometrie WHERE Flag_Deleted=0 ORDER BY Ortsbezeichnung", 0, False, _App.Database.OLEDBTransaction, True, 0).Tables(0)
+				For Each oZeile As DataRow In dt.Rows
+					If oGelesen.Count >= nAnzahl Then Exit For
+					Dim oOrt As New clsOrt(_App, oZeile("GUID_Ort").ToString, Not _OrtetestSchreiben)
+					oGelesen.Add(oOrt.GUID_Ort)
+					If _OrtetestSchreiben Then
+						Dim sVorher As String = oOrt.Ortsbezeichnung
+						If Not oOrt.Store(True) OrElse New clsOrt(_App, oOrt.GUID_Ort, True).Ortsbezeichnung <> sVorher Then
+							_Testlauf.Protokoll("FEHLER: Der Ort " & oOrt.GUID_Ort & " ließ sich nicht unverändert zurückschreiben.", eProgressLogType.Error)
+							nFehler += 1
+						End If
+					End If
+				Next
+				_Testlauf.Protokoll(oGelesen.Count & " Orte gelesen" & If(_OrtetestSchreiben, " und zurückgeschrieben", "") & ".")
+			End If
+
+			If _OrtetestHerkunft AndAlso oGelesen.Count > 0 Then
+				Dim oParameter As New Dictionary(Of String, Object)
+				For i As Integer = 0 To oGelesen.Count - 1
+					oParameter.Add("@p" & i, oGelesen(i))
+				Next
+				Dim dtHerkunft As DataTable = _App.NetObjects.Access.GetDataTable(_App.Database.OLEDBConnection,
+					"SELECT COALESCE(tblHerkunft.Herkunft, '(ohne Herkunft)') AS Herkunft, COUNT(*) AS Anzahl FROM tblDaten LEFT JOIN tblHerkunft ON tblDaten.GUID_Herkunft = tblHerkunft.GUID_Herkunft WHERE tblDaten.GUID_Ort IN (" &
+					String.Join(", ", oParameter.Keys) & ") GROUP BY COALESCE(tblHerkunft.Herkunft, '(ohne Herkunft)')", oParameter, _App.Database.OLEDBTransaction)
+				For Each oZeile As DataRow In dtHerkunft.Rows
+					_Testlauf.Protokoll("Herkunft " & oZeile("Herkunft").ToString & ": " & oZeile("Anzahl").ToString & " Beobachtungen")
+				Next
+				If dtHerkunft.Rows.Count = 0 Then _Testlauf.Protokoll("An den gelesenen Orten gibt es keine Beobachtungen.")
+			End If
+
+			If nFehler = 0 Then
+				TestlaufBeenden(True, "Szenario " & sSzenario & " ohne Fehler, " & TestlaufAnzahl("tblGeometrie") & " Orte in der Datenbank.")
+			Else
+				TestlaufBeenden(False, "Szenario " & sSzenario & ": " & nFehler & " Fehler.")
+			End If
+		Catch ex As Exception
+			_App.ShowErrorMessage(ex, "Ortetest", True)
+			TestlaufBeenden(False, ex.Message)
+		End Try
+
 	End Sub
 
 	Private Sub Exporttest()
 
+		' All observations of the database are exported with the program's export engine
+		' (clsExport, test mode: fixed file, no assistant). The type comes from -exporttest-typ= (a
+		' name of eExportTypes), otherwise from the file extension. Success needs the written file.
+		TestlaufBeginnen("Exporttest")
+		Try
+			Dim eTyp As eExportTypes
+			If Not String.IsNullOrWhiteSpace(_ExporttestTyp) Then
+				If Not [Enum].TryParse(_ExporttestTyp.Trim, True, eTyp) Then
+					TestlaufBeenden(False, "Unbekannter Exporttyp """ & _ExporttestTyp & """.")
+					Return
+				End If
+			Else
+				Select Case IO.Path.GetExtension(_ExporttestDatei).ToLower
+					Case ".json" : eTyp = eExportTypes.JSON_Observations
+					Case ".xml" : eTyp = eExportTypes.XML_Observations
+					Case ".shp" : eTyp = eExportTypes.Shape_Observations
+					Case Else : eTyp = eExportTypes.Excel_Observations
+				End Select
+			End If
+			_Testlauf.Protokoll("Exporttyp " & eTyp.ToString & ", " & TestlaufAnzahl("tblDaten") & " Beobachtungen in der Datenbank")
+
+			If IO.File.Exists(_ExporttestDatei) Then IO.File.Delete(_ExporttestDatei)
+			If Not _ImporttestOhneFortschritt Then _Testlauf.Warten("Exporttest: " & IO.Path.GetFileName(_ExporttestDatei))
+			Dim oExport As New clsExport
+			oExport.Eigentuemer = Me
+			oExport.Application = _App
+			oExport.Type = eTyp
+			oExport.FileName = _ExporttestDatei
+			oExport.DataSourceMode = eDataSourceMode.Datenbank
+			oExport.IsShowExportLogsForm = False
+			oExport.Observations = _App.NetObjects.Functions.AllGUIDsToGUIDCollection(_App, Nothing)
+			Dim sAktion As String = ""
+			Dim bOk As Boolean = oExport.ShowAssistent() AndAlso oExport.StartExport(sAktion, True)
+			_Testlauf.WartenEnde()
+			If sAktion <> "" Then _Testlauf.Protokoll("Export: " & sAktion, eProgressLogType.Error)
+			' The export may give the file its own extension (e.g. .xlsx).
+			Dim sDatei As String = oExport.FileName
+
+			If bOk AndAlso IO.File.Exists(sDatei) AndAlso New IO.FileInfo(sDatei).Length > 0 Then
+				TestlaufBeenden(True, "Export nach " & sDatei & " geschrieben (" & New IO.FileInfo(sDatei).Length & " Bytes).")
+			Else
+				TestlaufBeenden(False, "Der Export nach " & sDatei & " ist fehlgeschlagen.")
+			End If
+		Catch ex As Exception
+			_App.ShowErrorMessage(ex, "Exporttest", True)
+			TestlaufBeenden(False, ex.Message)
+		End Try
+
 	End Sub
 
 	Private Sub Batchtest()
+
+		' Plans the export of all observations as batch jobs (worker items for the MultiBaseCS
+		' service) into the given file. The type comes from -exporttest-typ=, else Excel.
+		' Success needs the jobs stored in tblWorkerItems.
+		TestlaufBeginnen("Batchtest")
+		Try
+			Dim eTyp As eExportTypes = eExportTypes.Excel
+			If Not String.IsNullOrWhiteSpace(_ExporttestTyp) AndAlso Not [Enum].TryParse(_ExporttestTyp.Trim, True, eTyp) Then
+				TestlaufBeenden(False, "Unbekannter Exporttyp """ & _ExporttestTyp & """.")
+				Return
+			End If
+
+			Dim oExport As New clsExport
+			oExport.Eigentuemer = Me
+			oExport.Application = _App
+			oExport.Type = eTyp
+			oExport.FileName = _BatchtestDatei
+			oExport.Observations = _App.NetObjects.Functions.AllGUIDsToGUIDCollection(_App, Nothing)
+			If oExport.Observations Is Nothing OrElse oExport.Observations.GUIDs.Count = 0 Then
+				TestlaufBeenden(False, "Die Datenbank enthält keine Beobachtungen, die eingeplant werden könnten.")
+				Return
+			End If
+
+			Dim nVorher As Integer = TestlaufAnzahl("tblWorkerItems")
+			Dim bOk As Boolean = BatchExportAuftraegeAnlegen(oExport, eTyp)
+			Dim nNeu As Integer = TestlaufAnzahl("tblWorkerItems") - nVorher
+
+			If bOk AndAlso nNeu > 0 Then
+				TestlaufBeenden(True, nNeu & " Exportaufträge (" & eTyp.ToString & ") für " & oExport.Observations.GUIDs.Count & " Beobachtungen eingeplant.")
+			Else
+				TestlaufBeenden(False, "Die Exportaufträge konnten nicht eingeplant werden.")
+			End If
+		Catch ex As Exception
+			_App.ShowErrorMessage(ex, "Batchtest", True)
+			TestlaufBeenden(False, ex.Message)
+		End Try
 	End Sub
 
 #End Region
@@ -585,9 +801,55 @@ Partial Public Class frmRibbon
 
 	Private Sub Checktest()
 
+		' Checks the observations of the given MultiBaseCS database file with the program's data
+		' check (clsCheck_MBCS, external). Findings are logged; the run fails only when the file
+		' cannot be checked.
+		TestlaufBeginnen("Checktest")
+		Try
+			If Not IO.File.Exists(_ChecktestDatei) Then
+				TestlaufBeenden(False, "Die Datei " & _ChecktestDatei & " wurde nicht gefunden.")
+				Return
+			End If
+
+			Dim oCheck As New clsCheck_MBCS(_App)
+			oCheck.IsCheckInternDataBase = False
+			oCheck.FileName = _ChecktestDatei
+			If Not _ImporttestOhneFortschritt Then _Testlauf.Warten("Checktest: " & IO.Path.GetFileName(_ChecktestDatei))
+			Dim bOk As Boolean = oCheck.ShowAssistent() AndAlso oCheck.Do_CheckData()
+			_Testlauf.WartenEnde()
+			If Not bOk Then
+				TestlaufBeenden(False, "Die Datenbank " & _ChecktestDatei & " konnte nicht geprüft werden.")
+				Return
+			End If
+
+			Dim oAnzahl As Dictionary(Of String, Integer) = TryCast(oCheck.CheckData, Dictionary(Of String, Integer))
+			If oAnzahl IsNot Nothing Then
+				For Each oPaar As KeyValuePair(Of String, Integer) In oAnzahl
+					_Testlauf.Protokoll("Prüfung " & oPaar.Key & ": " & oPaar.Value & " Befunde")
+				Next
+			End If
+			For Each oZeile As DataRow In oCheck.ErrorsTable.Rows.Cast(Of DataRow).Take(20)
+				_Testlauf.Protokoll(oZeile("GUID_Daten").ToString & " " & oZeile("Fehler").ToString, eProgressLogType.Warning)
+			Next
+			TestlaufBeenden(True, "Datenbank " & _ChecktestDatei & " geprüft: " & oCheck.ErrorsTable.Rows.Count & " Befunde.")
+		Catch ex As Exception
+			_App.ShowErrorMessage(ex, "Checktest", True)
+			TestlaufBeenden(False, ex.Message)
+		End Try
+
 	End Sub
 
 	Private Sub Testlauf()
+
+		' The general test run of clsTestKlasse on the open database.
+		TestlaufBeginnen("Testlauf")
+		Try
+			Dim bOk As Boolean = _Testlauf.Ausfuehren(_App)
+			TestlaufBeenden(bOk, If(bOk, "Alle Teile ohne Fehler.", "Mindestens ein Teil ist fehlgeschlagen."))
+		Catch ex As Exception
+			_App.ShowErrorMessage(ex, "Testlauf", True)
+			TestlaufBeenden(False, ex.Message)
+		End Try
 
 	End Sub
 

@@ -326,7 +326,7 @@ Partial Public Class frmRibbon
                 Case clsMainRibbon.eMainFormMenues.AbfrageGeneratorAbfrageSpeichern : _Abfragegenerator?.Speichern()
                 Case clsMainRibbon.eMainFormMenues.AbfrageGeneratorAusDateiOeffnen : _Abfragegenerator?.Oeffnen()
                 Case clsMainRibbon.eMainFormMenues.AbfrageGeneratorAbfrageAlsDateiSpeichern : _Abfragegenerator?.DateiSpeichern()
-                Case clsMainRibbon.eMainFormMenues.AbfrageGeneratorAbfrageSQLanzeigen : _Abfragegenerator.IsShowSql = Not _Abfragegenerator.IsShowSql
+                Case clsMainRibbon.eMainFormMenues.AbfrageGeneratorAbfrageSQLanzeigen : If _Abfragegenerator IsNot Nothing Then _Abfragegenerator.IsShowSql = Not _Abfragegenerator.IsShowSql
                 Case clsMainRibbon.eMainFormMenues.AbfrageGeneratorAbfrageExcelExport : _Abfragegenerator?.ExportExcel()
 
                 ' ---- Gruppenansicht ----

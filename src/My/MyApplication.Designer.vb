@@ -44,7 +44,8 @@ Namespace My
                 If causes.Length > 0 Then causeText = "Ursache:" & vbCrLf & causes.ToString()
                 Dim ribbon As frmRibbon
                 If stackLines.Length > 0 Then
-                    lines = Split(stackLines.ToString(), vbCrLf)
+                    ' Under Mono a stack trace breaks its lines with vbLf only.
+                    lines = stackLines.ToString().Split({vbCrLf, vbLf}, StringSplitOptions.None)
                     stackLines.Clear()
                     For index As Integer = lines.GetUpperBound(0) To lines.GetLowerBound(0) Step -1
                         If lines(index).IndexOf("(") > 0 Then

@@ -21,6 +21,8 @@ Namespace My
 
         Private Sub MyApplication_Startup(sender As Object, e As StartupEventArgs) Handles Me.Startup
             If Type.GetType("Mono.Runtime") IsNot Nothing Then System.Windows.Forms.Application.AddMessageFilter(New WebView2Paint())
+            ' In an unattended test run no dialog of the library may wait for a click: it answers with its default button.
+            NORNERIO.Standard.Components.clsGlobalFunctions.IstUnbeaufsichtigt = mdlMain.IstUnbeaufsichtigterStart
             mdlMain.frmSplash = New frmSplashScreen()
             mdlMain.frmSplash.Show()
             mdlMain.frmSplash.Refresh()
@@ -36,6 +38,12 @@ Namespace My
 
         Private Sub MyApplication_UnhandledException(sender As Object, e As UnhandledExceptionEventArgs) Handles Me.UnhandledException
             e.ExitApplication = ShowErrorMessage(e.Exception)
+            ' An unattended test run cannot be asked whether to go on: the error is logged and the
+            ' run ends with exit code 1.
+            If mdlMain.IstUnbeaufsichtigterStart Then
+                mdlMain.frmRibbon?.Application?.AddTextLog("Testlauf", "ABBRUCH: Unbehandelter Fehler: " & e.Exception.Message, "")
+                Environment.Exit(1)
+            End If
         End Sub
 
     End Class

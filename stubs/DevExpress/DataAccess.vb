@@ -375,7 +375,7 @@ Namespace DevExpress.DataAccess.UI.Sql
             MinimizeBox = False
             ShowInTaskbar = False
 
-            Dim split As New SplitContainer With {.Dock = DockStyle.Fill, .SplitterDistance = 220}
+            Dim split As New SplitContainer With {.Dock = DockStyle.Fill}
             split.Panel1.Controls.Add(_tables)
             split.Panel1.Controls.Add(New Label With {.Text = "Tabelle oder Sicht:", .Dock = DockStyle.Top, .Height = 18})
             split.Panel2.Controls.Add(_columns)
@@ -407,6 +407,7 @@ Namespace DevExpress.DataAccess.UI.Sql
             Controls.Add(split)
             Controls.Add(filter)
             Controls.Add(buttons)
+            AddHandler Load, Sub() split.SplitterDistance = split.Width \ 2
 
             _tables.Items.AddRange(schema.Tables.Keys.ToArray())
             AddHandler _tables.SelectedIndexChanged, Sub() ShowColumns()

@@ -289,8 +289,15 @@ Namespace DevExpress.XtraGrid.Views.Grid
 
         Public Sub BestFitColumns()
             If Dgv Is Nothing Then Return
+            ' Measures the header and at most BestFitMaxRowCount rows (Mono's GetPreferredWidth answers 0).
+            Dim n = If(BestFitMaxRowCount < 0, Dgv.Rows.Count, Math.Min(BestFitMaxRowCount, Dgv.Rows.Count))
             For Each c As DataGridViewColumn In Dgv.Columns
-                If c.Visible AndAlso c.AutoSizeMode <> DataGridViewAutoSizeColumnMode.Fill Then c.Width = Math.Min(400, c.GetPreferredWidth(DataGridViewAutoSizeColumnMode.DisplayedCells, True))
+                If Not c.Visible OrElse c.AutoSizeMode = DataGridViewAutoSizeColumnMode.Fill Then Continue For
+                Dim w = TextRenderer.MeasureText(c.HeaderText, Dgv.Font).Width
+                For r = 0 To n - 1
+                    w = Math.Max(w, TextRenderer.MeasureText(Convert.ToString(Dgv.Rows(r).Cells(c.Index).Value), Dgv.Font).Width)
+                Next
+                c.Width = Math.Min(400, w + 12)
             Next
         End Sub
 
