@@ -53,6 +53,24 @@ Public Class EingabeTests
     End Sub
 
     <Fact>
+    Public Sub Suchfeld_FindetEineBeobachtungNachIDUndGUID()
+        Dim App = P.Hauptfenster.Application
+        Dim sGUID As String = "{" & Guid.NewGuid.ToString.ToUpperInvariant & "}"
+        App.NetObjects.Access.ExecuteNonQuery(App.Database.OLEDBConnection, "INSERT INTO tblDaten (GUID_Daten, ID_Art, Datum, Anzahl, Flag_Deleted) VALUES (@p0, 1, @p1, 1, 0)",
+                                              New Dictionary(Of String, Object) From {{"@p0", sGUID}, {"@p1", New Date(2026, 4, 1)}})
+        Dim nID As Integer = CInt(App.Database.DLookup("ID_Daten", "tblDaten", "GUID_Daten = '" & sGUID & "'"))
+        P.Klicke(clsEnums.eMenus.Eingabe)
+        Dim Eingabe As Object = P.Rufe("get__Eingabe")
+
+        Assert.True(CBool(P.Rufe("SearchData", " " & nID & " ")))
+        Assert.Equal(nID, CInt(Eingabe.ID_Daten))
+        ' a GUID is found in any spelling: lower case and without braces
+        P.Rufe("Eingabe_New", CInt(clsEnums.eKategorie.Voegel), 0, 0)
+        Assert.True(CBool(P.Rufe("SearchData", sGUID.Trim("{"c, "}"c).ToLowerInvariant)))
+        Assert.Equal(nID, CInt(Eingabe.ID_Daten))
+    End Sub
+
+    <Fact>
     Public Sub FehlendePflichtfelder_WerdenNichtGespeichert()
         Dim nVorher As Integer = Anzahl()
         P.Rufe("Eingabe_New", CInt(clsEnums.eKategorie.Voegel), 0, 0)
