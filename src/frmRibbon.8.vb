@@ -88,7 +88,7 @@ Partial Public Class frmRibbon
 
                         Dim PreventTimerExpand As Boolean = False
 
-                        .MaxListCount = 100
+                        .MaxListCount = _Max_Count_Liste
 
                         ' The stored filter defaults to "WHERE ". Trim drops the trailing space.
                         .FilterText = _App.NetObjects.Registry.Get34uFormSetting(_App.Version.AppTitle, "UserControls.Beobachtungen_List", "FilterText", "WHERE ").Trim

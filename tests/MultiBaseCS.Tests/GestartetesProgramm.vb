@@ -22,6 +22,8 @@ Public Class GestartetesProgramm
         ' The runner's own arguments name no database: the file goes where the command line's would.
         GetType(Global.MultiBaseCS.frmRibbon).GetField("_ConnectionDataBase", BindingFlags.NonPublic Or BindingFlags.Instance).SetValue(Hauptfenster, Datei)
         Gestartet = Hauptfenster.PrepareStart()
+        ' the main window is shown, as My.Application does after a successful PrepareStart
+        If Gestartet Then Hauptfenster.Show()
         ' From here on the program's messages go to its text log instead of waiting for a click.
         Hauptfenster.Application.TestLaufUnbeaufsichtigt = True
     End Sub

@@ -25,15 +25,20 @@ Public Class ListeTests
         End Get
     End Property
 
-    <Fact>
-    Public Sub Liste_ZeigtDieBeobachtungenBisZurZeilengrenze()
-        P.Klicke(clsEnums.eMenus.Liste)
-        Assert.Equal("100 von 150 Beobachtungen", CStr(Liste.TrefferText))
-
-        ' the row limit «1.000» of the ribbon's drop button
+    Private Sub Zeilengrenze(Wert As Integer)
         Dim Grenze = CType(P.Rufe("get__MainRibbon"), Global.MultiBaseCS.clsMainRibbon).Liste_MaxListDropButton
-        Grenze.ItemLinks.Cast(Of DevExpress.XtraBars.BarItemLink).First(Function(l) Equals(l.Item.Tag, 1000)).Item.PerformClick()
+        Grenze.ItemLinks.Cast(Of DevExpress.XtraBars.BarItemLink).First(Function(l) Equals(l.Item.Tag, Wert)).Item.PerformClick()
+    End Sub
+
+    <Fact>
+    Public Sub Liste_ZeigtDieBeobachtungenBisZurGewaehltenZeilengrenze()
+        ' a limit chosen before the list is opened holds when it opens
+        Zeilengrenze(1000)
+        P.Klicke(clsEnums.eMenus.Liste)
         Assert.Equal("150 von 150 Beobachtungen", CStr(Liste.TrefferText))
+
+        Zeilengrenze(100)
+        Assert.Equal("100 von 150 Beobachtungen", CStr(Liste.TrefferText))
     End Sub
 
 End Class
