@@ -200,8 +200,8 @@ Partial Public Class frmRibbon
       Dim bSuccess = _Eingabe?.Beobachtung_Store(False, Meldung)
 
       ' Wenn der Anwender Speichervorgang selber abbricht, wird keine Meldung ausgegeben
-      If Not bSuccess.Value AndAlso Not Meldung = "" Then
-        ZeigeMeldung("Die Beobachtung konnte nicht gespeichert werden", Meldung, Microsoft.Samples.TaskDialogIcon.Warning, Microsoft.Samples.TaskDialogCommonButtons.Ok)
+      If Not bSuccess.Value Then
+        If Not Meldung = "" Then ZeigeMeldung("Die Beobachtung konnte nicht gespeichert werden", Meldung, Microsoft.Samples.TaskDialogIcon.Warning, Microsoft.Samples.TaskDialogCommonButtons.Ok)
       Else
         _Eingabe?.Beobachtung_Copy()
       End If
