@@ -453,6 +453,8 @@ Partial Public Class frmRibbon
 
                         ' The filter is applied only if the module switch actually took effect.
                         If NavBarControlEx.SelectedPage = UserControls.ShortcutBar.eModule.Abfragegenerator Then
+                            ' The list module may not be open yet (an import from the start page): it is initialised first.
+                            If Not Init_Modul(UserControls.ShortcutBar.eModule.Datensaetze_Kategorien, True) Then Return True
                             _Liste.SetFilter(clsBeobachtungenList.eFilterModus.eFilterModusImport, "", "", "")
                         End If
                     End If

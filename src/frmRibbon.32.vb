@@ -517,6 +517,8 @@ Partial Public Class frmRibbon
                 Datatable = _App.Database.GetDataset("SELECT TO_NUMBER(TO_CHAR(DATEIMPORT,'YYYY')) AS Jahr FROM tblImporte WHERE NOT DATEIMPORT IS NULL GROUP BY TO_NUMBER(TO_CHAR(DATEIMPORT,'YYYY')) ORDER BY TO_NUMBER(TO_CHAR(DATEIMPORT,'YYYY'))").Tables(0)
             Case eDBMS.PostgreSQL
                 Datatable = _App.Database.GetDataset("SELECT date_part('year', DateImport) AS Jahr FROM tblImporte WHERE NOT DateImport IS NULL GROUP BY date_part('year', DateImport) ORDER BY date_part('year', DateImport)").Tables(0)
+            Case eDBMS.SQLiteDB
+                Datatable = _App.Database.GetDataset("SELECT CAST(strftime('%Y', DateImport) AS INTEGER) AS Jahr FROM tblImporte WHERE NOT DateImport IS NULL GROUP BY 1 ORDER BY 1").Tables(0)
             Case Else
                 Datatable = _App.Database.GetDataset("SELECT YEAR(DateImport) AS Jahr FROM tblImporte WHERE NOT DateImport IS NULL GROUP BY YEAR(DateImport) ORDER BY YEAR(DateImport)").Tables(0)
         End Select

@@ -19,7 +19,7 @@ Namespace Global.NORNERIO.MultiBaseCS.BaseClasses
         Private Sub ZeigeLog(Datei As String, Titel As String)
             Dim sPfad As String = Path.Combine(LogFolder, Datei)
             If Not File.Exists(sPfad) Then
-                MessageBox.Show(MainWindow, "Das " & Titel & " ist leer.", _App.Version.AppTitle, MessageBoxButtons.OK, MessageBoxIcon.Information)
+                _App.ShowTaskDialog(MainWindow, _App.Version.AppTitle, "Das " & Titel & " ist leer.", Microsoft.Samples.TaskDialogIcon.Information)
                 Return
             End If
             Dim lZeilen As String() = File.ReadAllLines(sPfad)
@@ -44,7 +44,7 @@ Namespace Global.NORNERIO.MultiBaseCS.BaseClasses
             sb.AppendLine("Laufzeit: " & If(Type.GetType("Mono.Runtime") IsNot Nothing, "Mono ", ".NET Framework ") & Environment.Version.ToString & ", " & Environment.OSVersion.ToString)
             sb.AppendLine("Programmordner: " & _App.Version.AppPath)
             If _App.Database.OLEDBConnection IsNot Nothing Then sb.AppendLine("Datenbank: " & _App.Database.DataBaseNameWithInstance & " (" & _App.Database.DBMSText & ")")
-            MessageBox.Show(MainWindow, sb.ToString, "Info über " & _App.Version.AppTitle, MessageBoxButtons.OK, MessageBoxIcon.Information)
+            _App.ShowTaskDialog(MainWindow, "Info über " & _App.Version.AppTitle, sb.ToString, Microsoft.Samples.TaskDialogIcon.Information)
         End Sub
 
         ''' <summary>Writes the list of the loaded program components (assemblies with versions and paths) to a text file.</summary>
@@ -62,7 +62,7 @@ Namespace Global.NORNERIO.MultiBaseCS.BaseClasses
                 sb.AppendLine(a.GetName.Name & vbTab & a.GetName.Version.ToString & vbTab & sOrt)
             Next
             File.WriteAllText(sDatei, sb.ToString, Text.Encoding.UTF8)
-            MessageBox.Show(MainWindow, "Die Liste der Softwarekomponenten wurde gespeichert:" & vbNewLine & sDatei, _App.Version.AppTitle, MessageBoxButtons.OK, MessageBoxIcon.Information)
+            _App.ShowTaskDialog(MainWindow, _App.Version.AppTitle, "Die Liste der Softwarekomponenten wurde gespeichert:" & vbNewLine & sDatei, Microsoft.Samples.TaskDialogIcon.Information)
         End Sub
 
         ''' <summary>Opens the web form for reporting a species missing from the reference lists.</summary>
@@ -89,7 +89,7 @@ Namespace Global.NORNERIO.MultiBaseCS.BaseClasses
                 Process.Start(New ProcessStartInfo(URL) With {.UseShellExecute = True})
             Catch ex As Exception
                 _App.AddErrorLog(ex.Message, "clsApplication_System", "System", "OeffneAdresse", 0, 0, URL, False)
-                MessageBox.Show(MainWindow, "Die Seite konnte nicht geöffnet werden:" & vbNewLine & URL, _App.Version.AppTitle, MessageBoxButtons.OK, MessageBoxIcon.Information)
+                _App.ShowTaskDialog(MainWindow, _App.Version.AppTitle, "Die Seite konnte nicht geöffnet werden:" & vbNewLine & URL, Microsoft.Samples.TaskDialogIcon.Information)
             End Try
         End Sub
 
@@ -101,7 +101,7 @@ Namespace Global.NORNERIO.MultiBaseCS.BaseClasses
         Public Sub ShowInfo()
             Dim oOwner As Form = _App.System.MainWindow
             If _Connection Is Nothing Then
-                MessageBox.Show(oOwner, "Es besteht keine Datenbankverbindung.", _App.Version.AppTitle, MessageBoxButtons.OK, MessageBoxIcon.Information)
+                _App.ShowTaskDialog(oOwner, _App.Version.AppTitle, "Es besteht keine Datenbankverbindung.", Microsoft.Samples.TaskDialogIcon.Information)
                 Return
             End If
             Dim sb As New Text.StringBuilder
@@ -111,7 +111,7 @@ Namespace Global.NORNERIO.MultiBaseCS.BaseClasses
             For Each t In {Tuple.Create("tblDaten", "Beobachtungen"), Tuple.Create("tblGeometrie", "Orte"), Tuple.Create("tblArten", "Arten"), Tuple.Create("tblBeobachter", "Beobachter"), Tuple.Create("tblImporte", "Importe")}
                 sb.AppendLine(t.Item2 & ": " & _App.NetObjects.Access.DCount(_Connection, "*", t.Item1, "", CommandTimeOut, OLEDBTransaction, False))
             Next
-            MessageBox.Show(oOwner, sb.ToString, "Datenbank-Info", MessageBoxButtons.OK, MessageBoxIcon.Information)
+            _App.ShowTaskDialog(oOwner, "Datenbank-Info", sb.ToString, Microsoft.Samples.TaskDialogIcon.Information)
         End Sub
 
     End Class

@@ -110,7 +110,7 @@ Namespace Global.NORNERIO.MultiBaseCS.BaseClasses
                 Process.Start(New ProcessStartInfo(sURL) With {.UseShellExecute = True})
             Catch ex As Exception
                 _App.AddErrorLog(ex.Message, "clsApplication_System", "System", "ShowHelp", 0, 0, sURL, False)
-                MessageBox.Show(MainWindow, "Die Hilfe konnte nicht geöffnet werden:" & vbNewLine & sURL, _App.Version.AppTitle, MessageBoxButtons.OK, MessageBoxIcon.Information)
+                _App.ShowTaskDialog(MainWindow, _App.Version.AppTitle, "Die Hilfe konnte nicht geöffnet werden:" & vbNewLine & sURL, Microsoft.Samples.TaskDialogIcon.Information)
             End Try
         End Sub
 

@@ -82,8 +82,8 @@ Namespace Global.NORNERIO.MultiBaseCS.BaseClasses
                 oTask?.Finish()
             End Try
             If IsShowResult Then
-                MessageBox.Show(Eigentuemer, If(lFehler.Count = 0, "Die Datenpflege wurde abgeschlossen.", "Bei der Datenpflege sind Fehler aufgetreten:" & vbNewLine & String.Join(vbNewLine, lFehler)),
-                                _App.Version.AppTitle, MessageBoxButtons.OK, If(lFehler.Count = 0, MessageBoxIcon.Information, MessageBoxIcon.Warning))
+                _App.ShowTaskDialog(Eigentuemer, _App.Version.AppTitle, If(lFehler.Count = 0, "Die Datenpflege wurde abgeschlossen.", "Bei der Datenpflege sind Fehler aufgetreten:" & vbNewLine & String.Join(vbNewLine, lFehler)),
+                                    If(lFehler.Count = 0, Microsoft.Samples.TaskDialogIcon.Information, Microsoft.Samples.TaskDialogIcon.Warning))
             End If
             _App.OnDataMaintenanceDone()
             Return lFehler.Count = 0

@@ -358,7 +358,9 @@ Namespace Global.NORNERIO.MultiBaseCS.Interfaces
                     If System.Text.Encoding.ASCII.GetString(Kopf, 0, 15) <> "SQLite format 3" Then Fehler = "Die Datei " & Datei & " ist keine MultiBaseCS-Datenbank."
                 End If
                 If Fehler <> "" Then
-                    MessageBox.Show(Eigentuemer, Fehler, AppTitle, MessageBoxButtons.OK, MessageBoxIcon.Warning)
+                    ' the program's dialog of the main window (the only caller), else the library's
+                    Dim oApp = TryCast(Eigentuemer, Global.MultiBaseCS.frmRibbon)?.Application
+                    If oApp IsNot Nothing Then oApp.ShowTaskDialog(Eigentuemer, AppTitle, Fehler, Microsoft.Samples.TaskDialogIcon.Warning) Else NORNERIO.Standard.Components.clsGlobalFunctions.ShowTaskDialog(Eigentuemer, AppTitle, Fehler, Microsoft.Samples.TaskDialogIcon.Warning)
                     Return Nothing
                 End If
             Next

@@ -82,9 +82,9 @@ Namespace Global.NORNERIO.MultiBaseCS.BaseClasses
             If HasError OrElse Not IsNewer OrElse _App.TestLauf OrElse _App.TestLaufUnbeaufsichtigt Then Return
             Dim Text As String = "Die Version " & NewVersion & " von " & _App.Version.AppTitle & " ist verfügbar (installiert: " & _App.Version.Version & ")."
             If DownloadURL = "" Then
-                MessageBox.Show(_App.System.MainWindow, Text, _App.Version.AppTitle, MessageBoxButtons.OK, MessageBoxIcon.Information)
-            ElseIf MessageBox.Show(_App.System.MainWindow, Text & vbNewLine & vbNewLine & "Möchten Sie die neue Version jetzt herunterladen?",
-                                   _App.Version.AppTitle, MessageBoxButtons.YesNo, MessageBoxIcon.Information) = DialogResult.Yes Then
+                _App.ShowTaskDialog(_App.System.MainWindow, _App.Version.AppTitle, Text, Microsoft.Samples.TaskDialogIcon.Information)
+            ElseIf _App.ShowTaskDialog(_App.System.MainWindow, _App.Version.AppTitle, Text & vbNewLine & vbNewLine & "Möchten Sie die neue Version jetzt herunterladen?",
+                                       Microsoft.Samples.TaskDialogIcon.Information, "", Microsoft.Samples.TaskDialogCommonButtons.Yes Or Microsoft.Samples.TaskDialogCommonButtons.No) = NORNERIO.Standard.Components.clsGlobalFunctions.AKTaskDialogCommonButtons.Yes Then
                 Try
                     Process.Start(New ProcessStartInfo(DownloadURL) With {.UseShellExecute = True})
                 Catch ex As Exception
@@ -123,7 +123,7 @@ Namespace Global.NORNERIO.MultiBaseCS.BaseClasses
             If Not Export.ShowAssistent() Then Return False
             Dim Fehler As String = ""
             If Not Export.StartExport(Fehler, False) Then
-                MessageBox.Show(Eigentuemer, Fehler, "Herausgabe", MessageBoxButtons.OK, MessageBoxIcon.Warning)
+                Application.ShowTaskDialog(Eigentuemer, "Herausgabe", Fehler, Microsoft.Samples.TaskDialogIcon.Warning)
                 Return False
             End If
             Application.AddApplicationLog("clsHerausgabe", "Start", "Herausgabe", Empfaenger & ": " & Export.FileName)

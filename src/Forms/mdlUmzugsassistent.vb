@@ -10,30 +10,30 @@ Namespace Global.NORNERIO.MultiBaseCS.Assistents
             Dim Quelle As String = CStr(If(oApp.Database.DataBasePath, ""))
             Dim con = TryCast(oApp.Database.OLEDBConnection, System.Data.SQLite.SQLiteConnection)
             If con Is Nothing OrElse Quelle = "" Then
-                MessageBox.Show(oApp.System.MainWindow, "Der Umzug ist nur für Datenbankdateien (SQLite) möglich. Serverdatenbanken werden mit den Werkzeugen des Datenbankservers umgezogen.",
-                                "Umzug der Datenbank", MessageBoxButtons.OK, MessageBoxIcon.Information)
+                oApp.ShowTaskDialog(oApp.System.MainWindow, "Umzug der Datenbank", "Der Umzug ist nur für Datenbankdateien (SQLite) möglich. Serverdatenbanken werden mit den Werkzeugen des Datenbankservers umgezogen.",
+                                   Microsoft.Samples.TaskDialogIcon.Information)
                 Return
             End If
             Using dlg As New FolderBrowserDialog With {.Description = "Zielordner für die Datenbank " & IO.Path.GetFileName(Quelle)}
                 If dlg.ShowDialog(oApp.System.MainWindow) <> DialogResult.OK Then Return
                 Dim Ziel As String = IO.Path.Combine(dlg.SelectedPath, IO.Path.GetFileName(Quelle))
                 If IO.Path.GetFullPath(Ziel).Equals(IO.Path.GetFullPath(Quelle), StringComparison.OrdinalIgnoreCase) Then
-                    MessageBox.Show(oApp.System.MainWindow, "Der Zielordner ist der Ordner der geöffneten Datenbank.", "Umzug der Datenbank", MessageBoxButtons.OK, MessageBoxIcon.Warning)
+                    oApp.ShowTaskDialog(oApp.System.MainWindow, "Umzug der Datenbank", "Der Zielordner ist der Ordner der geöffneten Datenbank.", Microsoft.Samples.TaskDialogIcon.Warning)
                     Return
                 End If
-                If IO.File.Exists(Ziel) AndAlso MessageBox.Show(oApp.System.MainWindow, "Die Datei " & Ziel & " ist schon vorhanden. Überschreiben?", "Umzug der Datenbank",
-                                                                MessageBoxButtons.YesNo, MessageBoxIcon.Question) <> DialogResult.Yes Then Return
+                If IO.File.Exists(Ziel) AndAlso oApp.ShowTaskDialog(oApp.System.MainWindow, "Umzug der Datenbank", "Die Datei " & Ziel & " ist schon vorhanden. Überschreiben?",
+                                                                    Microsoft.Samples.TaskDialogIcon.Information, "", Microsoft.Samples.TaskDialogCommonButtons.Yes Or Microsoft.Samples.TaskDialogCommonButtons.No) <> NORNERIO.Standard.Components.clsGlobalFunctions.AKTaskDialogCommonButtons.Yes Then Return
                 Try
                     If IO.File.Exists(Ziel) Then IO.File.Delete(Ziel)
                     Using ZielCon As New System.Data.SQLite.SQLiteConnection("Data Source=" & Ziel)
                         ZielCon.Open()
                         con.BackupDatabase(ZielCon, "main", "main", -1, Nothing, 0)
                     End Using
-                    MessageBox.Show(oApp.System.MainWindow, "Die Datenbank wurde nach " & Ziel & " kopiert. Öffnen Sie sie auf dem neuen Rechner über »Datenbank öffnen«.",
-                                    "Umzug der Datenbank", MessageBoxButtons.OK, MessageBoxIcon.Information)
+                    oApp.ShowTaskDialog(oApp.System.MainWindow, "Umzug der Datenbank", "Die Datenbank wurde nach " & Ziel & " kopiert. Öffnen Sie sie auf dem neuen Rechner über »Datenbank öffnen«.",
+                                       Microsoft.Samples.TaskDialogIcon.Information)
                 Catch ex As Exception
                     oApp.AddErrorLog(ex.Message, "MultiBaseCS", "mdlUmzugsassistent", "StartUmzugsassistent", 0, 0, Ziel, False)
-                    MessageBox.Show(oApp.System.MainWindow, "Die Datenbank konnte nicht kopiert werden: " & ex.Message, "Umzug der Datenbank", MessageBoxButtons.OK, MessageBoxIcon.Warning)
+                    oApp.ShowTaskDialog(oApp.System.MainWindow, "Umzug der Datenbank", "Die Datenbank konnte nicht kopiert werden: " & ex.Message, Microsoft.Samples.TaskDialogIcon.Warning)
                 End Try
             End Using
         End Sub

@@ -436,7 +436,7 @@ Public Class ctlEingabe
 
     ''' <summary>Moves the observation to the recycle bin (Flag_Deleted = 1) after asking, then shows the last one.</summary>
     Public Sub Beobachtung_Delete()
-        If Beobachtung_IsNew OrElse Not Frage(Me, "Beobachtung " & _ID_Daten.ToString & " löschen?") Then Return
+        If Beobachtung_IsNew OrElse Not Frage(Me, "Beobachtung " & _ID_Daten.ToString & " löschen?", Application) Then Return
         ExecSQL(Application, "UPDATE tblDaten SET Flag_Deleted = 1 WHERE ID_Daten = @p0", _ID_Daten)
         _Bookmarks.Remove(_ID_Daten)
         RaiseEvent BeobachtungStored()

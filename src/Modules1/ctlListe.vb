@@ -277,7 +277,7 @@ Public Class ctlListe
     ''' <summary>Moves the selected observations to the recycle bin (Flag_Deleted = 1) after asking.</summary>
     Public Sub DeleteSelected()
         Dim items = SelectedListItems
-        If items Is Nothing OrElse Not Frage(Me, items.Count.ToString & " Beobachtung(en) löschen?") Then Return
+        If items Is Nothing OrElse Not Frage(Me, items.Count.ToString & " Beobachtung(en) löschen?", Application) Then Return
         For Each b In items
             ExecSQL(Application, "UPDATE tblDaten SET Flag_Deleted = 1 WHERE GUID_Daten = @p0", b.ToString)
         Next

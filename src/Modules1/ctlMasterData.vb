@@ -69,9 +69,10 @@ Public Class ctlMasterData
         End Set
     End Property
 
+    ''' <summary>The master data shown; without a table (e.g. the overview of the types) an empty one, whose name is "".</summary>
     Public ReadOnly Property Data As clsMasterDataInfo
         Get
-            Return _Data
+            Return If(_Data, New clsMasterDataInfo With {.MasterDataNameEx = ""})
         End Get
     End Property
 
@@ -165,7 +166,7 @@ Public Class ctlMasterData
                 Grid.Columns(0).ReadOnly = True
                 SQLFilterLabel.Text = "WHERE " & w.Replace("@p0", _ID_Kategorie.ToString)
             Catch ex As Exception
-                MessageBox.Show(Me, "Die Stammdaten konnten nicht geladen werden." & vbCrLf & ex.Message, "Stammdaten", MessageBoxButtons.OK, MessageBoxIcon.Warning)
+                Application.ShowTaskDialog(Me, "Stammdaten", "Die Stammdaten konnten nicht geladen werden.", Microsoft.Samples.TaskDialogIcon.Warning, ex.Message)
                 Throw
             End Try
         End If
@@ -247,7 +248,7 @@ Public Class ctlMasterData
     ''' <summary>Deletes the selected items from the table after asking.</summary>
     Public Sub DeleteSelected()
         Dim rows = SelectedRows()
-        If rows.Count = 0 OrElse Not Frage(Me, rows.Count.ToString & " Einträge löschen?") Then Return
+        If rows.Count = 0 OrElse Not Frage(Me, rows.Count.ToString & " Einträge löschen?", Application) Then Return
         For Each r In rows
             r.Delete()
         Next
@@ -352,7 +353,7 @@ Public Class ctlMasterData
                     If _Data.TableName = "tblGeometrie" Then RaiseEvent ShowInMapView(SelectedValues("GUID_Ort", "|", False).Split("|"c).ToList)
             End Select
         Catch ex As Exception
-            MessageBox.Show(Me, ex.Message, "Stammdaten", MessageBoxButtons.OK, MessageBoxIcon.Warning)
+            Application.ShowTaskDialog(Me, "Stammdaten", ex.Message, Microsoft.Samples.TaskDialogIcon.Warning)
         End Try
     End Sub
 

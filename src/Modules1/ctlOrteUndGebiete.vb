@@ -159,7 +159,7 @@ Public Class ctlOrteUndGebiete
             RaiseEvent RefreshButtons()
             Return True
         Catch ex As Exception
-            MessageBox.Show(Me, "Die Orte konnten nicht geladen werden." & vbCrLf & ex.Message, Caption, MessageBoxButtons.OK, MessageBoxIcon.Warning)
+            Application.ShowTaskDialog(Me, Caption, "Die Orte konnten nicht geladen werden.", Microsoft.Samples.TaskDialogIcon.Warning, ex.Message)
             Return False
         Finally
             RaiseEvent CloseWaitBar()
@@ -190,7 +190,7 @@ Public Class ctlOrteUndGebiete
     ''' <summary>Marks the selected places as deleted after asking.</summary>
     Public Sub Ort_Delete()
         Dim guids = SelectedValues("GUID_Ort", "|", False)
-        If guids = "" OrElse Not Frage(Me, "Ausgewählte Orte löschen?") Then Return
+        If guids = "" OrElse Not Frage(Me, "Ausgewählte Orte löschen?", Application) Then Return
         For Each g In guids.Split("|"c)
             ExecSQL(Application, "UPDATE tblGeometrie SET Flag_Deleted = 1 WHERE GUID_Ort = @p0", g)
         Next

@@ -220,7 +220,7 @@ Public Class ctlReferenzEditor
             If d.ShowDialog(Me) <> DialogResult.OK Then Return
             Dim other As New clsReferenzEditor(_App)
             other.DataBase_SetDataBasePath(d.FileName)
-            If Not other.DataBase_IsReferenzDB() Then MessageBox.Show(Me, "Die Datei enthält keine Artenliste.", "Import") : Return
+            If Not other.DataBase_IsReferenzDB() Then _App.ShowTaskDialog(Me, "Import", "Die Datei enthält keine Artenliste.", Microsoft.Samples.TaskDialogIcon.None) : Return
             MergeArten(other.Arten(0))
             other.DataBase.Connection.Dispose()
         End Using

@@ -79,7 +79,7 @@ Public Class ctlRegionen
     ''' <summary>Marks the selected region as deleted after asking.</summary>
     Public Sub DeleteSelected()
         Dim g = SelectedValues("GUID_Region")
-        If g Is Nothing OrElse Not Frage(Me, "Region «" & CStr(SelectedValues("Region")) & "» löschen?") Then Return
+        If g Is Nothing OrElse Not Frage(Me, "Region «" & CStr(SelectedValues("Region")) & "» löschen?", Application) Then Return
         ExecSQL(Application, "UPDATE tblRegionen SET Flag_Deleted = 1 WHERE GUID_Region = @p0", g)
         RefreshList()
     End Sub

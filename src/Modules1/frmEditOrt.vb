@@ -46,7 +46,7 @@ Public Class frmEditOrt
 
     Private Sub btnOK_Click(sender As Object, e As EventArgs) Handles btnOK.Click
         If txtName.Text.Trim = "" Then
-            MessageBox.Show(Me, "Bitte eine Bezeichnung eingeben.", Text, MessageBoxButtons.OK, MessageBoxIcon.Information)
+            _App.ShowTaskDialog(Me, Text, "Bitte eine Bezeichnung eingeben.", Microsoft.Samples.TaskDialogIcon.Information)
             Return
         End If
         ExecSQL(_App, "UPDATE tblGeometrie SET Ortsbezeichnung = @p0, ID_Ortstyp = @p1, xWGS84 = @p2, yWGS84 = @p3, Bemerkung = @p4 WHERE GUID_Ort = @p5",

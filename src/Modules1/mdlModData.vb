@@ -65,8 +65,8 @@ Friend Module mdlModData
     End Sub
 
     ''' <summary>Asks a yes/no question.</summary>
-    Public Function Frage(owner As Control, text As String) As Boolean
-        Return MessageBox.Show(owner, text, "MultiBaseCS", MessageBoxButtons.YesNo, MessageBoxIcon.Question) = DialogResult.Yes
+    Public Function Frage(owner As Control, text As String, App As clsApplication) As Boolean
+        Return App.ShowTaskDialog(owner, "MultiBaseCS", text, Microsoft.Samples.TaskDialogIcon.Information, "", Microsoft.Samples.TaskDialogCommonButtons.Yes Or Microsoft.Samples.TaskDialogCommonButtons.No) = NORNERIO.Standard.Components.clsGlobalFunctions.AKTaskDialogCommonButtons.Yes
     End Function
 
     ''' <summary>Lets the user pick a row of a table (Nothing when cancelled); the first column is the value.</summary>

@@ -374,7 +374,7 @@ Namespace Global.NORNERIO.MultiBaseCS.Forms
 
         ''' <summary>Deletes all entries of the correction list after asking.</summary>
         Public Sub ClearKorrekturliste()
-            If MessageBox.Show(Me, "Sollen alle Einträge der Korrekturliste gelöscht werden?", "Korrekturliste leeren", MessageBoxButtons.YesNo, MessageBoxIcon.Question) <> DialogResult.Yes Then Return
+            If _App.ShowTaskDialog(Me, "Korrekturliste leeren", "Sollen alle Einträge der Korrekturliste gelöscht werden?", Microsoft.Samples.TaskDialogIcon.Information, "", Microsoft.Samples.TaskDialogCommonButtons.Yes Or Microsoft.Samples.TaskDialogCommonButtons.No) <> NORNERIO.Standard.Components.clsGlobalFunctions.AKTaskDialogCommonButtons.Yes Then Return
             Hinweis("Korrekturliste", clsModulDaten.Ausfuehren(_App, "DELETE FROM tblKorrekturElemente") & " Einträge wurden gelöscht.")
         End Sub
 

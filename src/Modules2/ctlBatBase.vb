@@ -31,7 +31,7 @@ Namespace Global.NORNERIO.MultiBaseCS.Forms.BatBase.DevEx
         End Function
 
         Public Sub ShowLiteraturzitate(Suchtext As String, IsAuswahl As Boolean)
-            MessageBox.Show(Me, "In dieser Datenbank sind keine Literaturzitate erfasst.", "Literaturzitate", MessageBoxButtons.OK, MessageBoxIcon.Information)
+            _App.ShowTaskDialog(Me, "Literaturzitate", "In dieser Datenbank sind keine Literaturzitate erfasst.", Microsoft.Samples.TaskDialogIcon.Information)
         End Sub
 
         Private ReadOnly _Karten As New List(Of String)

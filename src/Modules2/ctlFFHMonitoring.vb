@@ -206,8 +206,7 @@ Namespace Global.NORNERIO.MultiBaseCS.Forms.DevEx
             Try
                 Return clsModulDaten.Speichern(_App, "tblFFHBewertungen", "GUID_Bewertung", Dt, cSpalten)
             Catch ex As Exception
-                MessageBox.Show(Me, "Die Bewertungen konnten nicht gespeichert werden (Ort und Jahr sind Pflichtfelder)." & vbCrLf & ex.Message,
-                                "FFH-Monitoring", MessageBoxButtons.OK, MessageBoxIcon.Warning)
+                _App.ShowTaskDialog(Me, "FFH-Monitoring", "Die Bewertungen konnten nicht gespeichert werden (Ort und Jahr sind Pflichtfelder).", Microsoft.Samples.TaskDialogIcon.Warning, ex.Message)
                 Return False
             End Try
         End Function
@@ -256,7 +255,7 @@ Namespace Global.NORNERIO.MultiBaseCS.Forms.DevEx
 
         Public Sub ZeigeOrtsfehler()
             Dim Text = Ortsfehler
-            MessageBox.Show(Me, If(Text = "", "Alle Bewertungen haben einen gültigen Ort.", Text & "."), "Ortsfehler", MessageBoxButtons.OK, MessageBoxIcon.Information)
+            _App.ShowTaskDialog(Me, "Ortsfehler", If(Text = "", "Alle Bewertungen haben einen gültigen Ort.", Text & "."), Microsoft.Samples.TaskDialogIcon.Information)
         End Sub
 
         ''' <summary>One entry per site: adds an observation of the chosen species there and opens it.</summary>
@@ -353,8 +352,8 @@ Namespace Global.NORNERIO.MultiBaseCS.Forms.DevEx
             Dim R = AktuelleBewertung()
             If R Is Nothing Then Return
             Dim Ort = clsModulDaten.Tabelle(_App, 1, "SELECT Ortsbezeichnung, xWGS84, yWGS84 FROM tblGeometrie WHERE GUID_Ort = @p0", Convert.ToString(R("GUID_Ort")))
-            MessageBox.Show(Me, If(Ort.Rows.Count = 0, "Der Ort ist nicht vorhanden.", String.Format("{0}{1}Breite {2:0.00000}, Länge {3:0.00000}", Ort.Rows(0)(0), vbCrLf, Ort.Rows(0)(2), Ort.Rows(0)(1))),
-                            "Ort", MessageBoxButtons.OK, MessageBoxIcon.Information)
+            _App.ShowTaskDialog(Me, "Ort", If(Ort.Rows.Count = 0, "Der Ort ist nicht vorhanden.", String.Format("{0}{1}Breite {2:0.00000}, Länge {3:0.00000}", Ort.Rows(0)(0), vbCrLf, Ort.Rows(0)(2), Ort.Rows(0)(1))),
+                                Microsoft.Samples.TaskDialogIcon.Information)
         End Sub
 
         ''' <summary>Renames the site of the rating shown.</summary>
@@ -410,11 +409,11 @@ Namespace Global.NORNERIO.MultiBaseCS.Forms.DevEx
         End Sub
 
         Public Sub ShowErfassungsbogen()
-            MessageBox.Show(Me, "«Erfassungsbogen» ist in dieser Ausgabe nicht verfügbar.", "FFH-Monitoring", MessageBoxButtons.OK, MessageBoxIcon.Information)
+            _App.ShowTaskDialog(Me, "FFH-Monitoring", "«Erfassungsbogen» ist in dieser Ausgabe nicht verfügbar.", Microsoft.Samples.TaskDialogIcon.Information)
         End Sub
 
         Public Sub SetKartentyp()
-            MessageBox.Show(Me, "«Kartentyp festlegen» ist in dieser Ausgabe nicht verfügbar.", "FFH-Monitoring", MessageBoxButtons.OK, MessageBoxIcon.Information)
+            _App.ShowTaskDialog(Me, "FFH-Monitoring", "«Kartentyp festlegen» ist in dieser Ausgabe nicht verfügbar.", Microsoft.Samples.TaskDialogIcon.Information)
         End Sub
 
         Public ReadOnly Property HeaderText As String

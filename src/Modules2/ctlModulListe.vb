@@ -215,11 +215,11 @@ Namespace Global.NORNERIO.MultiBaseCS.Forms
 
         ''' <summary>Tells the user that a function has no implementation in this edition.</summary>
         Protected Sub NichtVerfuegbar(Funktion As String)
-            MessageBox.Show(Me, "«" & Funktion & "» ist in dieser Ausgabe nicht verfügbar.", Funktion, MessageBoxButtons.OK, MessageBoxIcon.Information)
+            _App.ShowTaskDialog(Me, Funktion, "«" & Funktion & "» ist in dieser Ausgabe nicht verfügbar.", Microsoft.Samples.TaskDialogIcon.Information)
         End Sub
 
         Protected Sub Hinweis(Titel As String, Text As String)
-            MessageBox.Show(Me, Text, Titel, MessageBoxButtons.OK, MessageBoxIcon.Information)
+            _App.ShowTaskDialog(Me, Titel, Text, Microsoft.Samples.TaskDialogIcon.Information)
         End Sub
 
         Private Sub Grid_SelectionChanged(sender As Object, e As EventArgs) Handles Grid.SelectionChanged

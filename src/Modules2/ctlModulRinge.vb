@@ -163,7 +163,7 @@ Namespace Global.NORNERIO.MultiBaseCS.Forms
 
         ''' <summary>Deletes the record shown after asking.</summary>
         Public Sub Beringung_Delete()
-            If Aktuell Is Nothing OrElse MessageBox.Show(Me, "Soll der Datensatz gelöscht werden?", "Löschen", MessageBoxButtons.YesNo, MessageBoxIcon.Question) <> DialogResult.Yes Then Return
+            If Aktuell Is Nothing OrElse _App.ShowTaskDialog(Me, "Löschen", "Soll der Datensatz gelöscht werden?", Microsoft.Samples.TaskDialogIcon.Information, "", Microsoft.Samples.TaskDialogCommonButtons.Yes Or Microsoft.Samples.TaskDialogCommonButtons.No) <> NORNERIO.Standard.Components.clsGlobalFunctions.AKTaskDialogCommonButtons.Yes Then Return
             DeleteCurrent()
             Store(False)
         End Sub

@@ -68,7 +68,10 @@ Namespace DevExpress.DataAccess.Sql
                 Case "odpmanaged" : typeName = "Oracle.ManagedDataAccess.Client.OracleConnection, Oracle.ManagedDataAccess"
                 Case Else : Throw New NotSupportedException("Unbekannter Datenbanktyp: " & provider)
             End Select
-            Dim t = Type.GetType(typeName, False)
+            ' The driver the program has already loaded is taken first, else it is loaded by name.
+            Dim fullName = typeName.Split(","c)(0)
+            Dim t = AppDomain.CurrentDomain.GetAssemblies().Select(Function(a) a.GetType(fullName, False)).FirstOrDefault(Function(x) x IsNot Nothing)
+            If t Is Nothing Then t = Type.GetType(typeName, False)
             If t Is Nothing Then Throw New NotSupportedException("Der Datenbanktreiber für " & provider & " ist nicht vorhanden.")
             Dim con = DirectCast(Activator.CreateInstance(t), DbConnection)
             con.ConnectionString = b.ConnectionString

@@ -98,12 +98,12 @@ Namespace DevExpress.XtraBars
             RaiseEvent ItemClick(Me, e)
         End Sub
 
-        ''' <summary>Runs the first enabled, visible item whose shortcut is the key; returns whether one was run.</summary>
+        ''' <summary>Runs the first enabled, reachable item whose shortcut is the key; returns whether one was run.</summary>
         Friend Function ProcessShortcut(keyData As Keys) As Boolean
             If keyData = Keys.None Then Return False
             For Each it In Items.ToArray()
                 If it.ItemShortcut Is Nothing OrElse it.ItemShortcut.Key <> keyData Then Continue For
-                If Not it.Enabled OrElse it.Visibility = BarItemVisibility.Never Then Continue For
+                If Not it.Enabled OrElse Not it.IsReachable() Then Continue For
                 Dim e As New ShortcutItemClickEventArgs(it, it.ItemShortcut)
                 RaiseEvent ShortcutItemClick(Me, e)
                 If e.Cancel Then Return False
@@ -250,6 +250,32 @@ Namespace DevExpress.XtraBars
         Friend Sub PerformDoubleClick(link As BarItemLink)
             RaiseEvent ItemDoubleClick(Me, New ItemClickEventArgs(Me, link))
         End Sub
+
+        ''' <summary>
+        ''' True when a user can reach the item, as DevExpress requires for its shortcut: the item is
+        ''' shown and has a visible link in a visible group of a visible page, in a status bar or menu,
+        ''' or in the sub menu or drop-down of a reachable item.
+        ''' </summary>
+        Friend Function IsReachable(Optional depth As Integer = 0) As Boolean
+            If Not IsShown OrElse depth > 10 Then Return False
+            For Each l In LinksInternal.ToArray()
+                If Not l.Visible OrElse l.Holder Is Nothing Then Continue For
+                Dim owner = l.Holder.Owner
+                If TypeOf owner Is Ribbon.RibbonPageGroup Then
+                    Dim g = DirectCast(owner, Ribbon.RibbonPageGroup)
+                    If g.Visible AndAlso g.Page IsNot Nothing AndAlso g.Page.Visible Then Return True
+                ElseIf TypeOf owner Is BarItem Then
+                    If DirectCast(owner, BarItem).IsReachable(depth + 1) Then Return True
+                ElseIf TypeOf owner Is PopupMenu AndAlso Manager IsNot Nothing Then
+                    ' a drop-down counts through its buttons; a menu of no button (context or application menu) is reachable
+                    Dim buttons = Manager.Items.OfType(Of BarButtonItem)().Where(Function(b) b.DropDownControl Is owner).ToList()
+                    If buttons.Count = 0 OrElse buttons.Any(Function(b) b.IsReachable(depth + 1)) Then Return True
+                Else
+                    Return True
+                End If
+            Next
+            Return False
+        End Function
 
         Friend Sub RemoveAllLinks()
             For Each l In LinksInternal.ToArray()

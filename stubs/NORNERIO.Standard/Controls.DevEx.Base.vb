@@ -4,6 +4,20 @@ Namespace NORNERIO.Standard.Controls.DevEx
     ''' <summary>Base of the program's user controls (panels, modules).</summary>
     Public Class ctlBase
         Inherits DevExpress.XtraEditors.XtraUserControl
+
+        ''' <summary>
+        ''' Logical units (96 DPI) in pixels of the screen. Mono's Control has no LogicalToDeviceUnits,
+        ''' so this one (reckoned from the screen's DPI) is the one the panels call.
+        ''' </summary>
+        Public Shadows Function LogicalToDeviceUnits(value As Integer) As Integer
+            Try
+                Using g As Graphics = Graphics.FromHwnd(IntPtr.Zero)
+                    Return CInt(Math.Round(value * g.DpiY / 96.0F))
+                End Using
+            Catch
+                Return value
+            End Try
+        End Function
     End Class
 
     ''' <summary>Base of the program's dialogs.</summary>

@@ -15,7 +15,15 @@ Public Class GestartetesProgramm
     Public ReadOnly Hauptfenster As Global.MultiBaseCS.frmRibbon
     Public ReadOnly Gestartet As Boolean
 
+    Private Shared _FilterGesetzt As Boolean
+
     Public Sub New()
+        ' Under Mono the program's start (My.Application) routes the WebView2 paint through its
+        ' filter; a shown window needs it, or its WM_PAINT comes back forever.
+        If Not _FilterGesetzt AndAlso Type.GetType("Mono.Runtime") IsNot Nothing Then
+            System.Windows.Forms.Application.AddMessageFilter(New Global.MultiBaseCS.My.WebView2Paint())
+            _FilterGesetzt = True
+        End If
         File.WriteAllBytes(Datei, {})
         Hauptfenster = New Global.MultiBaseCS.frmRibbon()
         Global.MultiBaseCS.mdlMain.frmRibbon = Hauptfenster

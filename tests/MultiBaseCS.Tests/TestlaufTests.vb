@@ -124,10 +124,12 @@ Public Class TestlaufTests
 
     <Fact>
     Public Sub Testlauf_EndetUndPrueftDasSchreibenEinerBeobachtung()
-        ' Some modules still log errors here, so only the end of the run and its parts are checked.
+        ' Every module is shown once; none may log an error.
         Dim r = Starte(_Datenbank, "-testlauf")
         Assert.Contains("Beobachtung geschrieben, gelesen, geändert und gelöscht.", r.Ausgabe)
-        Assert.Matches("(ERFOLG|FEHLGESCHLAGEN): Testlauf", r.Ausgabe)
+        Assert.Contains("Module angezeigt.", r.Ausgabe)
+        Assert.True(r.Code = 0, r.Ausgabe)
+        Assert.Contains("ERFOLG: Testlauf", r.Ausgabe)
         Assert.Equal(0, Anzahl(_Datenbank, "tblDaten"))
     End Sub
 

@@ -1,0 +1,51 @@
+Imports System.IO
+Imports System.Reflection
+Imports NORNERIO.MultiBaseCS.BaseClasses.clsEnums
+Imports NORNERIO.MultiBaseCS.UserControls.ShortcutBar
+Imports Xunit
+
+''' <summary>The main window beyond its modules: an import from the start page, shortcut keys, its end.</summary>
+Public Class HauptfensterTests
+    Implements IClassFixture(Of GestartetesProgramm)
+
+    Private ReadOnly P As GestartetesProgramm
+
+    Public Sub New(Programm As GestartetesProgramm)
+        P = Programm
+    End Sub
+
+    <Fact>
+    Public Sub Import_VonDerStartseite_FiltertDieListeAufDenImport()
+        Assert.Null(P.Rufe("get__Liste"))
+        Dim sCsv = Path.Combine(Path.GetTempPath(), "MultiBaseCS_Import_" & Guid.NewGuid.ToString("N") & ".csv")
+        File.WriteAllText(sCsv, "ID_Art;Datum;Anzahl" & vbLf & "101;01.05.2025;3" & vbLf)
+        Try
+            Assert.True(P.Hauptfenster.ImportData(eImportTypes.eImportTypeMultiBaseCS, sCsv, Nothing, False))
+        Finally
+            File.Delete(sCsv)
+        End Try
+        Assert.NotNull(P.Rufe("get__Liste"))
+    End Sub
+
+    <Fact>
+    Public Sub Tastenkuerzel_NurVonElementenSichtbarerSeiten()
+        P.Hauptfenster.Select_Modul(eModule.Abfragegenerator, Nothing, "")
+        ' F5 belongs to "Ungeprüfte Dateien" (9541) on the BirdBase page, which is hidden here
+        Dim Element = P.Hauptfenster.RibbonControl.Items.First(Function(i) i.Id = 9541)
+        Dim bGeklickt As Boolean = False
+        AddHandler Element.ItemClick, Sub() bGeklickt = True
+        GetType(Control).GetMethod("OnKeyDown", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(P.Hauptfenster, {New KeyEventArgs(Keys.F5)})
+        Assert.False(bGeklickt)
+    End Sub
+
+    <Fact>
+    Public Sub Hauptfenster_BeendetBeimFreigebenSeineZeitgeber()
+        ' a disposed window must not go on checking its closed database (its timer fired in later tests)
+        Dim Zweites As New GestartetesProgramm()
+        Dim Uhr = DirectCast(GetType(Global.MultiBaseCS.frmRibbon).GetProperty("_Timer_Connect_Database", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(Zweites.Hauptfenster), Timer)
+        Assert.True(Uhr.Enabled)
+        Zweites.Dispose()
+        Assert.False(Uhr.Enabled)
+    End Sub
+
+End Class
