@@ -226,21 +226,33 @@ Namespace Global.NORNERIO.MultiBaseCS.BaseClasses
 
 #Region "Parameterised queries"
 
-        ''' <summary>The result of a parameterised query ("@name" parameters).</summary>
-        Public Function GetDataTable(Connection As Object, Sql As String, Parameters As Dictionary(Of String, Object), Optional Transaction As Object = Nothing) As DataTable
-            Return LeseTabelle(NeuerBefehl(Connection, Sql, 0, Transaction, Parameters), 0)
+        ''' <summary>The values as the parameters @p0, @p1, ... of a parameterised query.</summary>
+        Public Shared Function Parameter(ParamArray Werte() As Object) As Dictionary(Of String, Object)
+            Dim d As New Dictionary(Of String, Object)
+            For i As Integer = 0 To Werte.Length - 1
+                d.Add("@p" & i, Werte(i))
+            Next
+            Return d
+        End Function
+
+        ''' <summary>The result of a parameterised query ("@name" parameters); at most MaxRecords rows when MaxRecords &gt; 0.</summary>
+        Public Function GetDataTable(Connection As Object, Sql As String, Parameters As Dictionary(Of String, Object), Optional Transaction As Object = Nothing,
+                                     Optional MaxRecords As Integer = 0, Optional Timeout As Integer = 0) As DataTable
+            Return LeseTabelle(NeuerBefehl(Connection, Sql, Timeout, Transaction, Parameters), MaxRecords)
         End Function
 
         ''' <summary>Runs a parameterised command; returns the rows affected.</summary>
-        Public Function ExecuteNonQuery(Connection As Object, Sql As String, Parameters As Dictionary(Of String, Object), Optional Transaction As Object = Nothing) As Integer
-            Using cmd = NeuerBefehl(Connection, Sql, 0, Transaction, Parameters)
+        Public Function ExecuteNonQuery(Connection As Object, Sql As String, Parameters As Dictionary(Of String, Object), Optional Transaction As Object = Nothing,
+                                        Optional Timeout As Integer = 0) As Integer
+            Using cmd = NeuerBefehl(Connection, Sql, Timeout, Transaction, Parameters)
                 Return cmd.ExecuteNonQuery()
             End Using
         End Function
 
         ''' <summary>The first value of a parameterised query; Nothing when none.</summary>
-        Public Function ExecuteScalar(Connection As Object, Sql As String, Parameters As Dictionary(Of String, Object), Optional Transaction As Object = Nothing) As Object
-            Using cmd = NeuerBefehl(Connection, Sql, 0, Transaction, Parameters)
+        Public Function ExecuteScalar(Connection As Object, Sql As String, Parameters As Dictionary(Of String, Object), Optional Transaction As Object = Nothing,
+                                      Optional Timeout As Integer = 0) As Object
+            Using cmd = NeuerBefehl(Connection, Sql, Timeout, Transaction, Parameters)
                 Dim o As Object = cmd.ExecuteScalar()
                 If o Is DBNull.Value Then Return Nothing
                 Return o

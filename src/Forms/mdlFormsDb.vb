@@ -24,53 +24,35 @@ Namespace Global.NORNERIO.MultiBaseCS.Forms
             End Try
         End Sub
 
-        Private Function NeuerBefehl(oApp As clsApplication, Sql As String, Parameter As Object()) As IDbCommand
-            Dim cmd As IDbCommand = CType(oApp.Database.OLEDBConnection, IDbConnection).CreateCommand()
-            cmd.CommandText = Sql
-            If _Tx IsNot Nothing Then
-                cmd.Transaction = _Tx
-            ElseIf oApp.Database.OLEDBTransaction IsNot Nothing Then
-                cmd.Transaction = CType(oApp.Database.OLEDBTransaction, IDbTransaction)
-            End If
-            If oApp.Database.CommandTimeOut > 0 Then cmd.CommandTimeout = oApp.Database.CommandTimeOut
-            ' Parameter holds name/value pairs: "@a", 1, "@b", "x", ...
+        ''' <summary>Name/value pairs ("@a", 1, "@b", "x", ...) as the parameters of a query.</summary>
+        Private Function Paare(Parameter As Object()) As Dictionary(Of String, Object)
+            Dim d As New Dictionary(Of String, Object)
             If Parameter IsNot Nothing Then
                 For i As Integer = 0 To Parameter.Length - 2 Step 2
-                    Dim p As IDbDataParameter = cmd.CreateParameter()
-                    p.ParameterName = CStr(Parameter(i))
-                    p.Value = If(Parameter(i + 1), DBNull.Value)
-                    cmd.Parameters.Add(p)
+                    d(CStr(Parameter(i))) = Parameter(i + 1)
                 Next
             End If
-            Return cmd
+            Return d
+        End Function
+
+        ''' <summary>The transaction of DbBeginTransaction, else the application's.</summary>
+        Private Function Transaktion(oApp As clsApplication) As Object
+            Return If(_Tx, CObj(oApp.Database.OLEDBTransaction))
         End Function
 
         ''' <summary>Runs a query and returns its rows.</summary>
         Friend Function DbQuery(oApp As clsApplication, Sql As String, ParamArray Parameter As Object()) As DataTable
-            Using cmd = NeuerBefehl(oApp, Sql, Parameter)
-                Using r = cmd.ExecuteReader()
-                    Dim dt As New DataTable
-                    Call New DataSet With {.EnforceConstraints = False}.Tables.Add(dt)
-                    dt.Load(r)
-                    Return dt
-                End Using
-            End Using
+            Return oApp.NetObjects.Access.GetDataTable(oApp.Database.OLEDBConnection, Sql, Paare(Parameter), Transaktion(oApp), 0, oApp.Database.CommandTimeOut)
         End Function
 
         ''' <summary>Runs a statement and returns the number of rows changed.</summary>
         Friend Function DbExecute(oApp As clsApplication, Sql As String, ParamArray Parameter As Object()) As Integer
-            Using cmd = NeuerBefehl(oApp, Sql, Parameter)
-                Return cmd.ExecuteNonQuery()
-            End Using
+            Return oApp.NetObjects.Access.ExecuteNonQuery(oApp.Database.OLEDBConnection, Sql, Paare(Parameter), Transaktion(oApp), oApp.Database.CommandTimeOut)
         End Function
 
         ''' <summary>Runs a query and returns the first value (Nothing when there is no row).</summary>
         Friend Function DbScalar(oApp As clsApplication, Sql As String, ParamArray Parameter As Object()) As Object
-            Using cmd = NeuerBefehl(oApp, Sql, Parameter)
-                Dim v = cmd.ExecuteScalar()
-                If v Is DBNull.Value Then Return Nothing
-                Return v
-            End Using
+            Return oApp.NetObjects.Access.ExecuteScalar(oApp.Database.OLEDBConnection, Sql, Paare(Parameter), Transaktion(oApp), oApp.Database.CommandTimeOut)
         End Function
 
         ''' <summary>Column names of a table (case-insensitive set; empty when the table is missing).</summary>

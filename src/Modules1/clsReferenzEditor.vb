@@ -79,20 +79,7 @@ Public Class clsReferenzEditor
     End Function
 
     Public Function GetTable(sql As String, ParamArray args() As Object) As DataTable
-        Using cmd = DataBase.Connection.CreateCommand()
-            cmd.CommandText = sql
-            For i = 0 To args.Length - 1
-                Dim p = cmd.CreateParameter() : p.ParameterName = "@p" & i : p.Value = If(args(i), DBNull.Value)
-                cmd.Parameters.Add(p)
-            Next
-            Dim dt As New DataTable
-            Call New DataSet With {.EnforceConstraints = False}.Tables.Add(dt)
-            Using rd = cmd.ExecuteReader()
-                dt.Load(rd)
-            End Using
-            NORNERIO.MultiBaseCS.Forms.DevEx.Relax(dt)
-            Return dt
-        End Using
+        Return _App.NetObjects.Access.GetDataTable(DataBase.Connection, sql, clsAccess.Parameter(args))
     End Function
 
     ''' <summary>Species of a category (0 = all) of the reference database.</summary>

@@ -7,51 +7,16 @@ Namespace Global.NORNERIO.MultiBaseCS.Forms.DevEx
 ''' <summary>Parameterised SQL on the open database of the application (parameters @p0, @p1, ...).</summary>
 Friend Module mdlModData
 
-    Private Function NewCommand(app As clsApplication, sql As String, args() As Object) As DbCommand
-        Dim conn As DbConnection = CType(app.Database.OLEDBConnection, DbConnection)
-        If conn.State <> ConnectionState.Open Then conn.Open()
-        Dim cmd = conn.CreateCommand()
-        cmd.CommandText = sql
-        For i = 0 To args.Length - 1
-            Dim p = cmd.CreateParameter()
-            p.ParameterName = "@p" & i
-            p.Value = If(args(i), DBNull.Value)
-            cmd.Parameters.Add(p)
-        Next
-        Return cmd
-    End Function
-
     Public Function GetTable(app As clsApplication, sql As String, ParamArray args() As Object) As DataTable
-        Dim dt As New DataTable
-        ' A join's schema would bring NOT NULL and key constraints that its rows need not keep.
-        Call New DataSet With {.EnforceConstraints = False}.Tables.Add(dt)
-        Using cmd = NewCommand(app, sql, args), rd = cmd.ExecuteReader()
-            dt.Load(rd)
-        End Using
-        Relax(dt)
-        Return dt
+        Return app.NetObjects.Access.GetDataTable(app.Database.OLEDBConnection, sql, clsAccess.Parameter(args), app.Database.OLEDBTransaction)
     End Function
-
-    ''' <summary>Drops the constraints DataTable.Load takes from the schema (empty combo rows, new grid rows).</summary>
-    Public Sub Relax(dt As DataTable)
-        dt.PrimaryKey = Nothing
-        dt.Constraints.Clear()
-        For Each c As DataColumn In dt.Columns
-            c.AllowDBNull = True : c.ReadOnly = False : c.AutoIncrement = False
-        Next
-    End Sub
 
     Public Function ExecSQL(app As clsApplication, sql As String, ParamArray args() As Object) As Integer
-        Using cmd = NewCommand(app, sql, args)
-            Return cmd.ExecuteNonQuery()
-        End Using
+        Return app.NetObjects.Access.ExecuteNonQuery(app.Database.OLEDBConnection, sql, clsAccess.Parameter(args), app.Database.OLEDBTransaction)
     End Function
 
     Public Function GetValue(app As clsApplication, sql As String, ParamArray args() As Object) As Object
-        Using cmd = NewCommand(app, sql, args)
-            Dim o = cmd.ExecuteScalar()
-            Return If(o Is DBNull.Value, Nothing, o)
-        End Using
+        Return app.NetObjects.Access.ExecuteScalar(app.Database.OLEDBConnection, sql, clsAccess.Parameter(args), app.Database.OLEDBTransaction)
     End Function
 
     ''' <summary>Writes a table as semicolon-separated text (UTF-8, header line, values in quotes).</summary>

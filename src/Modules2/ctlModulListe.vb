@@ -9,56 +9,24 @@ Namespace Global.NORNERIO.MultiBaseCS.Forms
         Private Sub New()
         End Sub
 
-        Private Shared Function Befehl(App As clsApplication, Sql As String, Werte() As Object) As IDbCommand
-            Dim Cmd As IDbCommand = CType(App.Database.OLEDBConnection, IDbConnection).CreateCommand()
-            Cmd.CommandText = Sql
-            If App.Database.OLEDBTransaction IsNot Nothing Then Cmd.Transaction = CType(App.Database.OLEDBTransaction, IDbTransaction)
-            If App.Database.CommandTimeOut > 0 Then Cmd.CommandTimeout = App.Database.CommandTimeOut
-            For i As Integer = 0 To Werte.Length - 1
-                Dim P As IDbDataParameter = Cmd.CreateParameter()
-                P.ParameterName = "@p" & i
-                P.Value = If(Werte(i), DBNull.Value)
-                Cmd.Parameters.Add(P)
-            Next
-            Return Cmd
-        End Function
-
         Public Shared Function Verbunden(App As clsApplication) As Boolean
             Return App IsNot Nothing AndAlso App.Database IsNot Nothing AndAlso App.Database.OLEDBConnection IsNot Nothing
         End Function
 
         ''' <summary>Rows of a SELECT; at most MaxZeilen rows when MaxZeilen &gt; 0. Columns stay editable.</summary>
         Public Shared Function Tabelle(App As clsApplication, MaxZeilen As Integer, Sql As String, ParamArray Werte() As Object) As DataTable
-            Dim Dt As New DataTable
-            If Not Verbunden(App) Then Return Dt
-            Using Cmd = Befehl(App, Sql, Werte), R = Cmd.ExecuteReader()
-                For i As Integer = 0 To R.FieldCount - 1
-                    Dim Typ As Type = R.GetFieldType(i)
-                    Dt.Columns.Add(R.GetName(i), If(Typ, GetType(Object)))
-                Next
-                While R.Read() AndAlso (MaxZeilen <= 0 OrElse Dt.Rows.Count < MaxZeilen)
-                    Dim Werte2(R.FieldCount - 1) As Object
-                    R.GetValues(Werte2)
-                    Dt.Rows.Add(Werte2)
-                End While
-            End Using
-            Dt.AcceptChanges()
-            Return Dt
+            If Not Verbunden(App) Then Return New DataTable
+            Return App.NetObjects.Access.GetDataTable(App.Database.OLEDBConnection, Sql, clsAccess.Parameter(Werte), App.Database.OLEDBTransaction, MaxZeilen, App.Database.CommandTimeOut)
         End Function
 
         Public Shared Function Ausfuehren(App As clsApplication, Sql As String, ParamArray Werte() As Object) As Integer
             If Not Verbunden(App) Then Return 0
-            Using Cmd = Befehl(App, Sql, Werte)
-                Return Cmd.ExecuteNonQuery()
-            End Using
+            Return App.NetObjects.Access.ExecuteNonQuery(App.Database.OLEDBConnection, Sql, clsAccess.Parameter(Werte), App.Database.OLEDBTransaction, App.Database.CommandTimeOut)
         End Function
 
         Public Shared Function Wert(App As clsApplication, Sql As String, ParamArray Werte() As Object) As Object
             If Not Verbunden(App) Then Return Nothing
-            Using Cmd = Befehl(App, Sql, Werte)
-                Dim O As Object = Cmd.ExecuteScalar()
-                Return If(O Is DBNull.Value, Nothing, O)
-            End Using
+            Return App.NetObjects.Access.ExecuteScalar(App.Database.OLEDBConnection, Sql, clsAccess.Parameter(Werte), App.Database.OLEDBTransaction, App.Database.CommandTimeOut)
         End Function
 
         ''' <summary>Writes the added, changed and deleted rows of Dt to the table (key column Schluessel).
