@@ -467,6 +467,16 @@ Partial Public Class frmRibbon
       Case eMenuConstants.Kartieren_Erweiterungen_Auswertung_RasterUmrechnen
         _Zusatzmodule.AddInType = eAddInType.Raster_Umrechnen
 
+      ' The buttons of the extensions panel (NavBarErweiterungen).
+      Case eMenuConstants.cmdBiber : _Zusatzmodule.AddInType = eAddInType.Biber
+      Case eMenuConstants.cmdFische : _Zusatzmodule.AddInType = eAddInType.Fischkataster
+      Case eMenuConstants.cmdFischotter : _Zusatzmodule.AddInType = eAddInType.Fischotter
+      Case eMenuConstants.cmdFledermaeuse : _Zusatzmodule.AddInType = eAddInType.Fledermaeuse
+      Case eMenuConstants.cmdGewoelle : _Zusatzmodule.AddInType = eAddInType.Gewoelle
+      Case eMenuConstants.cmdGrossvoegel : _Zusatzmodule.AddInType = eAddInType.Grossvoegel
+      Case eMenuConstants.cmdHaselmaeuse : _Zusatzmodule.AddInType = eAddInType.Haselmaeuse
+      Case eMenuConstants.cmdAlleArten : _Zusatzmodule.AddInType = eAddInType.AlleArten
+
     End Select
 
   End Sub

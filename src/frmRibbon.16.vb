@@ -317,6 +317,17 @@ Partial Public Class frmRibbon
             Case Else : nTypeIDforMark = eMenuConstants.Shortcuts_PopupBar_UserAddIns
         End Select
         NavBarControlEx.ErweiterungMarkieren(nTypeIDforMark)
+        ' The extensions panel's own buttons follow the types they choose.
+        Select Case _Zusatzmodule.AddInType
+            Case eAddInType.Biber : NavBarControlEx.ErweiterungMarkieren(eMenuConstants.cmdBiber)
+            Case eAddInType.Fischkataster : NavBarControlEx.ErweiterungMarkieren(eMenuConstants.cmdFische)
+            Case eAddInType.Fischotter : NavBarControlEx.ErweiterungMarkieren(eMenuConstants.cmdFischotter)
+            Case eAddInType.Fledermaeuse : NavBarControlEx.ErweiterungMarkieren(eMenuConstants.cmdFledermaeuse)
+            Case eAddInType.Gewoelle : NavBarControlEx.ErweiterungMarkieren(eMenuConstants.cmdGewoelle)
+            Case eAddInType.Grossvoegel : NavBarControlEx.ErweiterungMarkieren(eMenuConstants.cmdGrossvoegel)
+            Case eAddInType.Haselmaeuse : NavBarControlEx.ErweiterungMarkieren(eMenuConstants.cmdHaselmaeuse)
+            Case eAddInType.AlleArten : NavBarControlEx.ErweiterungMarkieren(eMenuConstants.cmdAlleArten)
+        End Select
 
         ' The add-in caption is refreshed only while the add-in page is shown. Otherwise only the
         ' shortcut mark changes.

@@ -523,7 +523,7 @@ Partial Public Class frmRibbon
 								 Microsoft.Samples.TaskDialogIcon.Warning, Microsoft.Samples.TaskDialogCommonButtons.Ok)
 					Exit Sub
 				End If
-			Case eDBMS.PostgreSQL
+			Case eDBMS.PostgreSQL, eDBMS.SQLite
 
 			Case Else
 				ZeigeMeldung("Datenbanksicherung nicht möglich", "Für dieses Datenbanksystem ist eine Datenbanksicherung derzeit nicht möglich.",
@@ -531,8 +531,8 @@ Partial Public Class frmRibbon
 				Exit Sub
 		End Select
 
-		' This Select relies on the checks above, which let only OLE DB on the local server and
-		' PostgreSQL reach this point.
+		' This Select relies on the checks above, which let only OLE DB on the local server,
+		' PostgreSQL and SQLite reach this point.
 		Select Case _App.Database.DBMS
 			Case eDBMS.ADONETOledb
 
@@ -606,6 +606,13 @@ Partial Public Class frmRibbon
 						mDestPath = .FileName
 						If mDestPath = "" Then Exit Sub
 					End With
+				End Using
+			Case eDBMS.SQLite
+				' The SQLite branch writes a copy of the database file, by default beside it.
+				Using mSaveFileDialog As New SaveFileDialog With {.Filter = "MultiBaseCS-Datenbank|*.mbs", .InitialDirectory = Path.GetDirectoryName(_App.Database.DataBasePath),
+					.FileName = Now.ToString("yyyy-MM-dd") & "_Sicherung_" & Path.GetFileNameWithoutExtension(_App.Database.DataBasePath) & ".mbs", .Title = "Sicherungsdatei festlegen", .RestoreDirectory = True}
+					If mSaveFileDialog.ShowDialog(Me) <> DialogResult.OK OrElse mSaveFileDialog.FileName = "" Then Exit Sub
+					mDestPath = mSaveFileDialog.FileName
 				End Using
 
 		End Select

@@ -289,7 +289,7 @@ Partial Public Class frmRibbon
             If nAnalysisType = eAnalysisTypeBatBase.Undefiniert Then Exit Sub
             Select Case .DataSourceMode
                 Case eDataSourceMode.Liste_Alle_Eintraege
-                    If Not Init_Modul(ShortcutBar.eModule.Tierkartei,
+                    If Not Init_Modul(ShortcutBar.eModule.Datensaetze_Kategorien,
                                       True, True) Then Return
                     ShowWaitBar("Datensätze werden zusammengestellt... Bitte warten...")
                     .GUIDs = _App.NetObjects.Functions.BeobachtungDataToGUIDCollection(_App,
@@ -301,7 +301,7 @@ Partial Public Class frmRibbon
                     .GUIDs = _App.NetObjects.Functions.AllGUIDsToGUIDCollection(_App, Nothing)
                     CloseWaitBar()
                 Case eDataSourceMode.ausgewaehlteBeobachtungen
-                    If Not Init_Modul(ShortcutBar.eModule.Tierkartei,
+                    If Not Init_Modul(ShortcutBar.eModule.Datensaetze_Kategorien,
                                       True, True) Then Return
                     .GUIDs = _App.NetObjects.Functions.BeobachtungDataToGUIDCollection(_App,
                                                                                        _Liste.SelectedListItems,
@@ -346,7 +346,7 @@ Partial Public Class frmRibbon
                 If Not bCountGUIDs Then
                     Select Case .DataSourceMode
                         Case eDataSourceMode.Liste_Alle_Eintraege
-                            If Not Init_Modul(ShortcutBar.eModule.Tierkartei,
+                            If Not Init_Modul(ShortcutBar.eModule.Datensaetze_Kategorien,
                                               True, True) Then Return
                             .GUIDs = _App.NetObjects.Functions.BeobachtungDataToGUIDCollection(_App,
                                                                                                _Liste.FilterItems,
@@ -360,7 +360,7 @@ Partial Public Class frmRibbon
                                 .ClearGUIDs()
                             End If
                         Case eDataSourceMode.ausgewaehlteBeobachtungen
-                            If Not Init_Modul(ShortcutBar.eModule.Tierkartei,
+                            If Not Init_Modul(ShortcutBar.eModule.Datensaetze_Kategorien,
                                               True, True) Then Return
                             .GUIDs = _App.NetObjects.Functions.BeobachtungDataToGUIDCollection(_App,
                                                                                                _Liste.SelectedListItems,
@@ -515,7 +515,7 @@ Partial Public Class frmRibbon
                             TaskDialogIcon.Information, TaskDialogCommonButtons.Ok)
             Exit Sub
         End If
-        If Not StoreAndSelect_Modul(ShortcutBar.eModule.Karte) Then Exit Sub
+        If Not StoreAndSelect_Modul(ShortcutBar.eModule.WebTileKarte) Then Exit Sub
         If _WebTileKarte Is Nothing Then Exit Sub
         Dim oFarbe As Color
         Dim eSymbole As eFundpunkte

@@ -387,12 +387,14 @@ Partial Public Class frmRibbon
 
         ' The service display name is compared trimmed and case-insensitively. Finding the service
         ' alone is not enough, the connection below must work too.
+        ' The service list is read inside the Try: where there are no Windows services (Mono) it
+        ' throws, and that counts as no instance as well.
+        Try
         For Each ServiceController In ServiceProcess.ServiceController.GetServices()
           If ServiceController.DisplayName.Trim.ToUpper <> "SQL Server (MultiBaseCS)".Trim.ToUpper Then Continue For
           blnMsSqlServer = True
           Exit For
         Next
-        Try
           svc = New Server(System.Environment.MachineName & "\MultiBaseCS")
           With svc.ConnectionContext
             .LoginSecure = False

@@ -67,9 +67,9 @@ Partial Public Class frmRibbon
             Select Case ExportType
                 Case clsEnums.eExportTypes.MultiBaseCS
                     oWorkerItem.ID_WorkerTyp = clsEnums.eWorkerItemType.MultiBaseCS
-                Case clsEnums.eExportTypes.Excel
+                Case clsEnums.eExportTypes.Excel, clsEnums.eExportTypes.Excel_Observations
                     oWorkerItem.ID_WorkerTyp = clsEnums.eWorkerItemType.Excel
-                Case clsEnums.eExportTypes.ShapeGIS
+                Case clsEnums.eExportTypes.ShapeGIS, clsEnums.eExportTypes.Shape_Observations
                     oWorkerItem.ID_WorkerTyp = clsEnums.eWorkerItemType.Shape
             End Select
 

@@ -45,7 +45,7 @@ Partial Public Class frmRibbon
                 Case eMenus.Explorer : StoreAndSelect_Modul(eModule.Explorer)
                 Case eMenus.Container : StoreAndSelect_Modul(eModule.Stammdaten)
                 Case eMenus.GISCoordinator : StoreAndSelect_Modul(eModule.OrteUndGebiete)
-                Case eMenus.RE : StoreAndSelect_Modul(eModule.RaeumlicheEinheiten)
+                Case eMenus.RE : StoreAndSelect_Modul(eModule.Regionen) ' the page the regions module is built and its tab shown for
                 Case eMenus.BilderUndDokumente : StoreAndSelect_Modul(eModule.BilderUndDokumente)
                 Case eMenus.Import : StoreAndSelect_Modul(eModule.Importe)
                 Case eMenus.Briefe : StoreAndSelect_Modul(eModule.Briefe)
@@ -715,6 +715,7 @@ Partial Public Class frmRibbon
                 Case 8603 : If _Zusatzmodule IsNot Nothing Then EditOrtIntern(_Zusatzmodule.GUID_Ort)
                 Case 8604 : If _Zusatzmodule IsNot Nothing Then ShowPointInMap(_Zusatzmodule.GUID_Ort)
                 Case 8605 : _Zusatzmodule.IsShowZusatzfelder = Not _Zusatzmodule.IsShowZusatzfelder
+                Case 8610 : _Zusatzmodule?.ShowBiberrevierkarte()
                 Case 8611 : _Zusatzmodule?.ShowSpaltenkonfiguration()
                 Case 8613 : _Zusatzmodule?.CreateQuartierbogen()
                 Case 8640 : _Zusatzmodule?.SetDruckbereich()

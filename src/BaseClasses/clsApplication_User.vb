@@ -102,6 +102,44 @@ Namespace Global.NORNERIO.MultiBaseCS.BaseClasses
             Return True
         End Function
 
+        ''' <summary>The users of the database for the user management (GUID_User, Login, UserName, ID_UserGroup, WindowsLogin).</summary>
+        Public Function GetUsers() As DataTable
+            Return _App.NetObjects.Access.GetDataTable(_App.Database.OLEDBConnection,
+                "SELECT GUID_User, Login, UserName, ID_UserGroup, WindowsLogin FROM tblUser WHERE Flag_Deleted=0 ORDER BY ID_User", Nothing, _App.Database.OLEDBTransaction)
+        End Function
+
+        ''' <summary>
+        ''' Stores the changed rows of GetUsers: a new user gets an empty password that he must change
+        ''' at his first login; a removed user is marked deleted.
+        ''' </summary>
+        Public Sub StoreUsers(Users As DataTable)
+            Dim Sql As String = ""
+            For Each r As DataRow In Users.Rows
+                Dim p As New Dictionary(Of String, Object)
+                Select Case r.RowState
+                    Case DataRowState.Added
+                        If CStr(clsGlobalFunctions.NZ(r("Login"), "")).Trim = "" Then Continue For
+                        Dim sGUID As String = Guid.NewGuid.ToString("B").ToUpperInvariant
+                        Sql = "INSERT INTO tblUser (GUID_User, Login, UserName, Password, ID_UserGroup, MaxListe, ChangePWD, WindowsLogin, UserSQL, Flag_Deleted) VALUES (@p4, @p0, @p1, @p5, @p2, 0, 1, @p3, '', 0)"
+                        p("@p5") = PasswortHash(sGUID, "")
+                        r("GUID_User") = sGUID
+                    Case DataRowState.Modified
+                        Sql = "UPDATE tblUser SET Login=@p0, UserName=@p1, ID_UserGroup=@p2, WindowsLogin=@p3 WHERE GUID_User=@p4"
+                    Case DataRowState.Deleted
+                        _App.NetObjects.Access.ExecuteNonQuery(_App.Database.OLEDBConnection, "UPDATE tblUser SET Flag_Deleted=1 WHERE GUID_User=@p0",
+                            New Dictionary(Of String, Object) From {{"@p0", r("GUID_User", DataRowVersion.Original)}}, _App.Database.OLEDBTransaction)
+                        Continue For
+                    Case Else
+                        Continue For
+                End Select
+                p("@p0") = CStr(r("Login")).Trim : p("@p1") = r("UserName") : p("@p2") = clsGlobalFunctions.NZ(r("ID_UserGroup"), CInt(eUserGroup.User))
+                p("@p3") = r("WindowsLogin") : p("@p4") = r("GUID_User")
+                _App.NetObjects.Access.ExecuteNonQuery(_App.Database.OLEDBConnection, Sql, p, _App.Database.OLEDBTransaction)
+            Next
+            Users.AcceptChanges()
+            Refresh()
+        End Sub
+
         ''' <summary>Loads the first database administrator as the current user (databases without login).</summary>
         Public Sub LoadAdmin()
             Uebernehmen(Lese("ID_UserGroup>=@p0", CInt(eUserGroup.DatabaseAdmin)))

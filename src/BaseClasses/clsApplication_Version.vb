@@ -148,6 +148,15 @@ Namespace Global.NORNERIO.MultiBaseCS.BaseClasses
             End Get
         End Property
 
+        ''' <summary>Address of the server of the online portals (env MULTIBASECS_PORTALSERVER first); each portal is &lt;address&gt;/portal/&lt;name&gt;.</summary>
+        Public ReadOnly Property PortalServerURL As String
+            Get
+                Dim s As String = Environment.GetEnvironmentVariable("MULTIBASECS_PORTALSERVER")
+                If Not String.IsNullOrWhiteSpace(s) Then Return s.Trim
+                Return Wert("PortalServerURL")
+            End Get
+        End Property
+
     End Class
 
 End Namespace

@@ -1195,7 +1195,7 @@ Public Class NavBar
             Case BaseClasses.clsEnums.eMenuConstants.OnlineHilfeMultiBaseCSUebersicht
                 Return _App.System.URLBrowserPage
 
-            Case BaseClasses.clsEnums.eMenuConstants.ImWebsiteUeberMultiBaseCS
+            Case BaseClasses.clsEnums.eMenuConstants.ImWebsiteUeberMultiBaseCS, BaseClasses.clsEnums.eMenuConstants.Menu_WasIstMBK
                 Return cBrowserLink_MultiBaseCS
 
             Case BaseClasses.clsEnums.eMenuConstants.ImWebsiteServicesUndExtras
@@ -1204,10 +1204,10 @@ Public Class NavBar
             Case BaseClasses.clsEnums.eMenuConstants.ImWebsiteBenutzerkonto
                 Return cBrowserLink_Benutzerkonto
 
-            Case BaseClasses.clsEnums.eMenuConstants.Artensteckbrief
+            Case BaseClasses.clsEnums.eMenuConstants.Artensteckbrief, BaseClasses.clsEnums.eMenuConstants.Menu_Artinfo
                 Return cBrowserLink_Artensteckbrief
 
-            Case BaseClasses.clsEnums.eMenuConstants.OnlineHilfeAnwenderhandbuch
+            Case BaseClasses.clsEnums.eMenuConstants.OnlineHilfeAnwenderhandbuch, BaseClasses.clsEnums.eMenuConstants.Menu_HilfeOnline
 
                 ' Without an application, or for a Server edition not listed below, this case
                 ' falls through to the final Return.
@@ -1225,7 +1225,7 @@ Public Class NavBar
                     End Select
                 End If
 
-            Case BaseClasses.clsEnums.eMenuConstants.BeringungszentraleHiddensee
+            Case BaseClasses.clsEnums.eMenuConstants.BeringungszentraleHiddensee, BaseClasses.clsEnums.eMenuConstants.Menu_BirdBase
                 Return cBrowserLink_BeringungszentraleHiddensee
 
             Case Else

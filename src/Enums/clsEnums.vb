@@ -131,6 +131,13 @@ Namespace Global.NORNERIO.MultiBaseCS.BaseClasses
             WolmonitoringLitteratur = 68
             WolsmonitoringData = 69
             Zugvögel = 70
+            ' Further types chosen on the extensions panel (NavBarErweiterungen).
+            Fischotter = 71
+            Fledermaeuse = 72
+            Gewoelle = 73
+            Grossvoegel = 74
+            Haselmaeuse = 75
+            AlleArten = 76
         End Enum
 
         Public Enum eAnalysisType As Integer
@@ -1072,7 +1079,8 @@ Namespace Global.NORNERIO.MultiBaseCS.BaseClasses
             Export_Data_Nest = 3
             Export_Data_Observations = 4
             Import_Referenzlisten = 5
-            user_ = 6
+            ' Not a right: the level of the group User (eUserGroup.User), compared with the user's group (DoDataBaseBackup).
+            user_ = 2
         End Enum
 
         Public Enum eWorkerItemType As Integer

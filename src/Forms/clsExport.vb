@@ -99,7 +99,9 @@ Namespace Global.NORNERIO.MultiBaseCS.Interfaces
 
     ''' <summary>
     ''' Export engine for observations (rows of tblDaten): by the export type's file family it
-    ''' writes Excel (.xlsx), CSV (;), JSON, XML or a point Shape file (WGS 84). The records are
+    ''' writes Excel (.xlsx), CSV (;), JSON, XML, a point Shape file (WGS 84), KML, GPX, GML or a
+    ''' MultiBaseCS exchange file (.mbs), or uploads them as CSV to an online portal; Access files
+    ''' need Windows and are refused with a message. The records are
     ''' Observations (GUIDs), Observations_IDs or GUID_Parents (observations of those places);
     ''' none given means the whole database.
     ''' </summary>
@@ -112,7 +114,27 @@ Namespace Global.NORNERIO.MultiBaseCS.Interfaces
             Json
             Xml
             Shape
+            Mbs
+            Portal
+            Kml
+            Gpx
+            Gml
+            Access
         End Enum
+
+        ''' <summary>Name of the online portal of the export type on the portal server ("" = no portal).</summary>
+        Private Function Portal() As String
+            Select Case Type
+                Case eExportTypes.Naturgucker : Return "naturgucker"
+                Case eExportTypes.Ornitho : Return "ornitho"
+                Case eExportTypes.Werbeo : Return "werbeo"
+                Case eExportTypes.MultiBaseCSCloud : Return "multibasecs-cloud"
+                Case eExportTypes.MultiBaseCS_Online : Return "multibasecs-online"
+                Case eExportTypes.Coleokat : Return "coleokat"
+                Case eExportTypes.Batlas : Return "batlas"
+            End Select
+            Return ""
+        End Function
 
         Public Event ShowWaitBar(Caption As String)
         Public Event CloseWaitBar()
@@ -145,8 +167,15 @@ Namespace Global.NORNERIO.MultiBaseCS.Interfaces
         Public ReadOnly Property Properties_Export_Shape_Beobachtungen As New clsExport_Beobachtungen_Properties
 
         Private Function Format() As eFormat
+            If Portal() <> "" Then Return eFormat.Portal
             Select Case Type
-                Case eExportTypes.MultiBaseCS, eExportTypes.Werbeo, eExportTypes.FTP_Insectis, eExportTypes.Sorter,
+                Case eExportTypes.MultiBaseCS
+                    Return eFormat.Mbs
+                Case eExportTypes.KML : Return eFormat.Kml
+                Case eExportTypes.GPX : Return eFormat.Gpx
+                Case eExportTypes.GML : Return eFormat.Gml
+                Case eExportTypes.Access_Observations, eExportTypes.Importvorlage_Access_Beobachtungen : Return eFormat.Access
+                Case eExportTypes.FTP_Insectis, eExportTypes.Sorter,
                      eExportTypes.MariaDB_Observations, eExportTypes.MariaDB_Nest_Observations
                     Return eFormat.Keins
             End Select
@@ -167,6 +196,10 @@ Namespace Global.NORNERIO.MultiBaseCS.Interfaces
                 Case eFormat.Json : Return "JSON-Dateien (*.json)|*.json"
                 Case eFormat.Xml : Return "XML-Dateien (*.xml)|*.xml"
                 Case eFormat.Shape : Return "Shape-Dateien (*.shp)|*.shp"
+                Case eFormat.Mbs : Return "MultiBaseCS-Datenbanken (*.mbs)|*.mbs"
+                Case eFormat.Kml : Return "KML-Dateien (*.kml)|*.kml"
+                Case eFormat.Gpx : Return "GPX-Dateien (*.gpx)|*.gpx"
+                Case eFormat.Gml : Return "GML-Dateien (*.gml)|*.gml"
             End Select
             Return "Alle Dateien (*.*)|*.*"
         End Function
@@ -174,27 +207,46 @@ Namespace Global.NORNERIO.MultiBaseCS.Interfaces
         ''' <summary>Asks for the target file and the records; False on cancel. A set FileName in a test run needs no dialog.</summary>
         Public Function ShowAssistent() As Boolean
             If Application Is Nothing Then Return False
+            ' Access files are not written here; StartExport says why.
+            If Format() = eFormat.Access Then Return True
+            ' A portal export goes to its portal on the portal server of the settings.
+            If Format() = eFormat.Portal Then
+                Dim Server = Application.Version.INIFileData.PortalServerURL.TrimEnd("/"c)
+                FileName = If(Server = "", "", Server & "/portal/" & Portal())
+            ElseIf FileName.StartsWith("http", StringComparison.OrdinalIgnoreCase) Then
+                FileName = ""
+            End If
             If Application.TestLauf OrElse Application.TestLaufUnbeaufsichtigt Then Return FileName <> ""
             Dim Quellen As eDataSourceMode() = {eDataSourceMode.Liste_Alle_Eintraege, eDataSourceMode.ausgewaehlteBeobachtungen, eDataSourceMode.Datenbank}
             Using f As New Form
                 Dim Felder = InitDialog(f, "Export", 480, 230, "Exportieren")
-                Dim txtDatei = AddField(Felder, "Zieldatei:", New TextBox With {.Text = FileName})
-                Dim btnDatei As New Button With {.Text = "Durchsuchen...", .AutoSize = True}
+                Dim Online = Format() = eFormat.Portal
+                Dim txtDatei = AddField(Felder, If(Online, "Portal:", "Zieldatei:"), New TextBox With {.Text = FileName, .ReadOnly = Online})
+                Dim btnDatei As New Button With {.Text = "Durchsuchen...", .AutoSize = True, .Visible = Not Online}
                 Felder.Controls.Add(btnDatei)
                 Dim cboQuelle = AddField(Felder, "Datensätze:", New ComboBox With {.DropDownStyle = ComboBoxStyle.DropDownList})
                 cboQuelle.Items.AddRange({"Alle Einträge der Liste", "Ausgewählte Beobachtungen", "Gesamte Datenbank"})
                 cboQuelle.SelectedIndex = Math.Max(0, Array.IndexOf(Quellen, DataSourceMode))
                 cboQuelle.Enabled = ZeigeQuelle
+                ' Excel, Shape and bat JSON exports can be handed to the MultiBaseCS service as jobs.
+                Dim Auftrag = Type = eExportTypes.Excel_Observations OrElse Type = eExportTypes.Shape_Observations OrElse Type = eExportTypes.JSON_Bats_FS
+                Dim chkService = New CheckBox With {.Text = "Als Auftrag an den MultiBaseCS Service übergeben", .AutoSize = True, .Visible = Auftrag}
+                Felder.Controls.Add(chkService)
                 AddHandler btnDatei.Click,
                     Sub()
                         Using dlg As New SaveFileDialog With {.Filter = Dateifilter(), .FileName = txtDatei.Text, .OverwritePrompt = True}
                             If dlg.ShowDialog(f) = DialogResult.OK Then txtDatei.Text = dlg.FileName
                         End Using
                     End Sub
-                AddHandler OkButton(f).Click, Sub() If txtDatei.Text.Trim <> "" Then f.DialogResult = DialogResult.OK
+                AddHandler OkButton(f).Click, Sub() If txtDatei.Text.Trim <> "" OrElse Online Then f.DialogResult = DialogResult.OK
                 If f.ShowDialog(Eigentuemer) <> DialogResult.OK Then Return False
                 FileName = txtDatei.Text.Trim
                 DataSourceMode = Quellen(cboQuelle.SelectedIndex)
+                If Auftrag Then
+                    Properties_Export_Excel_Beobachtungen.AddWorkerItems = chkService.Checked AndAlso Type = eExportTypes.Excel_Observations
+                    Properties_Export_Shape_Beobachtungen.AddWorkerItems = chkService.Checked AndAlso Type = eExportTypes.Shape_Observations
+                    Properties_Export_MBCS_MultiBaseCS.AddWorkerItems = chkService.Checked AndAlso Type = eExportTypes.JSON_Bats_FS
+                End If
             End Using
             Return True
         End Function
@@ -241,10 +293,15 @@ Namespace Global.NORNERIO.MultiBaseCS.Interfaces
         Public Function StartExport(ByRef sAction As String, IsTest As Boolean) As Boolean
             sAction = ""
             If Application Is Nothing Then sAction = "Keine Datenbank geöffnet." : Return False
+            If Format() = eFormat.Access Then
+                sAction = "Microsoft Access-Datenbanken (.mdb, .accdb) werden über den Access-Datenbanktreiber (OLE DB) von Windows geschrieben; er steht hier nicht zur Verfügung."
+                Return False
+            End If
             If Format() = eFormat.Keins Then
                 sAction = "Der Exporttyp " & Type.ToString & " wird in dieser Version nicht unterstützt."
                 Return False
             End If
+            If Format() = eFormat.Portal AndAlso FileName.Trim = "" Then sAction = "Die Adresse der Online-Portale fehlt (PortalServerURL in MultiBaseCS.ini oder MULTIBASECS_PORTALSERVER)." : Return False
             If FileName.Trim = "" Then sAction = "Es wurde keine Zieldatei angegeben." : Return False
             RaiseEvent ShowWaitBar("Daten werden exportiert... Bitte warten...")
             Try
@@ -255,10 +312,23 @@ Namespace Global.NORNERIO.MultiBaseCS.Interfaces
                     Felder = Properties_Export_Excel_Beobachtungen.ShapeFieldList
                 End If
                 Dim Daten = LeseDaten(Felder)
+                ' An import template is the header of the table its import fills.
+                If Type.ToString.StartsWith("Importvorlage") Then
+                    Daten = DbQuery(Application, If(Type = eExportTypes.Importvorlage_Excel_Orte, "SELECT * FROM tblGeometrie WHERE 1=0", "SELECT * FROM tblDaten WHERE 1=0"))
+                    For Each Intern In {"ID_Daten", "GUID_Import", "Flag_LastImport"}
+                        If Daten.Columns.Contains(Intern) Then Daten.Columns.Remove(Intern)
+                    Next
+                End If
+                If Format() = eFormat.Portal Then
+                    UploadCsv(Daten, FileName)
+                    Return True
+                End If
                 ' The writers need their own file extension.
                 Dim Endung As String = IO.Path.GetExtension(FileName).ToLowerInvariant
                 If Format() = eFormat.Excel AndAlso Endung <> ".xlsx" AndAlso Endung <> ".xlsm" Then FileName = IO.Path.ChangeExtension(FileName, ".xlsx")
                 If Format() = eFormat.Shape AndAlso Endung <> ".shp" Then FileName = IO.Path.ChangeExtension(FileName, ".shp")
+                If Format() = eFormat.Mbs AndAlso Endung <> ".mbs" AndAlso Endung <> ".mbce" AndAlso Endung <> ".mbcex" Then FileName = IO.Path.ChangeExtension(FileName, ".mbs")
+                If (Format() = eFormat.Kml OrElse Format() = eFormat.Gpx OrElse Format() = eFormat.Gml) AndAlso Endung <> "." & Format().ToString.ToLowerInvariant Then FileName = IO.Path.ChangeExtension(FileName, "." & Format().ToString.ToLowerInvariant)
                 Dim Ordner = IO.Path.GetDirectoryName(IO.Path.GetFullPath(FileName))
                 If Not IO.Directory.Exists(Ordner) Then IO.Directory.CreateDirectory(Ordner)
                 Select Case Format()
@@ -266,6 +336,12 @@ Namespace Global.NORNERIO.MultiBaseCS.Interfaces
                     Case eFormat.Csv : WriteCsv(Daten, FileName)
                     Case eFormat.Json : WriteJson(Daten, FileName)
                     Case eFormat.Xml : WriteXml(Daten, FileName)
+                    Case eFormat.Mbs : WriteSQLite(Daten, FileName, "tblDaten")
+                    Case eFormat.Kml, eFormat.Gpx, eFormat.Gml
+                        If WriteGeoXml(Daten, FileName, Format().ToString.ToLowerInvariant) = 0 Then
+                            sAction = "Keine der Beobachtungen hat Koordinaten; es wurde keine Datei geschrieben."
+                            Return False
+                        End If
                     Case eFormat.Shape
                         If Not Daten.Columns.Contains("xWGS84") OrElse Not Daten.Columns.Contains("yWGS84") Then
                             sAction = "Für den Shape-Export werden die Felder xWGS84 und yWGS84 benötigt."

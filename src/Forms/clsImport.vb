@@ -7,8 +7,9 @@ Namespace Global.NORNERIO.MultiBaseCS.Interfaces
 
     ''' <summary>
     ''' Import engine. Observations come from an Excel file (.xlsx, first sheet, first row = column
-    ''' names), a CSV file or a MultiBaseCS exchange database (.mbs, its tblDaten); columns whose
-    ''' names match a column of tblDaten are taken over. Every run writes one tblImporte record;
+    ''' names), a CSV file, a Shape file, an online portal (CSV from the portal server), an XML file
+    ''' or a MultiBaseCS exchange database (.mbs/.mbce/.mbcex, its tblDaten); columns whose
+    ''' names match a column of tblDaten (of tblGeometrie for a file of places) are taken over. Every run writes one tblImporte record;
     ''' the imported rows carry its GUID_Import and Flag_LastImport = 1. Reference list files
     ''' (a SQLite file) update the reference tables the database has.
     ''' </summary>
@@ -75,12 +76,27 @@ Namespace Global.NORNERIO.MultiBaseCS.Interfaces
         ''' </summary>
         Public Function ShowAssistent() As Boolean
             If Application Is Nothing Then Return False
+            ' Portal imports read the portal on the portal server of the settings.
+            If Portal() <> "" AndAlso Dateien().All(Function(d) If(d, "").Trim = "") Then
+                Dim Server = Application.Version.INIFileData.PortalServerURL.TrimEnd("/"c)
+                If Server = "" Then
+                    RaiseEvent ShowMsgBox_Error("Kein Portal-Server eingerichtet", "Die Adresse der Online-Portale fehlt (PortalServerURL in MultiBaseCS.ini oder MULTIBASECS_PORTALSERVER).")
+                    _IsCanceled = True
+                    Return False
+                End If
+                FileName = Server & "/portal/" & Portal()
+            End If
+            ' Types whose file the main window does not ask for (e.g. the universal import) choose it here.
+            If Not IstReferenzImport() AndAlso Dateien().All(Function(d) If(d, "").Trim = "") AndAlso Not WaehleDatei() Then
+                _IsCanceled = True
+                Return False
+            End If
             If IstReferenzImport() OrElse Application.TestLauf OrElse Application.TestLaufUnbeaufsichtigt Then Return True
-            Dim Ziel = DbColumns(Application, "tblDaten")
             Dim Zeilen As New List(Of String)
             Try
                 For Each Datei In Dateien()
                     Dim dt = LeseDatei(Datei)
+                    Dim Ziel = DbColumns(Application, If(IstOrtsdatei(dt), "tblGeometrie", "tblDaten"))
                     Dim Treffer = dt.Columns.Cast(Of DataColumn).Where(Function(c) Ziel.Contains(c.ColumnName)).Select(Function(c) c.ColumnName).ToList
                     Dim Rest = dt.Columns.Cast(Of DataColumn).Where(Function(c) Not Ziel.Contains(c.ColumnName)).Select(Function(c) c.ColumnName).ToList
                     Zeilen.Add(IO.Path.GetFileName(Datei) & ": " & dt.Rows.Count & " Zeilen")
@@ -104,14 +120,56 @@ Namespace Global.NORNERIO.MultiBaseCS.Interfaces
             Return True
         End Function
 
+        ''' <summary>Asks for the file to import (Excel, CSV, Shape or a MultiBaseCS database); False on cancel.</summary>
+        Private Function WaehleDatei() As Boolean
+            Using f As New Form
+                Dim Felder = InitDialog(f, "Import", 480, 150, "Weiter")
+                Dim txtDatei = AddField(Felder, "Datei mit Beobachtungen oder Orten (*.xlsx, *.csv, *.shp, *.mbs):", New TextBox)
+                Dim btnDatei As New Button With {.Text = "Durchsuchen...", .AutoSize = True}
+                Felder.Controls.Add(btnDatei)
+                AddHandler btnDatei.Click,
+                    Sub()
+                        Using dlg As New OpenFileDialog With {.Filter = "Microsoft Excel-Dateien (*.xlsx)|*.xlsx|CSV-Dateien (*.csv;*.txt)|*.csv;*.txt|Shape-Dateien (*.shp)|*.shp|MultiBaseCS-Datenbanken (*.mbs)|*.mbs|Alle Dateien (*.*)|*.*", .CheckFileExists = True}
+                            If dlg.ShowDialog(f) = DialogResult.OK Then txtDatei.Text = dlg.FileName
+                        End Using
+                    End Sub
+                AddHandler OkButton(f).Click, Sub() If IO.File.Exists(txtDatei.Text.Trim) Then f.DialogResult = DialogResult.OK
+                If f.ShowDialog(Eigentuemer) <> DialogResult.OK Then Return False
+                FileName = txtDatei.Text.Trim
+                FileNames = Nothing
+            End Using
+            Return True
+        End Function
+
+        ''' <summary>Name of the online portal of the import type on the portal server ("" = a file import).</summary>
+        Private Function Portal() As String
+            Select Case Type
+                Case eImportTypes.eImportTypeNaturgucker : Return "naturgucker"
+                Case eImportTypes.eImportTypeOrnitho : Return "ornitho"
+                Case eImportTypes.eImportTypeArtenfinder : Return "artenfinder"
+                Case eImportTypes.eImportTypeWerBeo : Return "werbeo"
+                Case eImportTypes.eImportTypeInsektenPortale : Return "insekten"
+                Case eImportTypes.eImportTypeMultiBaseCSCloud : Return "multibasecs-cloud"
+                Case eImportTypes.eImportTypeMultiBaseCS_Online : Return "multibasecs-online"
+            End Select
+            Return ""
+        End Function
+
         Private Shared Function LeseDatei(Datei As String) As DataTable
+            If Datei.StartsWith("http://", StringComparison.OrdinalIgnoreCase) OrElse Datei.StartsWith("https://", StringComparison.OrdinalIgnoreCase) Then Return ReadCsvUrl(Datei)
             Select Case IO.Path.GetExtension(Datei).ToLowerInvariant
                 Case ".xlsx", ".xlsm"
                     Return ReadExcel(Datei)
                 Case ".csv", ".txt"
                     Return ReadCsv(Datei)
-                Case ".mbs", ".db", ".sqlite"
+                Case ".mbs", ".db", ".sqlite", ".mbce", ".mbcex"
                     Return ReadSQLiteTable(Datei, "tblDaten")
+                Case ".xml"
+                    Return ReadXml(Datei)
+                Case ".shp"
+                    Return ReadShape(Datei)
+                Case ".mdb", ".accdb"
+                    Throw New NotSupportedException("Microsoft Access-Datenbanken (.mdb, .accdb) werden über den Access-Datenbanktreiber (OLE DB) von Windows gelesen; er steht hier nicht zur Verfügung.")
                 Case Else
                     Throw New NotSupportedException("Das Dateiformat " & IO.Path.GetExtension(Datei) & " wird nicht unterstützt.")
             End Select
@@ -159,10 +217,16 @@ Namespace Global.NORNERIO.MultiBaseCS.Interfaces
             End If
         End Sub
 
+        ''' <summary>A file of places (the place template: Ortsbezeichnung, no species, no observation key) goes to tblGeometrie.</summary>
+        Private Shared Function IstOrtsdatei(dt As DataTable) As Boolean
+            Return dt.Columns.Contains("Ortsbezeichnung") AndAlso Not dt.Columns.Contains("ID_Art") AndAlso Not dt.Columns.Contains("GUID_Daten")
+        End Function
+
         Private Function ImportiereBeobachtungen() As Boolean
             Dim Ziel As DataTable = DbQuery(Application, "SELECT * FROM tblDaten WHERE 1=0")
             Dim Spalten = Ziel.Columns.Cast(Of DataColumn).Where(Function(c) Not c.ColumnName.Equals("ID_Daten", StringComparison.OrdinalIgnoreCase)).ToList
             Dim HatLastImport = Ziel.Columns.Contains("Flag_LastImport")
+            Dim OrtsSpalten = DbQuery(Application, "SELECT * FROM tblGeometrie WHERE 1=0").Columns.Cast(Of DataColumn).ToList
 
             Dim Import As New BaseClasses.clsImport(Application) With {
                 .ID_Importtyp = CInt(Type), .DateImport = Now, .Flag_Commit = False,
@@ -177,11 +241,16 @@ Namespace Global.NORNERIO.MultiBaseCS.Interfaces
 
             For Each Datei In Dateien()
                 Dim Quelle = LeseDatei(Datei)
+                Dim Orte = IstOrtsdatei(Quelle)
                 Dim Zeilennummer As Integer = 1
                 For Each Zeile As DataRow In Quelle.Rows
                     Zeilennummer += 1
                     Try
-                        If SchreibeZeile(Zeile, Spalten, HatLastImport, Import.GUID_Import) Then _ImportedCount += 1
+                        If Orte Then
+                            If SchreibeZeile(Zeile, OrtsSpalten, False, Import.GUID_Import, "tblGeometrie", "GUID_Ort") Then _ImportedCount += 1
+                        ElseIf SchreibeZeile(Zeile, Spalten, HatLastImport, Import.GUID_Import) Then
+                            _ImportedCount += 1
+                        End If
                     Catch ex As Exception
                         ImportErrors.Add(New clsImportError(IO.Path.GetFileName(Datei) & ", Zeile " & Zeilennummer & ": " & ex.Message))
                         If FailOnError Then Return False
@@ -194,8 +263,9 @@ Namespace Global.NORNERIO.MultiBaseCS.Interfaces
             Return True
         End Function
 
-        ''' <summary>Inserts one source row; False when its GUID_Daten is already in the database.</summary>
-        Private Function SchreibeZeile(Zeile As DataRow, Spalten As List(Of DataColumn), HatLastImport As Boolean, GUID_Import As String) As Boolean
+        ''' <summary>Inserts one source row (an observation, or a place of tblGeometrie); False when its key is already in the database.</summary>
+        Private Function SchreibeZeile(Zeile As DataRow, Spalten As List(Of DataColumn), HatLastImport As Boolean, GUID_Import As String,
+                                       Optional Tabelle As String = "tblDaten", Optional Schluessel As String = "GUID_Daten") As Boolean
             Dim Werte As New Dictionary(Of String, Object)(StringComparer.OrdinalIgnoreCase)
             For Each c In Spalten
                 If Not Zeile.Table.Columns.Contains(c.ColumnName) Then Continue For
@@ -204,14 +274,14 @@ Namespace Global.NORNERIO.MultiBaseCS.Interfaces
                 Werte(c.ColumnName) = Umwandeln(v, c.DataType, c.ColumnName)
             Next
             If Werte.Count = 0 Then Return False
-            Dim Guid_Daten As String = If(Werte.ContainsKey("GUID_Daten"), CStr(Werte("GUID_Daten")), "")
+            Dim Guid_Daten As String = If(Werte.ContainsKey(Schluessel), CStr(Werte(Schluessel)), "")
             If Guid_Daten <> "" Then
-                If CInt(If(DbScalar(Application, "SELECT COUNT(*) FROM tblDaten WHERE GUID_Daten=@g", "@g", Guid_Daten), 0)) > 0 Then
+                If CInt(If(DbScalar(Application, "SELECT COUNT(*) FROM " & Tabelle & " WHERE " & Schluessel & "=@g", "@g", Guid_Daten), 0)) > 0 Then
                     _Uebersprungen += 1
                     Return False
                 End If
-            ElseIf Spalten.Any(Function(c) c.ColumnName.Equals("GUID_Daten", StringComparison.OrdinalIgnoreCase)) Then
-                Werte("GUID_Daten") = "{" & Guid.NewGuid.ToString.ToUpperInvariant & "}"
+            ElseIf Spalten.Any(Function(c) c.ColumnName.Equals(Schluessel, StringComparison.OrdinalIgnoreCase)) Then
+                Werte(Schluessel) = "{" & Guid.NewGuid.ToString.ToUpperInvariant & "}"
             End If
             If Spalten.Any(Function(c) c.ColumnName.Equals("GUID_Import", StringComparison.OrdinalIgnoreCase)) Then Werte("GUID_Import") = GUID_Import
             If HatLastImport Then Werte("Flag_LastImport") = 1
@@ -221,7 +291,7 @@ Namespace Global.NORNERIO.MultiBaseCS.Interfaces
             For i = 0 To Namen.Count - 1
                 Parameter.Add("@p" & i) : Parameter.Add(Werte(Namen(i)))
             Next
-            DbExecute(Application, "INSERT INTO tblDaten (" & String.Join(", ", Namen) & ") VALUES (" &
+            DbExecute(Application, "INSERT INTO " & Tabelle & " (" & String.Join(", ", Namen) & ") VALUES (" &
                       String.Join(", ", Enumerable.Range(0, Namen.Count).Select(Function(i) "@p" & i)) & ")", Parameter.ToArray)
             Return True
         End Function

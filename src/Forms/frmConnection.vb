@@ -6,7 +6,7 @@ Namespace Global.NORNERIO.MultiBaseCS.Forms.DevEx
 
     ''' <summary>
     ''' Connection dialog shown at start without a database (and for "open another database"):
-    ''' either a SQLite database file (.mbs) or a connection string of a database server
+    ''' either a SQLite database file (.mbs; a new name creates a new database) or a connection string of a database server
     ''' (PostgreSQL). OK returns the choice in ConnectionType and Filename or ConnectionString;
     ''' Cancel leaves them unchanged.
     ''' </summary>
@@ -91,6 +91,9 @@ Namespace Global.NORNERIO.MultiBaseCS.Forms.DevEx
             lblFehler.Text = ""
             If rbDatei.Checked Then
                 Dim Pfad As String = txtDatei.Text.Trim
+                ' A new file name (.mbs in an existing folder) is a new database: the program creates its structure in the empty file.
+                If Pfad <> "" AndAlso Not IO.File.Exists(Pfad) AndAlso IO.Path.GetExtension(Pfad).ToLowerInvariant = ".mbs" AndAlso
+                   IO.Directory.Exists(IO.Path.GetDirectoryName(IO.Path.GetFullPath(Pfad))) Then IO.File.WriteAllBytes(Pfad, {})
                 If Pfad = "" OrElse Not IO.File.Exists(Pfad) Then
                     lblFehler.Text = "Die Datenbankdatei wurde nicht gefunden."
                     Return

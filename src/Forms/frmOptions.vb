@@ -12,6 +12,8 @@ Namespace Global.NORNERIO.MultiBaseCS.Forms.DevEx
 
         Private ReadOnly tabs As New TabControl With {.Dock = DockStyle.Fill}
         Private _Geaendert As Boolean = False
+        ''' <summary>The users of the database (User.GetUsers), edited on the page "Benutzerverwaltung".</summary>
+        Private _Benutzer As DataTable
 
         Public Property Application As clsApplication
         ''' <summary>Shows the server name of the connection in the title.</summary>
@@ -47,6 +49,23 @@ Namespace Global.NORNERIO.MultiBaseCS.Forms.DevEx
             AddPage("Anwendung", Opt.AppSettings, Nothing, False)
             AddPage("Module", Opt.AddInSettings, clsOptionen.eOptionSection.Modulauswahl, True)
             AddPage("Benutzerverwaltung", Opt.UserManagementSettings, clsOptionen.eOptionSection.UserManagement, True)
+            ' Database administrators also keep the users of the database here.
+            If Application.User.UserGroup = clsEnums.eUserGroup.DatabaseAdmin AndAlso Application.Database.OLEDBConnection IsNot Nothing Then
+                _Benutzer = Application.User.GetUsers()
+                Dim Grid As New DataGridView With {.Name = "gridBenutzer", .Dock = DockStyle.Bottom, .Height = 220, .AutoGenerateColumns = False, .DataSource = _Benutzer}
+                For Each Spalte In {"Login", "UserName", "WindowsLogin"}
+                    Grid.Columns.Add(New DataGridViewTextBoxColumn With {.DataPropertyName = Spalte, .HeaderText = Spalte, .Name = Spalte})
+                Next
+                Dim Gruppen As New DataTable
+                Gruppen.Columns.Add("Name", GetType(String))
+                Gruppen.Columns.Add("Wert", _Benutzer.Columns("ID_UserGroup").DataType)
+                For Each g As clsEnums.eUserGroup In [Enum].GetValues(GetType(clsEnums.eUserGroup))
+                    Gruppen.Rows.Add(clsEnums.GetEnumDescription(g), CInt(g))
+                Next
+                Grid.Columns.Add(New DataGridViewComboBoxColumn With {.DataPropertyName = "ID_UserGroup", .HeaderText = "Gruppe", .Name = "ID_UserGroup",
+                    .DataSource = Gruppen, .DisplayMember = "Name", .ValueMember = "Wert", .Width = 180})
+                tabs.TabPages(tabs.TabPages.Count - 1).Controls.Add(Grid)
+            End If
         End Sub
 
         Private Sub AddPage(Titel As String, Einstellungen As Object, PageSection As Object, SelectIfSection As Boolean)
@@ -69,6 +88,7 @@ Namespace Global.NORNERIO.MultiBaseCS.Forms.DevEx
                 Dim Einstellungen As Object = Seite.Tag
                 Einstellungen.Store()
             Next
+            If _Benutzer IsNot Nothing AndAlso _Benutzer.GetChanges() IsNot Nothing Then Application.User.StoreUsers(_Benutzer)
             DialogResult = DialogResult.OK
         End Sub
 

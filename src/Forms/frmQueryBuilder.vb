@@ -31,10 +31,9 @@ Namespace Global.NORNERIO.MultiBaseCS.Forms.DevEx
             AddHandler Load, Sub() LoadFields()
         End Sub
 
-        ''' <summary>The table the entity is filtered in.</summary>
+        ''' <summary>The table the entity is filtered in (bat and bird filters go to the observation list too).</summary>
         Protected Function EntityTable() As String
-            Dim Name As String = [Enum].GetName(GetType(eFilterEntity), FilterEntity)
-            If Name IsNot Nothing AndAlso Name.StartsWith("Beobachtung", StringComparison.OrdinalIgnoreCase) Then Return "tblDaten"
+            If FilterEntity = eFilterEntity.Beobachtungen OrElse FilterEntity = eFilterEntity.Fledermäuse OrElse FilterEntity = eFilterEntity.Vögel Then Return "tblDaten"
             Return "tblGeometrie"
         End Function
 

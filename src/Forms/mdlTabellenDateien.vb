@@ -6,7 +6,7 @@ Imports NetTopologySuite.IO.Esri
 
 Namespace Global.NORNERIO.MultiBaseCS.Forms
 
-    ''' <summary>Reads and writes tables as files: Excel (.xlsx), CSV, SQLite (.mbs), JSON, XML and Shape.</summary>
+    ''' <summary>Reads and writes tables as files: Excel (.xlsx), CSV (also from and to a web address), SQLite (.mbs), JSON, XML, Shape, KML, GPX and GML.</summary>
     Friend Module mdlTabellenDateien
 
         ''' <summary>First worksheet of an .xlsx file; the first row holds the column names.</summary>
@@ -108,6 +108,33 @@ Namespace Global.NORNERIO.MultiBaseCS.Forms
             Return Werte
         End Function
 
+        ''' <summary>A CSV file of a web address (an online portal).</summary>
+        Friend Function ReadCsvUrl(Adresse As String) As DataTable
+            Dim Datei = Path.Combine(Path.GetTempPath(), "MultiBaseCS_Portal_" & Guid.NewGuid.ToString("N") & ".csv")
+            Try
+                Using c As New System.Net.WebClient
+                    c.DownloadFile(Adresse, Datei)
+                End Using
+                Return ReadCsv(Datei)
+            Finally
+                If File.Exists(Datei) Then File.Delete(Datei)
+            End Try
+        End Function
+
+        ''' <summary>Sends the table as CSV to a web address (an online portal); returns the portal's answer.</summary>
+        Friend Function UploadCsv(dt As DataTable, Adresse As String) As String
+            Dim Datei = Path.Combine(Path.GetTempPath(), "MultiBaseCS_Portal_" & Guid.NewGuid.ToString("N") & ".csv")
+            Try
+                WriteCsv(dt, Datei)
+                Using c As New System.Net.WebClient
+                    c.Headers(System.Net.HttpRequestHeader.ContentType) = "text/csv; charset=utf-8"
+                    Return Encoding.UTF8.GetString(c.UploadData(Adresse, "POST", File.ReadAllBytes(Datei)))
+                End Using
+            Finally
+                If File.Exists(Datei) Then File.Delete(Datei)
+            End Try
+        End Function
+
         ''' <summary>Opens a SQLite database file read-only.</summary>
         Friend Function OpenSQLite(Datei As String, Optional NurLesen As Boolean = True) As System.Data.SQLite.SQLiteConnection
             Dim con As New System.Data.SQLite.SQLiteConnection("Data Source=" & Datei & ";" & If(NurLesen, "Read Only=True;", ""))
@@ -192,6 +219,126 @@ Namespace Global.NORNERIO.MultiBaseCS.Forms
             If dt.TableName = "" Then dt.TableName = "Beobachtung"
             dt.WriteXml(Datei, XmlWriteMode.WriteSchema)
         End Sub
+
+        ''' <summary>The first table of an XML file as WriteXml writes it (with or without schema).</summary>
+        Friend Function ReadXml(Datei As String) As DataTable
+            Dim ds As New DataSet
+            ds.ReadXml(Datei)
+            If ds.Tables.Count = 0 Then Return New DataTable("Tabelle")
+            Return ds.Tables(0)
+        End Function
+
+        ''' <summary>The features of a Shape file: their attributes, and the coordinates of each geometry (its centre
+        ''' for lines and areas) as xWGS84/yWGS84 (the file is taken to be in WGS 84, as WriteShape writes it).</summary>
+        Friend Function ReadShape(Datei As String) As DataTable
+            Dim dt As New DataTable("Tabelle")
+            Dim Features = Shapefile.ReadAllFeatures(Datei)
+            For Each n In Features.SelectMany(Function(f) f.Attributes.GetNames).Concat({"xWGS84", "yWGS84"})
+                If Not dt.Columns.Contains(n) Then dt.Columns.Add(n, GetType(Object))
+            Next
+            For Each f In Features
+                Dim Zeile = dt.NewRow
+                For Each n In f.Attributes.GetNames
+                    Dim v = f.Attributes(n)
+                    Zeile(n) = If(v Is Nothing OrElse (TypeOf v Is String AndAlso CStr(v).Trim = ""), DBNull.Value, v)
+                Next
+                If f.Geometry IsNot Nothing AndAlso Not f.Geometry.IsEmpty Then
+                    Dim c = f.Geometry.Centroid.Coordinate
+                    Zeile("xWGS84") = c.X
+                    Zeile("yWGS84") = c.Y
+                End If
+                dt.Rows.Add(Zeile)
+            Next
+            Return dt
+        End Function
+
+        ''' <summary>A MultiBaseCS exchange file: a new SQLite database with the rows in a table of the given name.</summary>
+        Friend Sub WriteSQLite(dt As DataTable, Datei As String, Tabelle As String)
+            If File.Exists(Datei) Then File.Delete(Datei)
+            System.Data.SQLite.SQLiteConnection.CreateFile(Datei)
+            Using con = OpenSQLite(Datei, False)
+                Using tr = con.BeginTransaction()
+                    Dim Typ = Function(t As Type) If(t Is GetType(Date), "DATETIME", If(t Is GetType(String), "TEXT",
+                                                     If(t Is GetType(Double) OrElse t Is GetType(Single) OrElse t Is GetType(Decimal), "REAL", "INTEGER")))
+                    Using cmd = con.CreateCommand()
+                        cmd.CommandText = "CREATE TABLE " & Tabelle & " (" & String.Join(", ", dt.Columns.Cast(Of DataColumn).Select(Function(c) "[" & c.ColumnName & "] " & Typ(c.DataType))) & ")"
+                        cmd.ExecuteNonQuery()
+                    End Using
+                    Using cmd = con.CreateCommand()
+                        cmd.CommandText = "INSERT INTO " & Tabelle & " VALUES (" & String.Join(", ", Enumerable.Range(0, dt.Columns.Count).Select(Function(i) "@p" & i)) & ")"
+                        For i = 0 To dt.Columns.Count - 1
+                            cmd.Parameters.Add(New System.Data.SQLite.SQLiteParameter("@p" & i))
+                        Next
+                        For Each r As DataRow In dt.Rows
+                            For i = 0 To dt.Columns.Count - 1
+                                cmd.Parameters(i).Value = r(i)
+                            Next
+                            cmd.ExecuteNonQuery()
+                        Next
+                    End Using
+                    tr.Commit()
+                End Using
+            End Using
+        End Sub
+
+        ''' <summary>The rows with coordinates (xWGS84/yWGS84) as points of a KML, GPX or GML file (Art "kml", "gpx", "gml");
+        ''' every column goes along as a value. Returns the number of points written.</summary>
+        Friend Function WriteGeoXml(dt As DataTable, Datei As String, Art As String) As Integer
+            If Not dt.Columns.Contains("xWGS84") OrElse Not dt.Columns.Contains("yWGS84") Then Return 0
+            Dim Zeilen = dt.Rows.Cast(Of DataRow).Where(Function(r) Not r.IsNull("xWGS84") AndAlso Not r.IsNull("yWGS84") AndAlso
+                                                            (Convert.ToDouble(r("xWGS84")) <> 0 OrElse Convert.ToDouble(r("yWGS84")) <> 0)).ToList
+            If Zeilen.Count = 0 Then Return 0
+            Dim Zahl = Function(v As Object) Convert.ToDouble(v).ToString("0.0#######", Globalization.CultureInfo.InvariantCulture)
+            Dim Name = Function(r As DataRow) If(dt.Columns.Contains("GUID_Daten"), Text(r("GUID_Daten")), CStr(dt.Rows.IndexOf(r) + 1))
+            Using w = Xml.XmlWriter.Create(Datei, New Xml.XmlWriterSettings With {.Indent = True, .Encoding = New UTF8Encoding(False)})
+                w.WriteStartDocument()
+                Select Case Art
+                    Case "kml"
+                        w.WriteStartElement("kml", "http://www.opengis.net/kml/2.2")
+                        w.WriteStartElement("Document")
+                        For Each r In Zeilen
+                            w.WriteStartElement("Placemark")
+                            w.WriteElementString("name", Name(r))
+                            w.WriteStartElement("ExtendedData")
+                            For Each c As DataColumn In dt.Columns
+                                w.WriteStartElement("Data") : w.WriteAttributeString("name", c.ColumnName)
+                                w.WriteElementString("value", Text(r(c))) : w.WriteEndElement()
+                            Next
+                            w.WriteEndElement()
+                            w.WriteStartElement("Point") : w.WriteElementString("coordinates", Zahl(r("xWGS84")) & "," & Zahl(r("yWGS84"))) : w.WriteEndElement()
+                            w.WriteEndElement()
+                        Next
+                    Case "gpx"
+                        w.WriteStartElement("gpx", "http://www.topografix.com/GPX/1/1")
+                        w.WriteAttributeString("version", "1.1") : w.WriteAttributeString("creator", "MultiBaseCS")
+                        For Each r In Zeilen
+                            w.WriteStartElement("wpt")
+                            w.WriteAttributeString("lat", Zahl(r("yWGS84"))) : w.WriteAttributeString("lon", Zahl(r("xWGS84")))
+                            If dt.Columns.Contains("Datum") AndAlso TypeOf r("Datum") Is Date Then w.WriteElementString("time", CDate(r("Datum")).ToString("yyyy-MM-dd\THH:mm:ss\Z"))
+                            w.WriteElementString("name", Name(r))
+                            w.WriteElementString("desc", String.Join("; ", dt.Columns.Cast(Of DataColumn).Where(Function(c) Not r.IsNull(c)).Select(Function(c) c.ColumnName & "=" & Text(r(c)))))
+                            w.WriteEndElement()
+                        Next
+                    Case Else
+                        Const cGml As String = "http://www.opengis.net/gml"
+                        w.WriteStartElement("gml", "FeatureCollection", cGml)
+                        For Each r In Zeilen
+                            w.WriteStartElement("gml", "featureMember", cGml)
+                            w.WriteStartElement(If(dt.TableName = "", "Beobachtung", dt.TableName))
+                            For Each c As DataColumn In dt.Columns
+                                If Not r.IsNull(c) Then w.WriteElementString(Xml.XmlConvert.EncodeLocalName(c.ColumnName), Text(r(c)))
+                            Next
+                            w.WriteStartElement("geometry")
+                            w.WriteStartElement("gml", "Point", cGml) : w.WriteAttributeString("srsName", "EPSG:4326")
+                            w.WriteElementString("gml", "coordinates", cGml, Zahl(r("xWGS84")) & "," & Zahl(r("yWGS84")))
+                            w.WriteEndElement() : w.WriteEndElement()
+                            w.WriteEndElement() : w.WriteEndElement()
+                        Next
+                End Select
+                w.WriteEndDocument()
+            End Using
+            Return Zeilen.Count
+        End Function
 
         ''' <summary>Point shape file (WGS 84) from the columns X/Y of the table; rows without coordinates are left out.
         ''' Returns the number of points written.</summary>

@@ -42,6 +42,7 @@ Public Class MapView
     End Class
 
     Public Property ToolBarVisible As Boolean
+    Private _PunktMenu As ContextMenuStrip
     Public Property CancelImport As Boolean
     Public Property IdentifyLayerKey As String = ""
     Public Property IsSearchPlacesVisible As Boolean
@@ -171,13 +172,17 @@ Public Class MapView
         Next
     End Sub
 
-    ''' <summary>Adds a geometry (NetTopologySuite, WGS84) to an overlay as lines through its coordinates.</summary>
+    ''' <summary>Adds a geometry (NetTopologySuite, in the EPSG system given, drawn in WGS84) to an overlay as lines through its coordinates.</summary>
     Public Sub Add_Geometry(Key As String, Geometry As Object, EPSG As Integer, Attributes As Object, Label As String)
         Dim geo = TryCast(Geometry, NetTopologySuite.Geometries.Geometry)
-        If geo Is Nothing OrElse EPSG <> 4326 Then Return
+        If geo Is Nothing Then Return
         Dim l = LayerProperties(Key)
+        Dim wgs = Function(c As NetTopologySuite.Geometries.Coordinate) NORNERIO.Standard.GIS.clsCoordinateSystems.Transform(c.X, c.Y, EPSG, 4326)
         For i = 0 To geo.NumGeometries - 1
-            l.Lines.Add(geo.GetGeometryN(i).Coordinates.Select(Function(c) New PointF(CSng(c.X), CSng(c.Y))).ToArray)
+            Dim w = geo.GetGeometryN(i).Coordinates.Select(wgs).ToList
+            ' a point (a place without shape) is drawn as a point, not as a one-point line
+            If TypeOf geo.GetGeometryN(i) Is NetTopologySuite.Geometries.Point Then l.Points.Add(New clsMapLayerData.clsPoint With {.Key = "", .Label = Label, .X = w(0)(0), .Y = w(0)(1)}) : Continue For
+            l.Lines.Add(w.Select(Function(c) New PointF(CSng(c(0)), CSng(c(1)))).ToArray)
         Next
     End Sub
 
@@ -267,9 +272,22 @@ Public Class MapView
         RefreshMap(True)
     End Sub
 
+    ''' <summary>A click on a place edits it, on an observation shows it; the right button on a place offers editing and its FFH data.</summary>
     Private Sub Me_PointClicked(Key As String) Handles Me.PointClicked
         Dim l = Layers.FirstOrDefault(Function(x) x.Points.Any(Function(p) p.Key = Key))
-        If TypeOf l Is clsLayerProperties AndAlso Not CType(l, clsLayerProperties).IstDaten Then RaiseEvent EditOrt(Key) Else RaiseEvent ShowBeobachtung(Key)
+        Dim IstOrt = TypeOf l Is clsLayerProperties AndAlso Not CType(l, clsLayerProperties).IstDaten
+        If Not IstOrt OrElse ClickButton <> MouseButtons.Right OrElse Key = "" Then
+            If IstOrt Then RaiseEvent EditOrt(Key) Else RaiseEvent ShowBeobachtung(Key)
+            Return
+        End If
+        ' the newest FFH rating of the place
+        Dim dt = If(Application Is Nothing, New DataTable, GetTable(Application, "SELECT ID_Art, ID_LRT, Jahr FROM tblFFHBewertungen WHERE GUID_Ort = @p0 ORDER BY Jahr DESC", Key))
+        _PunktMenu?.Dispose()
+        Dim m As New ContextMenuStrip
+        _PunktMenu = m
+        m.Items.Add("Ort bearbeiten", Nothing, Sub() RaiseEvent EditOrt(Key))
+        m.Items.Add("FFH-Daten anzeigen", Nothing, Sub() RaiseEvent ShowFFHData(CInt(dt.Rows(0)(0)), CInt(dt.Rows(0)(1)), Key, CInt(dt.Rows(0)(2)))).Enabled = dt.Rows.Count > 0
+        m.Show(Me, PointToClient(Cursor.Position))
     End Sub
 
 End Class

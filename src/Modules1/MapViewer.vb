@@ -69,6 +69,8 @@ Public Class MapViewer
     Private _Zoom As Double = 1, _Offset As PointF, _DragStart As Point?, _Mouse As PointF?
     ''' <summary>Shows the WGS84 coordinates under the mouse.</summary>
     Public Property IsShowKoordinate As Boolean
+    ''' <summary>Mouse button of the click that raised PointClicked or MapClicked.</summary>
+    Protected Property ClickButton As MouseButtons
 
     Public Sub New()
         DoubleBuffered = True
@@ -136,9 +138,21 @@ Public Class MapViewer
         Return True
     End Function
 
-    ''' <summary>Bounds of all visible points and lines (degrees), with a margin.</summary>
+    ''' <summary>A picture drawn under the layers at its WGS84 bounds (Nothing: none); its bounds count to the map's extent.</summary>
+    Protected Overridable Function Hintergrund() As (Bild As Image, Lage As RectangleF)?
+        Return Nothing
+    End Function
+
+    ''' <summary>Where a point is drawn (WGS84); the overview map puts it in the middle of its grid cell.</summary>
+    Protected Overridable Function Zeichenlage(p As clsMapLayerData.clsPoint) As (X As Double, Y As Double)
+        Return (p.X, p.Y)
+    End Function
+
+    ''' <summary>Bounds of all visible points and lines and of the background picture (degrees), with a margin.</summary>
     Private Function Extent() As RectangleF
         Dim xs As New List(Of Double), ys As New List(Of Double)
+        Dim hg = Hintergrund()
+        If hg.HasValue Then xs.AddRange({hg.Value.Lage.Left, hg.Value.Lage.Right}) : ys.AddRange({hg.Value.Lage.Top, hg.Value.Lage.Bottom})
         For Each l In Layers.Where(Function(x) x.Visible)
             xs.AddRange(l.Points.Select(Function(p) p.X)) : ys.AddRange(l.Points.Select(Function(p) p.Y))
             For Each ln In l.Lines
@@ -167,6 +181,11 @@ Public Class MapViewer
         g.Clear(Color.White)
         g.SmoothingMode = Drawing2D.SmoothingMode.AntiAlias
         Dim t = Transform(w, h)
+        Dim hg = Hintergrund()
+        If hg.HasValue Then
+            Dim a = t(hg.Value.Lage.Left, hg.Value.Lage.Bottom), b = t(hg.Value.Lage.Right, hg.Value.Lage.Top)
+            g.DrawImage(hg.Value.Bild, RectangleF.FromLTRB(a.X, a.Y, b.X, b.Y))
+        End If
         If IsShowRaster Then ' TK25 sheets: 10' longitude x 6' latitude
             Dim e = Extent()
             Using pen As New Pen(Color.Gainsboro)
@@ -185,7 +204,7 @@ Public Class MapViewer
                 Next
             End Using
             For Each p In l.Points
-                Dim st = l.PointStyle(p.Jahr), c = t(p.X, p.Y)
+                Dim st = l.PointStyle(p.Jahr), c = t(Zeichenlage(p).X, Zeichenlage(p).Y)
                 Using b As New SolidBrush(st.Farbe)
                     g.FillEllipse(b, c.X - st.Groesse / 2.0F, c.Y - st.Groesse / 2.0F, st.Groesse, st.Groesse)
                 End Using
@@ -233,11 +252,12 @@ Public Class MapViewer
     End Sub
 
     Protected Overrides Sub OnMouseUp(e As MouseEventArgs)
+        ClickButton = e.Button
         If _DragStart.HasValue AndAlso Math.Abs(e.X - _DragStart.Value.X) + Math.Abs(e.Y - _DragStart.Value.Y) < 4 Then
             Dim t = Transform(ClientSize.Width, ClientSize.Height)
             For Each l In Enumerable.Reverse(Layers).Where(Function(x) x.Visible)
                 For Each p In l.Points
-                    Dim c = t(p.X, p.Y)
+                    Dim c = t(Zeichenlage(p).X, Zeichenlage(p).Y)
                     If Math.Abs(c.X - e.X) <= 6 AndAlso Math.Abs(c.Y - e.Y) <= 6 Then RaiseEvent PointClicked(p.Key) : _DragStart = Nothing : Return
                 Next
             Next

@@ -121,6 +121,52 @@ Public Class OverViewMap
         End Using
     End Sub
 
+    ''' <summary>
+    ''' With a grid accuracy (Genauigkeit) a point is drawn in the middle of its cell of the TK25 grid: MTB 10' x 6',
+    ''' quadrant and 1/4 half of that, then 1/16, 1/64 and 1/256 of the MTB; ZweiMeter draws it where it is.
+    ''' </summary>
+    Protected Overrides Function Zeichenlage(p As clsMapLayerData.clsPoint) As (X As Double, Y As Double)
+        Dim Teiler As Integer
+        Select Case Genauigkeit
+            Case eToleranz_Fundpunktkarte.Kacheln : Teiler = 1
+            Case eToleranz_Fundpunktkarte.Kacheln_I, eToleranz_Fundpunktkarte.EinKilometer : Teiler = 2
+            Case eToleranz_Fundpunktkarte.FuenfhundertMeter : Teiler = 4
+            Case eToleranz_Fundpunktkarte.HundertMeter : Teiler = 8
+            Case eToleranz_Fundpunktkarte.FuenfzigMeter : Teiler = 16
+            Case Else : Return (p.X, p.Y)
+        End Select
+        Dim nx = 6 * Teiler, ny = 10 * Teiler ' cells per degree
+        Return ((Math.Floor(p.X * nx) + 0.5) / nx, (Math.Floor(p.Y * ny) + 0.5) / ny)
+    End Function
+
+    Private _Bild As Image, _BildDatei As String = "", _BildLage As RectangleF
+
+    ''' <summary>
+    ''' The user's map picture (Application.Map.OverviewMap_ImageFile), placed by its world file (.pgw/.jgw/.tfw/... or .wld:
+    ''' pixel size and centre of the upper left pixel) in the system of its .prj (none: WGS84); without a world file it is not shown.
+    ''' </summary>
+    Protected Overrides Function Hintergrund() As (Bild As Image, Lage As RectangleF)?
+        Dim Datei = If(Application?.Map.OverviewMap_ImageFile, "")
+        If Datei <> _BildDatei Then
+            _BildDatei = Datei
+            _Bild?.Dispose() : _Bild = Nothing
+            Dim ext = IO.Path.GetExtension(Datei)
+            Dim wld = If(ext.Length < 3, {}, {IO.Path.ChangeExtension(Datei, ext.Substring(0, 2) & ext.Substring(ext.Length - 1) & "w"), Datei & "w", IO.Path.ChangeExtension(Datei, ".wld")}).FirstOrDefault(Function(f) IO.File.Exists(f))
+            If wld IsNot Nothing AndAlso IO.File.Exists(Datei) Then
+                Dim v = IO.File.ReadAllLines(wld).Where(Function(z) z.Trim <> "").Select(Function(z) Double.Parse(z.Trim, Globalization.CultureInfo.InvariantCulture)).ToArray
+                _Bild = Image.FromFile(Datei)
+                Dim cs As New NORNERIO.Standard.GIS.clsCoordinateSystems
+                Dim epsg = If(cs.FromESRIPRJFile(Datei), cs.EPSG, 4326)
+                Dim links = v(4) - v(0) / 2, oben = v(5) - v(3) / 2
+                Dim a = NORNERIO.Standard.GIS.clsCoordinateSystems.Transform(links, oben, epsg, 4326)
+                Dim b = NORNERIO.Standard.GIS.clsCoordinateSystems.Transform(links + v(0) * _Bild.Width, oben + v(3) * _Bild.Height, epsg, 4326)
+                _BildLage = RectangleF.FromLTRB(CSng(Math.Min(a(0), b(0))), CSng(Math.Min(a(1), b(1))), CSng(Math.Max(a(0), b(0))), CSng(Math.Max(a(1), b(1))))
+            End If
+        End If
+        If _Bild Is Nothing Then Return Nothing
+        Return (_Bild, _BildLage)
+    End Function
+
     Public Sub SaveMap()
         SaveImageDialog()
     End Sub

@@ -103,6 +103,8 @@ Public Class clsBeobachtungenList
     Public Property Args As New List(Of Object)
     Public Property OrderBy As String = "ORDER BY tblDaten.Datum DESC, tblDaten.ID_Daten DESC"
     Public Property JoinDuplikate As Boolean
+    ''' <summary>The recycle bin (ribbon "Papierkorb", mode SpeziesAuswahl): the deleted observations instead of the others.</summary>
+    Public Property Papierkorb As Boolean
 
     Private Function P(value As Object) As String
         Args.Add(value)
@@ -129,9 +131,9 @@ Public Class clsBeobachtungenList
     Public Sub BuildFilter(Modus As eFilterModus, Value As String, sOrderBy As String, CurrentFilter As String)
         Args.Clear()
         JoinDuplikate = False
+        Papierkorb = (Modus = eFilterModus.SpeziesAuswahl)
         Value = If(Value, "")
         Dim w As String = ""
-        Dim today = Date.Today
         If (Modus And (eFilterModus.eSQL Or eFilterModus.eSQL_W Or eFilterModus.eSQL_F Or eFilterModus.eSQL_A Or eFilterModus.eSQL_V)) <> 0 Then
             w = StripWhere(Value)
         ElseIf FilterColumns.ContainsKey(Modus) Then
@@ -164,9 +166,10 @@ Public Class clsBeobachtungenList
                 Case eFilterModus.eFilterModusImport
                     w = "tblDaten.Flag_LastImport = 1"
                 Case eFilterModus.Liste_WiedervorlageErreicht
-                    w = "tblDaten.GUID_Daten IN (SELECT GUID_Daten FROM tblDatenZusatz WHERE DatumWiedervorlage <= " & P(today) & ")"
+                    w = "tblDaten.GUID_Daten IN (SELECT GUID_Daten FROM tblDatenZusatz WHERE DatumWiedervorlage <= " & P(Date.Now) & ")"
                 Case eFilterModus.Liste_Today
-                    w = "tblDaten.Erstellt_Am >= " & P(today)
+                    ' new data of the last 24 hours, counted from now
+                    w = "tblDaten.Erstellt_Am >= " & P(Date.Now.AddHours(-24))
                 Case eFilterModus.Liste_Datum_ID_Daten
                 Case eFilterModus.filt_Rubrik_Duplikate
                     JoinDuplikate = True
@@ -200,9 +203,9 @@ Public Class clsBeobachtungenList
         Return If(o Is Nothing OrElse o Is DBNull.Value, "", o.ToString)
     End Function
 
-    ''' <summary>Full WHERE (keyword included or empty): deleted rows excluded, user restriction and filter.</summary>
+    ''' <summary>Full WHERE (keyword included or empty): deleted rows excluded (or only they, in the recycle bin), user restriction and filter.</summary>
     Public Function WhereClause(UserWhere As String) As String
-        Dim parts As New List(Of String) From {"COALESCE(tblDaten.Flag_Deleted, 0) = 0"}
+        Dim parts As New List(Of String) From {"COALESCE(tblDaten.Flag_Deleted, 0) = " & If(Papierkorb, "1", "0")}
         If StripWhere(UserWhere) <> "" Then parts.Add("(" & StripWhere(UserWhere) & ")")
         If Where.Trim <> "" Then parts.Add("(" & Where & ")")
         Return "WHERE " & String.Join(" AND ", parts)

@@ -26,10 +26,10 @@ Public Class clsMap
         _HasFundpunkt = False
     End Sub
 
-    ''' <summary>Sets the find point; only WGS84 (EPSG 4326) coordinates are taken.</summary>
+    ''' <summary>Sets the find point; coordinates of another EPSG system are converted to WGS84 (EPSG 4326).</summary>
     Public Sub SetFundpunkt(X As Double, Y As Double, EPSG As Integer)
-        If EPSG <> 4326 Then Return
-        Fundpunkt_X = X : Fundpunkt_Y = Y : _HasFundpunkt = True
+        Dim w = NORNERIO.Standard.GIS.clsCoordinateSystems.Transform(X, Y, EPSG, 4326)
+        Fundpunkt_X = w(0) : Fundpunkt_Y = w(1) : _HasFundpunkt = True
     End Sub
 
     ''' <summary>Adds a place geometry (WGS84) to be drawn as lines.</summary>

@@ -39,6 +39,8 @@ Public Class ctlEingabe
     Private ReadOnly lblHeader As New Label With {.AutoSize = True, .Font = New Font(SystemFonts.DefaultFont.FontFamily, 11, FontStyle.Bold)}
     Private WithEvents btnKarte As New Button With {.Text = "Fundpunkt in Karte...", .AutoSize = True}
     Private WithEvents btnArtFilter As New Button With {.Text = "Beobachtungen dieser Art", .AutoSize = True}
+    Private WithEvents btnSteckbrief As New Button With {.Text = "Artensteckbrief", .AutoSize = True}
+    Private WithEvents btnGruppe As New Button With {.Text = "Gruppe anzeigen", .AutoSize = True}
     Private ReadOnly _Panel As New TableLayoutPanel With {.Dock = DockStyle.Fill, .ColumnCount = 2, .AutoScroll = True, .Padding = New Padding(8)}
 
     Private _Application As clsApplication
@@ -50,6 +52,14 @@ Public Class ctlEingabe
     Private _IsWriteProtected As Boolean
     ''' <summary>Group the observation belongs to (set by ctlGruppe).</summary>
     Friend Property GUID_Group As String = ""
+    ''' <summary>True for the form inside the group view (field visibility of Optionen.ViewControlSettingsGroup).</summary>
+    Friend Property InGruppenansicht As Boolean
+    ''' <summary>Input not yet stored.</summary>
+    Friend ReadOnly Property IsDirty As Boolean
+        Get
+            Return _Dirty
+        End Get
+    End Property
 
     ' Switches of the detail panes: the form itself shows no detail pane, the flags are kept for the ribbon.
     Public Property IsShowAdditionalFields As Boolean
@@ -71,13 +81,14 @@ Public Class ctlEingabe
         AddRow("X (WGS84) *", txtX) : AddRow("Y (WGS84) *", txtY) : AddRow("Anzahl", numAnzahl)
         AddRow("Beobachter *", cboBeobachter) : AddRow("Bemerkung", txtBemerkung)
         Dim fl As New FlowLayoutPanel With {.AutoSize = True}
-        fl.Controls.AddRange({btnKarte, btnArtFilter})
+        fl.Controls.AddRange({btnKarte, btnArtFilter, btnSteckbrief, btnGruppe})
         AddRow("", fl)
         Controls.Add(_Panel)
         For Each c As Control In {cboArt, cboOrt, cboBeobachter, txtX, txtY, txtBemerkung, dtpDatum, numAnzahl}
             AddHandler c.TextChanged, AddressOf Field_Changed
         Next
         AddHandler numAnzahl.ValueChanged, AddressOf Field_Changed
+        AddHandler cboArt.SelectedIndexChanged, AddressOf Field_Changed ' its TextChanged can come before SelectedValue is set (species buttons)
         AddHandler cboOrt.SelectedIndexChanged, AddressOf Ort_Changed
     End Sub
 
@@ -101,6 +112,7 @@ Public Class ctlEingabe
     Private Sub Field_Changed(sender As Object, e As EventArgs)
         If _Loading Then Return
         _Dirty = True
+        Daten_Details_RefreshButtons()
         RaiseEvent BeobachtungChanged()
     End Sub
 
@@ -168,8 +180,9 @@ Public Class ctlEingabe
         Set(value As Boolean)
             _IsWriteProtected = value
             For Each c As Control In _Panel.Controls
-                If Not TypeOf c Is Label Then c.Enabled = Not value
+                If Not TypeOf c Is Label AndAlso Not TypeOf c Is FlowLayoutPanel Then c.Enabled = Not value
             Next
+            Daten_Details_RefreshButtons() ' also for the form inside the group view, whose lock change nobody handles
             RaiseEvent LockStatusChanged()
         End Set
     End Property
@@ -314,19 +327,15 @@ Public Class ctlEingabe
         Return If(l.Count = 0, "", "Pflichtfelder fehlen: " & String.Join(", ", l))
     End Function
 
-    ''' <summary>Writes the observation to tblDaten. False with a message in Meldung when it cannot be stored;
-    ''' False with an empty Meldung when the user cancelled.</summary>
+    ''' <summary>Writes the observation to tblDaten. False with the missing mandatory fields or the error in Meldung
+    ''' when it cannot be stored (the caller asks or tells).</summary>
     Public Function Beobachtung_Store(Silent As Boolean, Optional ByRef Meldung As String = "") As Boolean
         Meldung = ""
         If Application Is Nothing OrElse IsWriteProtected OrElse Not _Dirty Then Return True
         Dim missing = MissingFields()
         If missing <> "" Then
-            Dim goOn As Boolean = False
-            If Not Silent Then RaiseEvent ShowMessageSaveError(missing, goOn) Else Meldung = missing
-            If goOn Then
-                If Not Beobachtung_IsNew Then ID_Daten = _ID_Daten ' drop the changes, reload the stored values
-                Return True
-            End If
+            ' the callers ask with this text (StoreModulData, save, duplicate); StorePending asks through ShowMessageSaveError
+            Meldung = missing
             Return False
         End If
         Dim x, y As Double
@@ -356,13 +365,29 @@ Public Class ctlEingabe
         Return True
     End Function
 
-    ''' <summary>Loads the first or last stored observation (by ID_Daten).</summary>
+    ''' <summary>Stores pending input before another observation is loaded. With missing mandatory fields
+    ''' ShowMessageSaveError asks whether to go on (the input is then dropped).</summary>
+    Private Function StorePending() As Boolean
+        Dim m As String = ""
+        If Beobachtung_Store(False, m) Then Return True
+        Dim goOn As Boolean = False
+        If m <> "" Then RaiseEvent ShowMessageSaveError(m, goOn)
+        Return goOn
+    End Function
+
+    ''' <summary>Loads the first, last, previous or next stored observation (by ID_Daten).</summary>
     Public Sub Navigate(Richtung As eNavigation, Optional ExcludeAddInData As Boolean = False)
-        If Application Is Nothing Then Return
+        If Application Is Nothing OrElse Not StorePending() Then Return
+        Dim Schritt = Richtung = eNavigation.Previous OrElse Richtung = eNavigation.Next
         Dim sql = "SELECT ID_Daten FROM tblDaten WHERE COALESCE(Flag_Deleted, 0) = 0" & If(ExcludeAddInData, " AND COALESCE(ID_AddIn, 0) = 0", "") &
-                  " ORDER BY ID_Daten " & If(Richtung = eNavigation.Last, "DESC", "ASC") & " LIMIT 1"
-        Dim id = GetValue(Application, sql)
-        If id Is Nothing Then Beobachtung_AddNew(_ID_Kategorie, 0, 0) Else ID_Daten = CInt(id)
+                  If(Richtung = eNavigation.Previous, " AND ID_Daten < @p0", If(Richtung = eNavigation.Next, " AND ID_Daten > @p0", "")) &
+                  " ORDER BY ID_Daten " & If(Richtung = eNavigation.Last OrElse Richtung = eNavigation.Previous, "DESC", "ASC") & " LIMIT 1"
+        Dim id = If(Schritt, GetValue(Application, sql, _ID_Daten), GetValue(Application, sql))
+        If id IsNot Nothing Then
+            ID_Daten = CInt(id)
+        ElseIf Not Schritt Then
+            Beobachtung_AddNew(_ID_Kategorie, 0, 0)
+        End If
     End Sub
 
     ''' <summary>Sets the find point (WGS84) from the map dialog.</summary>
@@ -384,7 +409,13 @@ Public Class ctlEingabe
         RefreshData(Force)
     End Sub
 
+    ''' <summary>Shows or hides the input fields as chosen on the ribbon (group view: Anzahl, 30128).</summary>
     Public Sub RefreshDesign()
+        If InGruppenansicht AndAlso Application IsNot Nothing Then
+            Dim Zeigen = Application.Optionen.ViewControlSettingsGroup.IsAnzahl
+            numAnzahl.Visible = Zeigen
+            _Panel.GetControlFromPosition(0, _Panel.GetRow(numAnzahl)).Visible = Zeigen
+        End If
         _Panel.PerformLayout()
     End Sub
 
@@ -399,6 +430,8 @@ Public Class ctlEingabe
     Public Sub Daten_Details_RefreshButtons()
         btnKarte.Enabled = Not IsWriteProtected OrElse txtX.Text <> ""
         btnArtFilter.Enabled = ID_Art > 0
+        btnSteckbrief.Enabled = ID_Art > 0
+        btnGruppe.Enabled = GUID_Group <> ""
     End Sub
 
     Public Sub RefreshDetailInfos()
@@ -489,12 +522,14 @@ Public Class ctlEingabe
     End Sub
 
     Public Sub BookmarkNext()
+        If Not StorePending() Then Return
         Dim n = _Bookmarks.FirstOrDefault(Function(i) i > _ID_Daten)
         If n = 0 AndAlso _Bookmarks.Count > 0 Then n = _Bookmarks(0)
         If n > 0 Then ID_Daten = n
     End Sub
 
     Public Sub BookmarkPrevious()
+        If Not StorePending() Then Return
         Dim n = _Bookmarks.LastOrDefault(Function(i) i < _ID_Daten)
         If n = 0 AndAlso _Bookmarks.Count > 0 Then n = _Bookmarks.Last
         If n > 0 Then ID_Daten = n
@@ -508,6 +543,14 @@ Public Class ctlEingabe
 
     Private Sub btnArtFilter_Click(sender As Object, e As EventArgs) Handles btnArtFilter.Click
         If ID_Art > 0 Then RaiseEvent FilterArt(ID_Art)
+    End Sub
+
+    Private Sub btnSteckbrief_Click(sender As Object, e As EventArgs) Handles btnSteckbrief.Click
+        If ID_Art > 0 Then RaiseEvent ShowArtensteckbrief(ID_Art)
+    End Sub
+
+    Private Sub btnGruppe_Click(sender As Object, e As EventArgs) Handles btnGruppe.Click
+        If GUID_Group <> "" Then RaiseEvent ShowGroup(GUID_Group)
     End Sub
 
 End Class

@@ -24,7 +24,7 @@ Public Class ctlGruppe
     Private ReadOnly txtBemerkung As New TextBox With {.Width = 300}
     Private WithEvents gridDaten As New DataGridView With {.Dock = DockStyle.Fill, .ReadOnly = True, .AllowUserToAddRows = False,
         .SelectionMode = DataGridViewSelectionMode.FullRowSelect, .MultiSelect = False}
-    Private WithEvents _Eingabe As New ctlEingabe With {.Dock = DockStyle.Fill}
+    Private WithEvents _Eingabe As New ctlEingabe With {.Dock = DockStyle.Fill, .InGruppenansicht = True}
     Private _Application As clsApplication
     Private _GUID_Group As String = ""
     Private _GUID_Ort As String = ""
@@ -69,6 +69,7 @@ Public Class ctlGruppe
         Set(value As clsApplication)
             _Application = value
             _Eingabe.Application = value
+            RefreshDesign()
         End Set
     End Property
 
@@ -123,6 +124,8 @@ Public Class ctlGruppe
         _GUID_Group = "" : _GUID_Ort = "" : _IsNew = True
         txtBezeichnung.Text = "" : txtBemerkung.Text = "" : dtpDatum.Value = Date.Today
         _Dirty = False
+        ' input left in the observation form is dropped too, or the empty new group could not be left
+        If _Eingabe.IsDirty Then _Eingabe.Beobachtung_Cancel()
         gridDaten.DataSource = Nothing
         IsWriteProtected = False
         RaiseEvent GroupChanged()
@@ -161,15 +164,30 @@ Public Class ctlGruppe
             _Eingabe.GUID_Group = _GUID_Group
             RaiseEvent GroupStored()
         End If
-        If _IsNew Then Return True
+        If _IsNew Then
+            ' an observation entered in a group not yet named can't be stored
+            If _Eingabe.IsDirty Then Meldung = "Pflichtfeld fehlt: Gruppe (Bezeichnung)"
+            Return Not _Eingabe.IsDirty
+        End If
         _Eingabe.GUID_Group = _GUID_Group
         Return _Eingabe.Beobachtung_Store(Silent, Meldung)
     End Function
 
-    ''' <summary>Loads the first or last group.</summary>
+    ''' <summary>Loads the first, last, previous or next group (by date, then GUID).</summary>
     Public Sub Navigate(Richtung As eNavigation, Optional ExcludeAddInData As Boolean = False)
         If Application Is Nothing Then Return
-        Dim g = GetValue(Application, "SELECT GUID_Group FROM tblGruppen ORDER BY Datum " & If(Richtung = eNavigation.Last, "DESC", "ASC") & " LIMIT 1")
+        Dim Schritt = Richtung = eNavigation.Previous OrElse Richtung = eNavigation.Next
+        Dim Absteigend = Richtung = eNavigation.Last OrElse Richtung = eNavigation.Previous
+        Dim Op = If(Richtung = eNavigation.Previous, "<", ">")
+        Dim g As Object
+        If Schritt Then
+            g = GetValue(Application, "SELECT g.GUID_Group FROM tblGruppen g, (SELECT COALESCE(Datum, '') AS D, GUID_Group FROM tblGruppen WHERE GUID_Group = @p0) a " &
+                         "WHERE COALESCE(g.Datum, '') " & Op & " a.D OR (COALESCE(g.Datum, '') = a.D AND g.GUID_Group " & Op & " a.GUID_Group) " &
+                         "ORDER BY COALESCE(g.Datum, '') " & If(Absteigend, "DESC", "ASC") & ", g.GUID_Group " & If(Absteigend, "DESC", "ASC") & " LIMIT 1", _GUID_Group)
+            If g IsNot Nothing Then GUID_Group = CStr(g)
+            Return
+        End If
+        g = GetValue(Application, "SELECT GUID_Group FROM tblGruppen ORDER BY COALESCE(Datum, '') " & If(Absteigend, "DESC", "ASC") & ", GUID_Group " & If(Absteigend, "DESC", "ASC") & " LIMIT 1")
         If g Is Nothing Then Group_AddNew() Else GUID_Group = CStr(g)
     End Sub
 

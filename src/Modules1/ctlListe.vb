@@ -59,8 +59,30 @@ Public Class ctlListe
         End Set
     End Property
     ' Switches of the detail panes: the list itself shows no detail pane, the flags are kept for the ribbon.
+    Private _IsShowAdditionalFields As Boolean
+    Private _IsShowDetails As Boolean
+
+    ''' <summary>Additional input fields shown; a change raises VisibleFieldsChanged.</summary>
     Public Property IsShowAdditionalFields As Boolean
+        Get
+            Return _IsShowAdditionalFields
+        End Get
+        Set(value As Boolean)
+            _IsShowAdditionalFields = value
+            RaiseEvent VisibleFieldsChanged()
+        End Set
+    End Property
+
+    ''' <summary>Details shown; a change raises IsShowPropertiesChanged.</summary>
     Public Property IsShowDetails As Boolean
+        Get
+            Return _IsShowDetails
+        End Get
+        Set(value As Boolean)
+            _IsShowDetails = value
+            RaiseEvent IsShowPropertiesChanged()
+        End Set
+    End Property
     Public Property IsShowGeographischeElemente As Boolean
     Public Property IsShowMap As Boolean
     Public Property IsShowFiles As Boolean
@@ -81,7 +103,19 @@ Public Class ctlListe
         _Menu.Items.Add("In Übersichtskarte zeigen").Tag = "U"
         _Menu.Items.Add("Zum Etikettendruck").Tag = "D"
         _Menu.Items.Add("Beobachtungen an diesen Orten suchen").Tag = "S"
+        _Menu.Items.Add("Benutzercode ausführen...").Tag = "C"
     End Sub
+
+    ''' <summary>Text of the current filter; kept in the settings, so the list opens with it next time.</summary>
+    Public Shadows Property FilterText As String
+        Get
+            Return MyBase.FilterText
+        End Get
+        Set(value As String)
+            MyBase.FilterText = value
+            Application?.NetObjects.Registry.Save34uFormSetting(Application.Version.AppTitle, "UserControls.Beobachtungen_List", "FilterText", value)
+        End Set
+    End Property
 
     Public Property CanShowFilterBar As Boolean
         Get
@@ -355,6 +389,10 @@ Public Class ctlListe
                 RaiseEvent ShowInMapView(key)
             Case "D" : RaiseEvent AddToEtikettendruck(SelectedListItems.Select(Function(b) b.ToString).ToList)
             Case "S" : RaiseEvent SearchBeobachtungen(SelectedValues("GUID_Ort", "|", False))
+            Case "C"
+                Using f As New frmInputItem With {.Title = "Benutzercode", .HeaderText = "Benutzercode ausführen", .Caption = "Name der Prozedur:"}
+                    If f.ShowDialog(Me) = DialogResult.OK AndAlso CStr(f.SelectedTag).Trim <> "" Then RaiseEvent RunUserCode(CStr(f.SelectedTag))
+                End Using
         End Select
     End Sub
 

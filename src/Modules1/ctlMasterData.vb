@@ -48,7 +48,8 @@ Public Class ctlMasterData
     Public Sub New()
         MyBase.New()
         Grid.ReadOnly = False
-        Grid.AllowUserToAddRows = True
+        ' New items come from AddNew: the grid's own empty last row fails under Mono once a typed row is committed.
+        Grid.AllowUserToAddRows = False
         Grid.AllowUserToDeleteRows = True
         _Menu.Items.Add("Änderungen speichern").Tag = "W"
         _Menu.Items.Add("Beobachtungen suchen").Tag = "S"
@@ -144,6 +145,14 @@ Public Class ctlMasterData
                 _Data = Info("Regionen", "tblRegionen", "GUID_Region", "GUID_Region, Region, ID_Regiontyp", "")
             Case eMasterData.Spezielle_Arten_Gruppen, eMasterData.SpeciesGroupsSpecial
                 _Data = Info("Spezielle Artengruppen", "tblSpezielleArtengruppen", "ID_SpezielleGruppe", "ID_SpezielleGruppe, Artengruppe, ID_Kategorie", "")
+            Case eMasterData.SpeciesGroups
+                _Data = Info("Artengruppen", "tblArtengruppen", "ID_Gruppe", "ID_Gruppe, Artengruppe, ID_Kategorie", "")
+            Case eMasterData.Ortstypen
+                _Data = Info("Ortstypen", "tblOrtstypen", "ID_Ortstyp", "ID_Ortstyp, Ortstyp", "")
+            Case eMasterData.Literature, eMasterData.Sources
+                _Data = Info("Literatur", "tblQuellen", "GUID_Quelle", "GUID_Quelle, Quelle", "")
+            Case eMasterData.Herkunft
+                _Data = Info("Herkunft", "tblHerkunft", "GUID_Herkunft", "GUID_Herkunft, Herkunft", "GUID_Herkunft")
             Case Else
                 _Data = Nothing
         End Select
@@ -217,7 +226,7 @@ Public Class ctlMasterData
                 Continue For
             End If
             Dim cols = dt.Columns.Cast(Of DataColumn).Where(Function(c) c.ColumnName <> key).ToList
-            Dim args = cols.Select(Function(c) r(c)).ToList
+            Dim args = cols.Select(Function(c) r(c.ColumnName)).ToList
             If r.RowState = DataRowState.Added Then
                 Dim k As Object = If(isGuid, CObj(NewGUID()), CObj(CInt(If(GetValue(Application, "SELECT MAX(" & key & ") FROM " & _Data.TableName), 0)) + 1))
                 args.Insert(0, k)
@@ -234,10 +243,14 @@ Public Class ctlMasterData
         RefreshGrid(True, False)
     End Sub
 
-    ''' <summary>Goes to the empty row of the grid for a new item (stored with "Änderungen speichern").</summary>
+    ''' <summary>Adds an empty row for a new item and edits it (stored with "Änderungen speichern").</summary>
     Public Sub AddNew()
-        If Grid.Rows.Count = 0 OrElse Not CanEditData Then Return
-        Grid.CurrentCell = Grid.Rows(Grid.Rows.Count - 1).Cells(Math.Min(1, Grid.Columns.Count - 1))
+        If ShownTable Is Nothing OrElse Not CanEditData Then Return
+        Dim Neu = ShownTable.NewRow
+        ShownTable.Rows.Add(Neu)
+        Dim Zeile = Grid.Rows.Cast(Of DataGridViewRow).FirstOrDefault(Function(r) TypeOf r.DataBoundItem Is DataRowView AndAlso CType(r.DataBoundItem, DataRowView).Row Is Neu)
+        If Zeile Is Nothing Then Return ' hidden by the filter bar
+        Grid.CurrentCell = Zeile.Cells(Math.Min(1, Grid.Columns.Count - 1))
         Grid.BeginEdit(True)
     End Sub
 

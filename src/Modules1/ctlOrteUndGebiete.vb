@@ -40,6 +40,17 @@ Public Class ctlOrteUndGebiete
         _Menu.Items.Add("In Webkarte zeigen").Tag = "K"
     End Sub
 
+    ''' <summary>The main window sets the application once after creating the module; the places are loaded then.</summary>
+    Public Overrides Property Application As clsApplication
+        Get
+            Return MyBase.Application
+        End Get
+        Set(value As clsApplication)
+            MyBase.Application = value
+            LoadList()
+        End Set
+    End Property
+
     Public ReadOnly Property Caption As String
         Get
             Return "Orte und Gebiete"
@@ -208,6 +219,11 @@ Public Class ctlOrteUndGebiete
     Public Sub ResetFilter()
         _ID_Ortstyp = 0 : _ID_Geometrietyp = 0
         SetFilter("")
+    End Sub
+
+    ''' <summary>The key column stays hidden also when the grid builds its columns again (first showing).</summary>
+    Private Sub Grid_DataBindingComplete(sender As Object, e As DataGridViewBindingCompleteEventArgs) Handles Grid.DataBindingComplete
+        If Grid.Columns.Contains("GUID_Ort") Then Grid.Columns("GUID_Ort").Visible = False
     End Sub
 
     Protected Overrides Sub OnGridSelectionChanged()

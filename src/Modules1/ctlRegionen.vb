@@ -92,6 +92,11 @@ Public Class ctlRegionen
         FilterBox.Text = s
     End Sub
 
+    ''' <summary>The key column stays hidden also when the grid builds its columns again (first showing).</summary>
+    Private Sub Grid_DataBindingComplete(sender As Object, e As DataGridViewBindingCompleteEventArgs) Handles Grid.DataBindingComplete
+        If Grid.Columns.Contains("GUID_Region") Then Grid.Columns("GUID_Region").Visible = False
+    End Sub
+
     Protected Overrides Sub OnGridSelectionChanged()
         RaiseEvent SelectionChanged()
     End Sub

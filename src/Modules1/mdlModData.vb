@@ -62,7 +62,7 @@ Public Class ctlGridBase
     Protected SQLFilterLabel As New Label With {.Dock = DockStyle.Top, .Visible = False, .AutoEllipsis = True, .Height = 18}
     Private _View As DataView
 
-    Public Property Application As clsApplication
+    Public Overridable Property Application As clsApplication
     Public Property MaxListCount As Integer = 100
     Public Property FilterText As String = ""
     Public Property LastServerResponseTime As Double

@@ -82,11 +82,12 @@ Namespace Global.NORNERIO.MultiBaseCS.UserControls.DevEx
         End Sub
     End Class
 
-    ''' <summary>Species with FFH ratings.</summary>
+    ''' <summary>Species with FFH ratings and the species of the FFH species groups (so a first rating can be entered).</summary>
     Public Class FFH_Selector
         Inherits FFH_AuswahlBase
         Public Sub New()
-            MyBase.New("SELECT DISTINCT ID_Art AS ID, ID_Art AS Titel FROM tblFFHBewertungen WHERE ID_Art > 0 ORDER BY ID_Art")
+            MyBase.New("SELECT a.ID_Art AS ID, COALESCE(a.Art_Deutsch, a.Art_Wissenschaftlich) AS Titel FROM tblArten a WHERE a.ID_Art IN (SELECT ID_Art FROM tblFFHBewertungen WHERE ID_Art > 0) " &
+                       "OR a.ID_Art IN (SELECT s.ID_Art FROM tblSpezielleArtengruppenArten s INNER JOIN tblSpezielleArtengruppen g ON g.ID_SpezielleGruppe = s.ID_SpezielleGruppe WHERE g.Artengruppe LIKE 'FFH%') ORDER BY Titel")
         End Sub
     End Class
 

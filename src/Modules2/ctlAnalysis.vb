@@ -34,9 +34,23 @@ Namespace Global.NORNERIO.MultiBaseCS.Forms
         Public Property CheckData As Object
         Public Property IsShowJoinedData As Boolean
         Public ReadOnly Property HasFFH As Boolean
-        ''' <summary>Results are tables; no chart is drawn.</summary>
-        Public ReadOnly Property HasChart As Boolean = False
-        Public ReadOnly Property CountSeries As Integer = 0
+        ''' <summary>A count is drawn as a bar chart below its table; check and FFH results are tables only.</summary>
+        Public ReadOnly Property HasChart As Boolean
+            Get
+                Return _Serien.Length > 0 AndAlso HasGrid
+            End Get
+        End Property
+
+        Public ReadOnly Property CountSeries As Integer
+            Get
+                Return _Serien.Length
+            End Get
+        End Property
+
+        ' The chart: one bar per group and series (the value columns named in _Serien), styled by Optionen.ChartSettings.
+        Private ReadOnly _Diagramm As New Panel With {.Dock = DockStyle.Bottom, .Height = 240, .Visible = False}
+        Private _Serien As String() = {}
+        Private ReadOnly _Verborgen As New HashSet(Of Integer)
 
         ' FFH analysis prepared by FFH*Vorbereiten and the results already shown (back/forward).
         Private _FFH_IsLRT As Boolean
@@ -48,6 +62,9 @@ Namespace Global.NORNERIO.MultiBaseCS.Forms
         Private _FFHIndex As Integer = -1
 
         Public Sub New()
+            Controls.Add(_Diagramm)
+            AddHandler _Diagramm.Paint, AddressOf Diagramm_Paint
+            AddHandler _Diagramm.Resize, Sub() _Diagramm.Invalidate()
             Menue("Beobachtungen anzeigen", Sub() RaiseEvent SearchBeobachtungen(Liste("_Daten")))
             Menue("Orte anzeigen", Sub() RaiseEvent SearchOrte(Liste("_Orte")))
         End Sub
@@ -68,9 +85,11 @@ Namespace Global.NORNERIO.MultiBaseCS.Forms
 
         Public Property ChartSeriesVisible(Index As Integer) As Boolean
             Get
-                Return False
+                Return Not _Verborgen.Contains(Index)
             End Get
             Set(value As Boolean)
+                If value Then _Verborgen.Remove(Index) Else _Verborgen.Add(Index)
+                _Diagramm.Invalidate()
             End Set
         End Property
 
@@ -165,7 +184,7 @@ Namespace Global.NORNERIO.MultiBaseCS.Forms
                     Dt.Rows.Add(Z)
                 Next
                 Title = Name & " (" & Zeilen.Count.ToString("#,##0") & " Beobachtungen)"
-                ZeigeTabelle(Dt)
+                ZeigeTabelle(Dt, {"Beobachtungen", "Individuen"})
                 Return True
             Catch ex As Exception
                 LastErrorMsg = ex.Message
@@ -173,8 +192,12 @@ Namespace Global.NORNERIO.MultiBaseCS.Forms
             End Try
         End Function
 
-        Private Sub ZeigeTabelle(Dt As DataTable)
+        Private Sub ZeigeTabelle(Dt As DataTable, Optional Serien As String() = Nothing)
             Zeige(Dt)
+            _Serien = If(Serien, {})
+            _Verborgen.Clear()
+            _Diagramm.Visible = _Serien.Length > 0
+            _Diagramm.Invalidate()
             For Each Spalte As DataGridViewColumn In Grid.Columns
                 If Spalte.Name.StartsWith("_") Then Spalte.Visible = False
             Next
@@ -189,8 +212,68 @@ Namespace Global.NORNERIO.MultiBaseCS.Forms
             ZeigeTabelle(If(If(IsShowJoinedData, ErrorsTableJoined, ErrorsTable), New DataTable))
         End Sub
 
+        ' The hidden list columns ("_Daten", "_Orte") stay hidden also when the grid makes its columns only once it is shown.
+        Private Sub Grid_ColumnAdded(sender As Object, e As DataGridViewColumnEventArgs) Handles Grid.ColumnAdded
+            If e.Column.Name.StartsWith("_") OrElse e.Column.DataPropertyName.StartsWith("_") Then e.Column.Visible = False
+        End Sub
+
         Public Sub RefreshStyle()
             Grid.Refresh()
+            _Diagramm.Invalidate()
+        End Sub
+
+        Private Sub Diagramm_Paint(sender As Object, e As PaintEventArgs)
+            If Daten Is Nothing OrElse _App Is Nothing Then Return
+            Dim S = _App.Optionen.ChartSettings
+            Dim G = e.Graphics, Flaeche = _Diagramm.ClientRectangle
+            If S.IsGradientBackColor AndAlso Flaeche.Height > 0 Then
+                Using B As New Drawing2D.LinearGradientBrush(Flaeche, Color.White, S.ChartBackColor, 90.0F)
+                    G.FillRectangle(B, Flaeche)
+                End Using
+            Else
+                G.Clear(S.ChartBackColor)
+            End If
+            G.DrawString(Title, Font, Brushes.Black, Flaeche.Left + 4, Flaeche.Top + 4)
+            Dim Serien = Enumerable.Range(0, _Serien.Length).Where(Function(i) ChartSeriesVisible(i)).ToList()
+            Dim Zeilen = Daten.DefaultView.Cast(Of DataRowView).ToList()
+            If Serien.Count = 0 OrElse Zeilen.Count = 0 Then Return
+            Dim Wert = Function(r As DataRowView, i As Integer) If(r.Row.IsNull(_Serien(i)), 0.0, Convert.ToDouble(r(_Serien(i))))
+            Dim Max = Math.Max(1.0, Zeilen.SelectMany(Function(r) Serien.Select(Function(i) Wert(r, i))).Max())
+            Dim Oben = 8 + Serien.Count * (Font.Height + 2)
+            Dim Rand As New Rectangle(Flaeche.Left + 50, Flaeche.Top + Oben, Math.Max(1, Flaeche.Width - 70), Math.Max(1, Flaeche.Height - Oben - 24))
+            If S.IsPrimaryGridLinesHorizontal Then
+                Using Stift As New Pen(S.GridLineColor)
+                    For k = 0 To 4
+                        Dim Y = Rand.Bottom - CInt(Rand.Height * k / 4)
+                        G.DrawLine(Stift, Rand.Left, Y, Rand.Right, Y)
+                        G.DrawString((Max * k / 4).ToString("#,##0"), Font, Brushes.Black, Flaeche.Left + 2, Y - Font.Height \ 2)
+                    Next
+                End Using
+            End If
+            Dim Breite = CSng(Rand.Width / Zeilen.Count), Balken = CSng(Rand.Width / Zeilen.Count * 0.8 / Serien.Count)
+            For z = 0 To Zeilen.Count - 1
+                For k = 0 To Serien.Count - 1
+                    Dim H = CSng(Rand.Height * Wert(Zeilen(z), Serien(k)) / Max)
+                    Dim R As New RectangleF(Rand.Left + z * Breite + Breite * 0.1F + k * Balken, Rand.Bottom - H, Balken, H)
+                    Using B As New SolidBrush(S.BarColor(Serien(k)))
+                        G.FillRectangle(B, R)
+                    End Using
+                    If S.BorderWidth(Serien(k)) > 0 Then
+                        Using Stift As New Pen(S.BorderColor(Serien(k)), S.BorderWidth(Serien(k)))
+                            G.DrawRectangle(Stift, R.X, R.Y, R.Width, R.Height)
+                        End Using
+                    End If
+                Next
+                If Breite >= 30 Then G.DrawString(Convert.ToString(Zeilen(z)(0)), Font, Brushes.Black, Rand.Left + z * Breite, Rand.Bottom + 2)
+            Next
+            If S.LegendenPosition = eLegendenPosition.keine Then Return
+            Dim X = Flaeche.Right - 150
+            For k = 0 To Serien.Count - 1
+                Using B As New SolidBrush(S.BarColor(Serien(k)))
+                    G.FillRectangle(B, X, Flaeche.Top + 4 + k * (Font.Height + 2), 10, 10)
+                End Using
+                G.DrawString(If(Grid.Columns.Contains(_Serien(Serien(k))), Grid.Columns(_Serien(Serien(k))).HeaderText, _Serien(Serien(k))), Font, Brushes.Black, X + 14, Flaeche.Top + 2 + k * (Font.Height + 2))
+            Next
         End Sub
 
         Public Sub RefreshStatusBarEx()

@@ -200,7 +200,14 @@ Namespace Global.NORNERIO.MultiBaseCS.Forms.DevEx
             Dim Dt = TryCast(_Bewertungen.DataSource, DataTable)
             If Dt Is Nothing Then Return True
             _Bewertungen.EndEdit()
-            CType(BindingContext(Dt), CurrencyManager).EndCurrentEdit()
+            ' The grid's blank rows for a new rating, left untouched, are dropped, not stored.
+            Dim Leer = Function(r As DataRow) {"GUID_Ort", "Jahr", "Bewertung", "Bemerkung"}.All(Function(f) r.IsNull(f))
+            Dim Cm = CType(BindingContext(Dt), CurrencyManager)
+            Dim Neu = If(Cm.Position >= 0 AndAlso Cm.Position < Cm.Count, TryCast(Cm.Current, DataRowView), Nothing)
+            If Neu IsNot Nothing AndAlso Neu.IsNew AndAlso Leer(Neu.Row) Then Cm.CancelCurrentEdit() Else Cm.EndCurrentEdit()
+            For Each R In Dt.Rows.Cast(Of DataRow).Where(Function(x) x.RowState = DataRowState.Added AndAlso Leer(x)).ToList()
+                Dt.Rows.Remove(R)
+            Next
             If Dt.GetChanges() Is Nothing Then Return True
             If _IsWriteProtected Then Return False
             Try

@@ -6,8 +6,9 @@ Namespace Global.NORNERIO.MultiBaseCS.Forms.DevEx
     Public Class ctlFischkataster
         Inherits ctlModulErfassung
 
+        ' New records get the first type: a DragonFly record is opened in the fish register again (frmRibbon.ShowAddIn).
         Protected Overrides Function AddIns() As Integer()
-            Return {CInt(clsEnums.eAddInType.Fischkataster), CInt(clsEnums.eAddInType.Fischkataster_DragonFly), CInt(clsEnums.eAddInType.Fischkataster_EV)}
+            Return {CInt(clsEnums.eAddInType.Fischkataster_DragonFly), CInt(clsEnums.eAddInType.Fischkataster_EV), CInt(clsEnums.eAddInType.Fischkataster)}
         End Function
 
         Public Sub AddNewAufnahme()

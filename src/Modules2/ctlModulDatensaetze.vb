@@ -209,6 +209,11 @@ Namespace Global.NORNERIO.MultiBaseCS.Forms
         Protected Overrides Sub AuswahlGeaendert()
             RaiseEvent BeobachtungChanged()
         End Sub
+
+        ' The key is never typed over (under Mono the column's own read-only state does not hold).
+        Private Sub Grid_CellBeginEdit(sender As Object, e As DataGridViewCellCancelEventArgs) Handles Grid.CellBeginEdit
+            If Grid.Columns(e.ColumnIndex).Name = "GUID_Daten" Then e.Cancel = True
+        End Sub
     End Class
 
     ''' <summary>Record modules with the input-style view switches (fish register, extensions).</summary>

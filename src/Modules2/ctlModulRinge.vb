@@ -18,7 +18,7 @@ Namespace Global.NORNERIO.MultiBaseCS.Forms
         Public Property Detailbereich_IsShowErrors As Boolean
         Public Property Detailbereich_IsShowMap As Boolean
 
-        ''' <summary>Ring number shown; setting it loads the records of that ring ("" = all records).
+        ''' <summary>Ring number shown; setting it loads the records of that ring in any upper/lower case ("" = all records).
         ''' An unknown ring number leaves the records shown before.</summary>
         Public Property Ringnummer As String
             Get
@@ -29,11 +29,12 @@ Namespace Global.NORNERIO.MultiBaseCS.Forms
                 If value = "" Then
                     Lade("")
                 Else
-                    Lade("Ringnummer = @p0", value)
+                    Lade("UPPER(Ringnummer) = UPPER(@p0)", value)
                     If Not Zeilen.Any() Then
                         RefreshForm(False)
                         Return
                     End If
+                    value = Convert.ToString(Zeilen.First()("Ringnummer")) ' in any spelling, the stored one is shown
                 End If
                 _Ringnummer = value
                 RaiseEvent RingnummerChanged()
@@ -42,7 +43,7 @@ Namespace Global.NORNERIO.MultiBaseCS.Forms
 
         ''' <summary>Reloads the records of the current ring number.</summary>
         Public Sub RefreshForm(IsForce As Boolean)
-            If _Ringnummer = "" Then Lade("") Else Lade("Ringnummer = @p0", _Ringnummer)
+            If _Ringnummer = "" Then Lade("") Else Lade("UPPER(Ringnummer) = UPPER(@p0)", _Ringnummer)
         End Sub
 
         Public Property IsShowDetails As Boolean

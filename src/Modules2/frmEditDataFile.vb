@@ -41,6 +41,7 @@ Namespace Global.NORNERIO.MultiBaseCS.Forms.DevEx
 
         Private Sub DatenSpeichern()
             Grid.EndEdit()
+            Grid.BindingContext(Daten).EndCurrentEdit() ' the row being edited is written to Daten only now
             If clsModulDaten.Speichern(Application, "tblFilesMapping", "GUID_File", Daten, "Dateiname", "Bemerkung") Then RaiseEvent DataSaved()
         End Sub
     End Class

@@ -414,10 +414,10 @@ Namespace Global.NORNERIO.MultiBaseCS.BaseClasses
         Public Sub New(Owner As clsOptionen)
             MyBase.New(Owner)
         End Sub
-        ''' <summary>Connection string of the reference database (used when UseConnectionStringDataBase is False).</summary>
+        ''' <summary>Connection string of the reference database (used when UseConnectionStringDataBase is True).</summary>
         Public Property ConnectionStringReferenz As String = ""
-        ''' <summary>True: the reference lists are kept in the open database itself.</summary>
-        Public Property UseConnectionStringDataBase As Boolean = True
+        ''' <summary>True: the reference lists are kept in the database of ConnectionStringReferenz; False: in the open database itself.</summary>
+        Public Property UseConnectionStringDataBase As Boolean = False
     End Class
 
     ''' <summary>User management ("Benutzerverwaltung").</summary>

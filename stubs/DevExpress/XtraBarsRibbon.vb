@@ -456,7 +456,7 @@ Namespace DevExpress.XtraBars.Ribbon
                 _drop.Items.Add(New ToolStripSeparator)
                 pane.Visible = True
                 Dim h = Math.Max(100, pane.Controls.Cast(Of Control).Sum(Function(c) If(c.Visible, c.Height, 0)) + 8)
-                _drop.Items.Add(New ToolStripControlHost(pane) With {.AutoSize = False, .Size = New Size(RightPaneWidth, Math.Min(h, 400))})
+                _drop.Items.Add(New FesterHost(pane) With {.AutoSize = False, .Size = New Size(RightPaneWidth, Math.Min(h, 400))})
             End If
             Dim d = _drop
             AddHandler d.Closed, Sub()
@@ -473,6 +473,17 @@ Namespace DevExpress.XtraBars.Ribbon
         Public Overrides Sub HidePopup()
             If _drop IsNot Nothing AndAlso Not _drop.IsDisposed Then _drop.Close()
         End Sub
+
+        ''' <summary>Keeps the size given to it: Mono's menu asks the hosted pane, whose docked children report almost no height.</summary>
+        Private Class FesterHost
+            Inherits ToolStripControlHost
+            Public Sub New(c As Control)
+                MyBase.New(c)
+            End Sub
+            Public Overrides Function GetPreferredSize(constrainingSize As Size) As Size
+                Return Size
+            End Function
+        End Class
     End Class
 
     ''' <summary>An entry of the application menu's file list: a label that raises LabelClick when clicked.</summary>
@@ -515,6 +526,12 @@ Namespace DevExpress.XtraBars.Ribbon
 
         Protected Overrides Sub OnTextChanged(e As EventArgs)
             MyBase.OnTextChanged(e)
+            FitHeight()
+        End Sub
+
+        ''' <summary>The menu that hosts the list gives it its own (larger) font: the height follows, or Mono draws no line of text.</summary>
+        Protected Overrides Sub OnFontChanged(e As EventArgs)
+            MyBase.OnFontChanged(e)
             FitHeight()
         End Sub
 

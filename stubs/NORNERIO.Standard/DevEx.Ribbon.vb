@@ -98,7 +98,16 @@ Namespace NORNERIO.Standard.DevEx
         Private Function Found(ID As Integer) As List(Of BarItem)
             Dim l As List(Of BarItem) = Nothing
             If _Items.TryGetValue(ID, l) Then Return l
+            ' Items made by another builder on the same ribbon (the main window and clsMainRibbon each wrap it).
+            If _RibbonControl IsNot Nothing AndAlso ID <> 0 Then Return _RibbonControl.Items.Where(Function(i) i.Id = ID).ToList()
             Return New List(Of BarItem)
+        End Function
+
+        Private Function Gruppen(GroupID As Integer) As List(Of RibbonPageGroup)
+            Dim l As List(Of RibbonPageGroup) = Nothing
+            If _Groups.TryGetValue(GroupID, l) Then Return l
+            If _RibbonControl Is Nothing Then Return New List(Of RibbonPageGroup)
+            Return _RibbonControl.Pages.SelectMany(Function(p) p.Groups).Where(Function(g) Equals(g.Tag, GroupID)).ToList()
         End Function
 
         Public Function GetBarItem(ID As Integer) As BarItem
@@ -153,13 +162,11 @@ Namespace NORNERIO.Standard.DevEx
         ''' <summary>Visibility of the groups created with this group number.</summary>
         Public Property GroupIsVisible(GroupID As Integer) As Boolean
             Get
-                Dim l As List(Of RibbonPageGroup) = Nothing
-                Return _Groups.TryGetValue(GroupID, l) AndAlso l.Count > 0 AndAlso l(0).Visible
+                Dim l As List(Of RibbonPageGroup) = Gruppen(GroupID)
+                Return l.Count > 0 AndAlso l(0).Visible
             End Get
             Set(value As Boolean)
-                Dim l As List(Of RibbonPageGroup) = Nothing
-                If Not _Groups.TryGetValue(GroupID, l) Then Exit Property
-                For Each g In l
+                For Each g In Gruppen(GroupID)
                     g.Visible = value
                 Next
             End Set

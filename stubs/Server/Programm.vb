@@ -5,6 +5,7 @@
 '   GET /latest               -> {"version":"<--version>","url":"<--url>"}   (update server)
 '   GET /version              -> <--refversion>                              (reference-list server)
 '   GET /referenzlisten.refx  -> SQLite file with tblArten and tblRefVersion (built at start)
+'   GET/POST /portal/<name>   -> the online portals (Portale.vb); the program reaches them through PortalServerURL= / MULTIBASECS_PORTALSERVER
 Imports System.IO
 Imports System.Net
 Imports System.Text
@@ -49,7 +50,9 @@ Namespace Global.StandInServer
                     Try
                         Dim Pfad As String = c.Request.Url.AbsolutePath.TrimEnd("/"c).ToLowerInvariant
                         Dim Status As Integer = 200, Antwort As Byte() = Nothing, Typ As String = "text/plain; charset=utf-8"
-                        If c.Request.HttpMethod <> "GET" Then
+                        If Pfad.StartsWith("/portal/") Then
+                            Antwort = Portale.Bediene(c.Request, Pfad, Status) : Typ = "text/csv; charset=utf-8"
+                        ElseIf c.Request.HttpMethod <> "GET" Then
                             Status = 405
                         ElseIf Pfad = "/latest" Then
                             Antwort = Encoding.UTF8.GetBytes(Latest) : Typ = "application/json; charset=utf-8"

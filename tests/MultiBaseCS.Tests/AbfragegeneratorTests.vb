@@ -63,7 +63,8 @@ Public Class AbfragegeneratorTests
 
     Private Sub MitDialogen(Aufruf As Action, ParamArray Bedienungen As Action(Of Form)())
         Dim Offen As New Queue(Of Action(Of Form))(Bedienungen)
-        Dim Bedient As New HashSet(Of Form)
+        ' forms already open before the call are not its dialogs
+        Dim Bedient As New HashSet(Of Form)(System.Windows.Forms.Application.OpenForms.Cast(Of Form))
         Dim Fehler As New List(Of String)
         Using Uhr As New Timer With {.Interval = 150}
             AddHandler Uhr.Tick,

@@ -16,6 +16,67 @@ Public Class EingabeTests
         Return CInt(App.NetObjects.Access.DCount(App.Database.OLEDBConnection, "*", "tblDaten", "", 0, Nothing, True))
     End Function
 
+    Private Function Zahl(Sql As String, ParamArray Werte() As Object) As Integer
+        Dim App = P.Hauptfenster.Application
+        Return CInt(App.NetObjects.Access.ExecuteScalar(App.Database.OLEDBConnection, Sql, clsAccess.Parameter(Werte), Nothing))
+    End Function
+
+    ''' <summary>A control of a module, by its field name (WithEvents fields by their property).</summary>
+    Private Shared Function Teil(Modul As Object, Name As String) As Control
+        Dim f = Modul.GetType().GetField(Name, BindingFlags.NonPublic Or BindingFlags.Instance)
+        If f IsNot Nothing Then Return CType(f.GetValue(Modul), Control)
+        Return CType(Modul.GetType().GetProperty(Name, BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(Modul), Control)
+    End Function
+
+    Private Function Seite() As Integer
+        Return CInt(CType(P.Rufe("get_NavBarControlEx"), Object).SelectedPage)
+    End Function
+
+    ''' <summary>Species, observer (the last ones listed) and coordinates, as a user enters them.</summary>
+    Private Sub Ausfuellen(Eingabe As Object)
+        Dim App = P.Hauptfenster.Application
+        If Zahl("SELECT COUNT(*) FROM tblBeobachter") = 0 Then
+            App.NetObjects.Access.ExecuteNonQuery(App.Database.OLEDBConnection, "INSERT INTO tblBeobachter (GUID_Beobachter, Beobachter) VALUES (@p0, @p1)",
+                                                  New Dictionary(Of String, Object) From {{"@p0", "{" & Guid.NewGuid.ToString.ToUpperInvariant & "}"}, {"@p1", "Max Muster"}})
+        End If
+        Eingabe.ReLoadCombos()
+        Eingeben(Eingabe, "cboArt", Nothing)
+        Eingeben(Eingabe, "cboBeobachter", Nothing)
+        Eingeben(Eingabe, "txtX", "9.73")
+        Eingeben(Eingabe, "txtY", "52.37")
+    End Sub
+
+    ''' <summary>A new bird observation entered in the input module and stored (2201); returns the input form.</summary>
+    Private Function GespeicherteBeobachtung() As Object
+        P.Klicke(clsEnums.eMenus.Eingabe)
+        P.Rufe("Eingabe_New", CInt(clsEnums.eKategorie.Voegel), 0, 0)
+        Dim Eingabe As Object = P.Rufe("get__Eingabe")
+        Ausfuellen(Eingabe)
+        P.Klicke(2201)
+        Assert.False(CBool(Eingabe.Beobachtung_IsNew))
+        Return Eingabe
+    End Function
+
+    ''' <summary>Runs Aufruf and closes each modal dialog that opens, counting them.</summary>
+    Private Function MitDialog(Aufruf As Action) As Integer
+        ' forms already open before the call are not its dialogs
+        Dim Vorher = System.Windows.Forms.Application.OpenForms.Cast(Of Form).ToList()
+        Dim Bedient As New HashSet(Of Form)(Vorher)
+        Using Uhr As New Timer With {.Interval = 150}
+            AddHandler Uhr.Tick,
+                Sub()
+                    Dim Dialog As Form = System.Windows.Forms.Application.OpenForms.Cast(Of Form).LastOrDefault(Function(f) f.Modal AndAlso f.Visible AndAlso Not Bedient.Contains(f))
+                    If Dialog Is Nothing Then Return
+                    Bedient.Add(Dialog)
+                    Dialog.DialogResult = DialogResult.Cancel
+                End Sub
+            Uhr.Start()
+            Aufruf()
+            Uhr.Stop()
+        End Using
+        Return Bedient.Count - Vorher.Count
+    End Function
+
     ''' <summary>Fills a field of the input form as the user does.</summary>
     Private Sub Eingeben(Eingabe As Object, Feld As String, Wert As Object)
         Dim f = Eingabe.GetType().GetField(Feld, BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(Eingabe)
@@ -32,6 +93,7 @@ Public Class EingabeTests
         App.NetObjects.Access.ExecuteNonQuery(App.Database.OLEDBConnection, "INSERT INTO tblBeobachter (GUID_Beobachter, Beobachter) VALUES (@p0, @p1)",
                                               New Dictionary(Of String, Object) From {{"@p0", "{" & Guid.NewGuid.ToString.ToUpperInvariant & "}"}, {"@p1", "Erika Muster"}})
         Dim nVorher As Integer = Anzahl()
+        P.Klicke(clsEnums.eMenus.Eingabe)
 
         ' Ctrl+3 / the «Vögel» button of the navigation bar
         P.Rufe("Eingabe_New", CInt(clsEnums.eKategorie.Voegel), 0, 0)
@@ -73,12 +135,194 @@ Public Class EingabeTests
     <Fact>
     Public Sub FehlendePflichtfelder_WerdenNichtGespeichert()
         Dim nVorher As Integer = Anzahl()
+        P.Klicke(clsEnums.eMenus.Eingabe)
         P.Rufe("Eingabe_New", CInt(clsEnums.eKategorie.Voegel), 0, 0)
         Eingeben(P.Rufe("get__Eingabe"), "txtX", "9.73")
         Dim Meldung As String = ""
         Assert.False(CType(P.Rufe("get__Eingabe"), Object).Beobachtung_Store(True, Meldung))
         Assert.Contains("Art", Meldung)
         Assert.Equal(nVorher, Anzahl())
+        P.Klicke(2202) ' the input is dropped
+    End Sub
+
+    <Fact>
+    Public Sub Gruppe_NeueGruppeMitBeobachtungWirdGespeichert()
+        P.Klicke(clsEnums.eMenus.Gruppen)
+        P.Rufe("NavBarControlEx_GruppeAddNew") ' «Neue Gruppe» of NavBarGruppe, Ctrl+8
+        Dim Gruppe As Object = P.Rufe("get__Gruppe")
+        Teil(Gruppe, "txtBezeichnung").Text = "Exkursion Moor"
+        P.Rufe("Eingabe_New", CInt(clsEnums.eKategorie.Voegel), 0, 0) ' an observation inside the group
+        Ausfuellen(Teil(Gruppe, "_Eingabe"))
+
+        P.Klicke(4503) ' Gruppe speichern
+        Dim sGruppe As String = CStr(Gruppe.GUID_Group)
+        Assert.Equal(1, Zahl("SELECT COUNT(*) FROM tblGruppen WHERE GUID_Group = @p0 AND Bezeichnung = 'Exkursion Moor'", sGruppe))
+        Assert.Equal(1, Zahl("SELECT COUNT(*) FROM tblDaten WHERE GUID_Group = @p0", sGruppe))
+        Assert.Equal(1, CType(Teil(Gruppe, "gridDaten"), DataGridView).Rows.Count)
+    End Sub
+
+    <Fact>
+    Public Sub Gruppe_OhneBezeichnungWirdIhreBeobachtungNichtVerworfen()
+        P.Klicke(clsEnums.eMenus.Gruppen)
+        P.Rufe("NavBarControlEx_GruppeAddNew")
+        P.Rufe("Eingabe_New", CInt(clsEnums.eKategorie.Voegel), 0, 0)
+        Dim Gruppe As Object = P.Rufe("get__Gruppe")
+        Ausfuellen(Teil(Gruppe, "_Eingabe"))
+        Dim nVorher As Integer = Anzahl()
+        Dim Meldung As String = ""
+        Assert.False(CBool(Gruppe.Group_Store(False, Meldung)))
+        Assert.Contains("Gruppe", Meldung)
+        ' leaving the group view is refused, nothing is written
+        Assert.False(CBool(P.Rufe("StoreAndSelect_Modul", NORNERIO.MultiBaseCS.UserControls.ShortcutBar.eModule.Datensaetze_Kategorien)))
+        Assert.Equal(CInt(NORNERIO.MultiBaseCS.UserControls.ShortcutBar.eModule.Gruppenansicht), Seite())
+        Assert.Equal(nVorher, Anzahl())
+        Teil(Gruppe, "txtBezeichnung").Text = "Nachtrag"
+        P.Klicke(4503)
+        Assert.Equal(nVorher + 1, Anzahl())
+    End Sub
+
+    <Fact>
+    Public Sub Gruppe_NeueLeereGruppeWirdOhneRueckfrageVerlassen()
+        P.Klicke(clsEnums.eMenus.Gruppen)
+        P.Rufe("NavBarControlEx_GruppeAddNew")
+        P.Rufe("Eingabe_New", CInt(clsEnums.eKategorie.Voegel), 0, 0)
+        Dim Gruppe As Object = P.Rufe("get__Gruppe")
+        Eingeben(Teil(Gruppe, "_Eingabe"), "txtX", "9.73") ' begun in a group without a name: refused, then started over
+        Assert.False(CBool(Gruppe.Group_Store(False, "")))
+        P.Rufe("NavBarControlEx_GruppeAddNew") ' a new, empty group
+        Dim nGruppen As Integer = Zahl("SELECT COUNT(*) FROM tblGruppen"), nDaten As Integer = Anzahl()
+        Assert.True(CBool(P.Rufe("StoreAndSelect_Modul", NORNERIO.MultiBaseCS.UserControls.ShortcutBar.eModule.Datensaetze_Kategorien)))
+        Assert.Equal(CInt(NORNERIO.MultiBaseCS.UserControls.ShortcutBar.eModule.Datensaetze_Kategorien), Seite())
+        Assert.Equal(nGruppen, Zahl("SELECT COUNT(*) FROM tblGruppen"))
+        Assert.Equal(nDaten, Anzahl())
+    End Sub
+
+    <Fact>
+    Public Sub Gruppe_NavigationGehtVonGruppeZuGruppe()
+        Dim App = P.Hauptfenster.Application
+        Dim a = "{" & Guid.NewGuid.ToString.ToUpperInvariant & "}", b = "{" & Guid.NewGuid.ToString.ToUpperInvariant & "}"
+        For Each g In {({a, "1990-01-01"}), ({b, "1990-01-02"})}
+            App.NetObjects.Access.ExecuteNonQuery(App.Database.OLEDBConnection, "INSERT INTO tblGruppen (GUID_Group, Bezeichnung, Datum) VALUES (@p0, 'Zug', @p1)",
+                                                  New Dictionary(Of String, Object) From {{"@p0", g(0)}, {"@p1", Date.Parse(g(1), Globalization.CultureInfo.InvariantCulture)}})
+        Next
+        P.Klicke(clsEnums.eMenus.Gruppen)
+        Dim Gruppe As Object = P.Rufe("get__Gruppe")
+        P.Rufe("ShowGroup", a)
+        P.Klicke(2252) ' nächste
+        Assert.Equal(b, CStr(Gruppe.GUID_Group))
+        P.Klicke(2251) ' vorige
+        Assert.Equal(a, CStr(Gruppe.GUID_Group))
+        P.Klicke(2250) ' erste
+        Dim Erste As String = CStr(Gruppe.GUID_Group)
+        P.Klicke(2251) ' before the first: stays
+        Assert.Equal(Erste, CStr(Gruppe.GUID_Group))
+    End Sub
+
+    <Fact>
+    Public Sub Gruppe_FeldAnzahlWirdUeberDasMenuebandAusUndEingeblendet()
+        P.Klicke(clsEnums.eMenus.Gruppen)
+        Dim Feld = Teil(Teil(P.Rufe("get__Gruppe"), "_Eingabe"), "numAnzahl")
+        Dim Vorher As Boolean = P.Hauptfenster.Application.Optionen.ViewControlSettingsGroup.IsAnzahl
+        P.Klicke(30128) ' Sichtbarkeit: Anzahl
+        Assert.Equal(Not Vorher, Feld.Visible)
+        P.Klicke(30128)
+        Assert.Equal(Vorher, Feld.Visible)
+    End Sub
+
+    <Fact>
+    Public Sub Rueckgaengig_StelltDieGespeichertenWerteWiederHer()
+        Dim Eingabe = GespeicherteBeobachtung()
+        Dim nID As Integer = CInt(Eingabe.ID_Daten)
+        Eingeben(Eingabe, "txtBemerkung", "vertippt")
+        P.Klicke(2204) ' Rückgängig
+        Assert.Equal("", Teil(Eingabe, "txtBemerkung").Text)
+        Assert.Equal(nID, CInt(Eingabe.ID_Daten))
+        P.Klicke(2201)
+        Assert.Equal(0, Zahl("SELECT COUNT(*) FROM tblDaten WHERE Bemerkung = 'vertippt'"))
+    End Sub
+
+    <Fact>
+    Public Sub Schreibschutz_SperrtDieEingabeBisErAufgehobenIst()
+        Dim Eingabe = GespeicherteBeobachtung()
+        P.Klicke(2226) ' Schreibschutz an
+        Assert.True(CBool(Eingabe.IsWriteProtected))
+        Assert.False(Teil(Eingabe, "txtBemerkung").Enabled)
+        Assert.True(Teil(Eingabe, "btnArtFilter").Enabled) ' showing its species stays possible
+        Eingeben(Eingabe, "txtBemerkung", "gesperrt")
+        P.Klicke(2201)
+        Assert.Equal(0, Zahl("SELECT COUNT(*) FROM tblDaten WHERE Bemerkung = 'gesperrt'"))
+
+        P.Klicke(2226) ' Schreibschutz aus
+        Eingeben(Eingabe, "txtBemerkung", "frei")
+        P.Klicke(2201)
+        Assert.Equal(1, Zahl("SELECT COUNT(*) FROM tblDaten WHERE ID_Daten = @p0 AND Bemerkung = 'frei'", CInt(Eingabe.ID_Daten)))
+    End Sub
+
+    <Fact>
+    Public Sub ModulWechsel_MitFehlendemPflichtfeldFragtUndBleibt()
+        Dim Eingabe = GespeicherteBeobachtung()
+        Eingeben(Eingabe, "txtX", "")
+        ' «trotzdem fortfahren?» is answered without Yes (unattended): the module stays, the input is kept
+        Assert.False(CBool(P.Rufe("StoreAndSelect_Modul", NORNERIO.MultiBaseCS.UserControls.ShortcutBar.eModule.Datensaetze_Kategorien)))
+        Assert.Equal(CInt(NORNERIO.MultiBaseCS.UserControls.ShortcutBar.eModule.EingabeRapidfeuer), Seite())
+        Assert.Equal("", Teil(Eingabe, "txtX").Text)
+        Eingeben(Eingabe, "txtX", "9.74")
+        Assert.True(CBool(P.Rufe("StoreAndSelect_Modul", NORNERIO.MultiBaseCS.UserControls.ShortcutBar.eModule.Datensaetze_Kategorien)))
+        Assert.Equal(1, Zahl("SELECT COUNT(*) FROM tblDaten WHERE ID_Daten = @p0 AND xWGS84 = 9.74", CInt(Eingabe.ID_Daten)))
+    End Sub
+
+    <Fact>
+    Public Sub Beobachtung_FiltertDieListeNachIhrerArtUndZeigtIhrenFundpunkt()
+        Dim Eingabe = GespeicherteBeobachtung()
+        Dim nArt As Integer = CInt(Eingabe.ID_Art)
+        Assert.Equal(1, MitDialog(Sub() CType(Teil(Eingabe, "btnKarte"), Button).PerformClick()))
+        Assert.Equal(9.73, CDbl(CType(P.Rufe("get__MapGlobal"), Object).Fundpunkt_X), 5)
+
+        CType(Teil(Eingabe, "btnArtFilter"), Button).PerformClick()
+        Assert.Equal(CInt(NORNERIO.MultiBaseCS.UserControls.ShortcutBar.eModule.Datensaetze_Kategorien), Seite())
+        Dim Liste As Object = P.Rufe("get__Liste")
+        Assert.Equal(clsBeobachtungenList.eFilterModus.ArtFilter, CType(Liste.FilterModus, clsBeobachtungenList.eFilterModus))
+        Assert.Contains(nArt.ToString, CStr(Liste.WhereClause))
+    End Sub
+
+    <Fact>
+    Public Sub Beobachtung_ZeigtIhreGruppeUndIhrenArtensteckbrief()
+        Dim Eingabe = GespeicherteBeobachtung()
+        Dim sGruppe As String = "{" & Guid.NewGuid.ToString.ToUpperInvariant & "}"
+        Dim App = P.Hauptfenster.Application
+        App.NetObjects.Access.ExecuteNonQuery(App.Database.OLEDBConnection, "INSERT INTO tblGruppen (GUID_Group, Bezeichnung) VALUES (@p0, 'Zählung')", New Dictionary(Of String, Object) From {{"@p0", sGruppe}})
+        App.NetObjects.Access.ExecuteNonQuery(App.Database.OLEDBConnection, "UPDATE tblDaten SET GUID_Group = @p0 WHERE ID_Daten = @p1", New Dictionary(Of String, Object) From {{"@p0", sGruppe}, {"@p1", CInt(Eingabe.ID_Daten)}})
+        Eingabe.ID_Daten = CInt(Eingabe.ID_Daten)
+        Eingabe.Daten_Details_RefreshButtons()
+
+        CType(Teil(Eingabe, "btnGruppe"), Button).PerformClick()
+        Assert.Equal(CInt(NORNERIO.MultiBaseCS.UserControls.ShortcutBar.eModule.Gruppenansicht), Seite())
+        Assert.Equal(sGruppe, CStr(CType(P.Rufe("get__Gruppe"), Object).GUID_Group))
+
+        P.Klicke(clsEnums.eMenus.Eingabe)
+        CType(Teil(Eingabe, "btnSteckbrief"), Button).PerformClick()
+        Assert.Equal(CInt(NORNERIO.MultiBaseCS.UserControls.ShortcutBar.eModule.Browser), Seite())
+        Dim Browser As Object = P.Rufe("get__Browser")
+        Assert.StartsWith("https://www.artensteckbrief.de/" & CInt(Eingabe.ID_Art) & "/", CStr(Browser.Source.AbsoluteUri))
+    End Sub
+
+    <Fact>
+    Public Sub Navigation_VorUndZurueckGehenZurNachbarbeobachtung()
+        Dim Erste As Integer = CInt(GespeicherteBeobachtung().ID_Daten)
+        Dim Eingabe = GespeicherteBeobachtung()
+        Dim Zweite As Integer = CInt(Eingabe.ID_Daten)
+        P.Klicke(2251) ' zurück
+        Assert.Equal(Erste, CInt(Eingabe.ID_Daten))
+        P.Klicke(2252) ' vor
+        Assert.Equal(Zweite, CInt(Eingabe.ID_Daten))
+
+        ' pending input with a missing mandatory field: ShowMessageSaveError asks, without Yes the observation stays
+        P.Klicke(2226) ' a loaded observation is locked: unlock it
+        Eingeben(Eingabe, "txtX", "")
+        P.Klicke(2251)
+        Assert.Equal(Zweite, CInt(Eingabe.ID_Daten))
+        Assert.Equal("", Teil(Eingabe, "txtX").Text)
+        P.Klicke(2204) ' Rückgängig
     End Sub
 
 End Class

@@ -39,6 +39,28 @@ Public Class HauptfensterTests
     End Sub
 
     <Fact>
+    Public Sub Ribbonklick_DieGezeigteSeiteEntscheidetBeiEinerIdAufMehrerenSeiten()
+        Dim App = P.Hauptfenster.Application
+        For i As Integer = 1 To 2
+            App.NetObjects.Access.ExecuteNonQuery(App.Database.OLEDBConnection, "INSERT INTO tblDaten (GUID_Daten, ID_Art, Datum, Anzahl, Flag_Deleted) VALUES (@p0, 1, @p1, 1, 0)",
+                                                  New Dictionary(Of String, Object) From {{"@p0", "{" & Guid.NewGuid.ToString.ToUpperInvariant & "}"}, {"@p1", New Date(2026, 4, i)}})
+        Next
+        Dim nErste As Integer = CInt(App.Database.ExecuteScalar("SELECT MIN(ID_Daten) FROM tblDaten WHERE Flag_Deleted = 0"))
+        Dim nLetzte As Integer = CInt(App.Database.ExecuteScalar("SELECT MAX(ID_Daten) FROM tblDaten WHERE Flag_Deleted = 0"))
+        ' «Letzter»/«Erster Datensatz» (2253/2250) stand on six tabs; on the input page they move the input form
+        P.Klicke(CInt(eMenus.Eingabe))
+        Dim Eingabe = P.Rufe("get__Eingabe")
+        P.Klicke(2253)
+        Assert.Equal(nLetzte, CInt(Eingabe.ID_Daten))
+        P.Klicke(2250)
+        Assert.Equal(nErste, CInt(Eingabe.ID_Daten))
+        ' on the browser page the same id leaves the input form where it is
+        P.Klicke(CInt(eMenus.Browser))
+        P.Klicke(2253)
+        Assert.Equal(nErste, CInt(Eingabe.ID_Daten))
+    End Sub
+
+    <Fact>
     Public Sub Hauptfenster_BeendetBeimFreigebenSeineZeitgeber()
         ' a disposed window must not go on checking its closed database (its timer fired in later tests)
         Dim Zweites As New GestartetesProgramm()

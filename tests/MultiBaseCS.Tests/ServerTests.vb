@@ -69,6 +69,66 @@ Public Class ServerTests
     End Sub
 
     <Fact>
+    Public Sub Referenzlisten_VomServerInEineAndereDatenbankUebernommen()
+        Dim App = P.Hauptfenster.Application
+        Dim Ziel As String = Path.Combine(Path.GetTempPath(), "MultiBaseCS_Ziel_" & Guid.NewGuid.ToString("N") & ".mbs")
+        ' another MultiBaseCS database: a copy of the program's, without the server's Rotkehlchen
+        File.Copy(P.Datei, Ziel)
+        Dim Fuehre = Function(Sql As String) As Object
+                         Using con As New System.Data.SQLite.SQLiteConnection("Data Source=" & Ziel & ";Pooling=False"), cmd = con.CreateCommand()
+                             con.Open()
+                             cmd.CommandText = Sql
+                             Return cmd.ExecuteScalar()
+                         End Using
+                     End Function
+        Fuehre("DELETE FROM tblArten WHERE ID_Art = 405")
+        Using Server As New LaufenderServer("--refversion", "4")
+            Environment.SetEnvironmentVariable("MULTIBASECS_REFSERVER", Server.Adresse)
+            Try
+                ' without a local reference file it is fetched from the server first
+                If File.Exists(App.System.LocalRefXFileName) Then File.Delete(App.System.LocalRefXFileName)
+                App.RaiseImportReferenzData("Data Source=" & Ziel)
+            Finally
+                Environment.SetEnvironmentVariable("MULTIBASECS_REFSERVER", Nothing)
+            End Try
+        End Using
+        Assert.Equal(1L, CLng(Fuehre("SELECT COUNT(*) FROM tblArten WHERE ID_Art = 405 AND Art_Deutsch = 'Rotkehlchen'")))
+        File.Delete(Ziel)
+    End Sub
+
+    ''' <summary>The program's messages of the action (they go to the console in unattended runs).</summary>
+    Private Shared Function Meldungen(Aufruf As Action) As String
+        Dim Vorher = Console.Out
+        Dim Mitschrift As New StringWriter
+        Console.SetOut(Mitschrift)
+        Try
+            Aufruf()
+        Finally
+            Console.SetOut(Vorher)
+        End Try
+        Return Mitschrift.ToString
+    End Function
+
+    <Fact>
+    Public Sub Referenzlistenpruefung_MeldetAktuellOderNichtErreichbar()
+        Dim App = P.Hauptfenster.Application
+        Dim nArten = Function() CInt(App.NetObjects.Access.DCount(App.Database.OLEDBConnection, "*", "tblArten", "", 0, Nothing, True))
+        Dim Vorher = nArten()
+        Try
+            ' a server whose version is not newer than the imported one: nothing to load
+            Using Server As New LaufenderServer("--refversion", "0")
+                Environment.SetEnvironmentVariable("MULTIBASECS_REFSERVER", Server.Adresse)
+                Assert.Contains("Referenzlisten sind aktuell", Meldungen(Sub() P.Klicke(9530)))
+            End Using
+            ' no server at that address any more
+            Assert.Contains("Referenzlisten konnten nicht geprüft werden", Meldungen(Sub() P.Klicke(9530)))
+        Finally
+            Environment.SetEnvironmentVariable("MULTIBASECS_REFSERVER", Nothing)
+        End Try
+        Assert.Equal(Vorher, nArten())
+    End Sub
+
+    <Fact>
     Public Sub Updatepruefung_SiehtDieVersionDesServers()
         Dim App = P.Hauptfenster.Application
         Using Server As New LaufenderServer("--version", "99.1.2")

@@ -1,0 +1,221 @@
+Imports System.IO
+Imports System.Reflection
+Imports NORNERIO.MultiBaseCS.BaseClasses
+Imports Xunit
+
+Public Class BeringungTests
+    Implements IClassFixture(Of GestartetesProgramm)
+
+    Private ReadOnly P As GestartetesProgramm
+
+    Public Sub New(Programm As GestartetesProgramm)
+        P = Programm
+    End Sub
+
+    Private Function Art() As Integer
+        Dim App = P.Hauptfenster.Application
+        Return CInt(App.NetObjects.Access.DLookup(App.Database.OLEDBConnection, "MIN(ID_Art)", "tblArten", "", 0, Nothing, True))
+    End Function
+
+    ''' <summary>The grid of a module control, as the user sees it.</summary>
+    Private Shared Function Tabelle(Modul As Object) As DataGridView
+        Return CType(Modul.GetType().GetProperty("Grid", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(Modul), DataGridView)
+    End Function
+
+    ''' <summary>Types ring number and species into the record being entered.</summary>
+    Private Sub Eintragen(Modul As Object, Ringnummer As String)
+        Dim Zeile = Tabelle(Modul).CurrentRow
+        If Ringnummer IsNot Nothing Then Zeile.Cells("Ringnummer").Value = Ringnummer
+        Zeile.Cells("ID_Art").Value = Art()
+    End Sub
+
+    Private Function Zaehle(Sql As String, ParamArray Werte() As Object) As Integer
+        Dim App = P.Hauptfenster.Application
+        Return CInt(App.NetObjects.Access.ExecuteScalar(App.Database.OLEDBConnection, Sql, clsAccess.Parameter(Werte), Nothing, 0))
+    End Function
+
+    ''' <summary>A stored record of tblDaten (ring "" = a plain observation); returns its GUID.</summary>
+    Private Function Datensatz(ID_AddIn As Integer, Ringnummer As String, Wiederfund As Integer, Datum As Date) As String
+        Dim App = P.Hauptfenster.Application
+        Dim sGUID As String = "{" & Guid.NewGuid.ToString.ToUpperInvariant & "}"
+        App.NetObjects.Access.ExecuteNonQuery(App.Database.OLEDBConnection,
+            "INSERT INTO tblDaten (GUID_Daten, ID_AddIn, ID_Art, Datum, Jahr, Anzahl, Ringnummer, Flag_Wiederfund, Flag_Deleted) VALUES (@p0, @p1, @p2, @p3, 2026, 1, @p4, @p5, 0)",
+            clsAccess.Parameter({sGUID, ID_AddIn, Art(), Datum, Ringnummer, Wiederfund}), Nothing, 0)
+        Return sGUID
+    End Function
+
+    Private Shared Function TempDatei(Endung As String) As String
+        Return Path.Combine(Path.GetTempPath(), "MultiBaseCS_Beringung_" & Guid.NewGuid.ToString("N") & Endung)
+    End Function
+
+    <Fact>
+    Public Sub BatBase_BeringungWirdGespeichertUndNachRingnummerGefunden()
+        P.Klicke(clsEnums.eMenus.BatBase)
+        Dim Bat As Object = P.Rufe("get__BatBase")
+        P.Rufe("NavBarControlEx_BatBaseAction", clsEnums.eMenuConstants.BatBase_Eingabe_New_Beringung) ' «Neue Beringung»
+        Eintragen(Bat, "FMB 4711")
+        P.Klicke(8015) ' Speichern
+        Assert.Equal(1, Zaehle("SELECT COUNT(*) FROM tblDaten WHERE Ringnummer = @p0 AND ID_AddIn = @p1", "FMB 4711", CInt(clsEnums.eAddInType.BatBase)))
+
+        P.Klicke(8016) ' Filter entfernen
+        Assert.True(CBool(P.Rufe("SearchData", "fmb 4711")))
+        Assert.Equal("FMB 4711", CStr(Bat.Ringnummer))
+        Assert.Equal(1, CInt(Bat.NumRows))
+    End Sub
+
+    <Fact>
+    Public Sub BirdBase_BeringungUndWiederfundWerdenUnterIhrerRingnummerGefunden()
+        P.Klicke(clsEnums.eMenus.BirdBase) ' the module button of the BirdBase edition
+        Dim Bird As Object = P.Rufe("get__BirdBase")
+        P.Rufe("NavBarControlEx_BirdBaseAction", clsEnums.eMenuConstants.VoegelBase_Eingabe_New_Beringung_Vogel) ' F3
+        Eintragen(Bird, "VW 90001")
+        Assert.True(CBool(P.Rufe("SearchData", "VW 90001")))
+        P.Rufe("NavBarControlEx_BirdBaseAction", clsEnums.eMenuConstants.VoegelBase_Eingabe_New_Wiederfund_Vogel) ' F4
+        Eintragen(Bird, Nothing)
+        P.Klicke(10007) ' Aktualisieren
+
+        Assert.True(CBool(P.Rufe("SearchData", "VW 90001")))
+        Assert.Equal(2, CInt(Bird.NumRows))
+        Assert.True(CBool(Bird.HasBeringung))
+        Assert.True(CBool(Bird.HasWiederfunde))
+    End Sub
+
+    <Fact>
+    Public Sub Briefe_DerBriefZumWiederfundWirdGelistetUndAlsDateiGedruckt()
+        Datensatz(clsEnums.eAddInType.BirdBase, "HEL 777", 0, New Date(2025, 6, 1))
+        Dim sWiederfund = Datensatz(clsEnums.eAddInType.BirdBase, "HEL 777", 1, New Date(2026, 3, 1))
+        ' the recapture opened from the list shows its ring in BirdBase
+        P.Rufe("ShowAddIn", sWiederfund, clsEnums.eAddInType.BirdBase)
+        Assert.Equal("HEL 777", CStr(P.Rufe("get__BirdBase").Ringnummer))
+        P.Klicke(10019) ' Briefdruck
+
+        P.Klicke(clsEnums.eMenus.Briefe)
+        P.Klicke(Global.MultiBaseCS.clsMainRibbon.eMainFormMenues.BriefeFilterNichtGedruckte)
+        Dim Briefe As Object = P.Rufe("get__Briefe")
+        Dim Zeile = Tabelle(Briefe).Rows.Cast(Of DataGridViewRow).Single(Function(z) CStr(z.Cells("Betreff").Value) = "Ring HEL 777")
+        Tabelle(Briefe).ClearSelection()
+        Zeile.Selected = True
+        Dim Datei = TempDatei(".html")
+        Try
+            Assert.True(CBool(Briefe.Drucken(Datei)))
+            Dim Text = File.ReadAllText(Datei)
+            Assert.Contains("Ring HEL 777", Text)
+            Assert.Contains("Wiederfund HEL 777", Text)
+        Finally
+            File.Delete(Datei)
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub Etiketten_ZweiBeobachtungenDerListeWerdenAlsDruckdateiAusgegeben()
+        Dim GUIDs As New List(Of String) From {Datensatz(0, "", 0, New Date(2026, 5, 1)), Datensatz(0, "", 0, New Date(2026, 5, 2))}
+        P.Klicke(clsEnums.eMenus.Liste)
+        P.Rufe("_Liste_AddToEtikettendruck", GUIDs) ' «Zum Etikettendruck» of the list's context menu
+        Dim Etiketten As Object = P.Rufe("get__Etiketten")
+        Assert.Equal(2, CInt(Etiketten.Count))
+        Dim Datei = TempDatei(".html")
+        Try
+            Assert.True(CBool(Etiketten.SaveLabels(Datei)))
+            Dim Text = File.ReadAllText(Datei)
+            ' one cell per observation, holding its data
+            Assert.Equal(2, Text.Split({"<td>"}, StringSplitOptions.None).Length - 1)
+            Assert.Equal(2, Text.Split({"<td>ID_Art: " & Art() & "<br>Datum: 2026-05-0"}, StringSplitOptions.None).Length - 1)
+        Finally
+            File.Delete(Datei)
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub Ringnummernsuche_UnbekannterRingBleibtBeimGezeigtenIDUndGUIDFuehrenZumRing()
+        Datensatz(clsEnums.eAddInType.BatBase, "FMA 100", 0, New Date(2025, 8, 1))
+        Dim sWiederfund = Datensatz(clsEnums.eAddInType.BatBase, "FMA 200", 1, New Date(2026, 2, 1))
+        Dim sVogel = Datensatz(clsEnums.eAddInType.BirdBase, "RAD 55", 1, New Date(2026, 2, 2))
+        Dim App = P.Hauptfenster.Application
+
+        P.Klicke(clsEnums.eMenus.BatBase)
+        Dim Bat As Object = P.Rufe("get__BatBase")
+        Assert.True(CBool(P.Rufe("SearchData", "FMA 100")))
+        ' an unknown ring number leaves the ring shown
+        Assert.False(CBool(P.Rufe("SearchData", "FMA 999")))
+        Assert.Equal("FMA 100", CStr(Bat.Ringnummer))
+        ' the id of a recapture shows its ring
+        Dim nID = CInt(App.Database.DLookup("ID_Daten", "tblDaten", "GUID_Daten = '" & sWiederfund & "'"))
+        Assert.True(CBool(P.Rufe("SearchData", nID.ToString)))
+        Assert.Equal("FMA 200", CStr(Bat.Ringnummer))
+
+        ' BirdBase: the GUID of a record shows its ring with the record selected
+        P.Klicke(clsEnums.eMenus.BirdBase)
+        Dim Bird As Object = P.Rufe("get__BirdBase")
+        Assert.True(CBool(P.Rufe("SearchData", sVogel)))
+        Assert.Equal("RAD 55", CStr(Bird.Ringnummer))
+        Assert.Equal(sVogel, CStr(Tabelle(Bird).CurrentRow.Cells("GUID_Daten").Value))
+    End Sub
+
+    <Fact>
+    Public Sub BatBase_MitSchreibschutzWirdKeineBeringungAngelegt()
+        P.Klicke(clsEnums.eMenus.BatBase)
+        Dim Bat As Object = P.Rufe("get__BatBase")
+        If Not CBool(Bat.IsWriteProtected) Then P.Klicke(8013) ' Schreibschutz ein
+        Try
+            Dim nZeilen = CInt(Bat.NumRows)
+            P.Rufe("NavBarControlEx_BatBaseAction", clsEnums.eMenuConstants.BatBase_Eingabe_New_Beringung)
+            Assert.Equal(nZeilen, CInt(Bat.NumRows))
+            Assert.False(CBool(Bat.Beringung_IsNew))
+        Finally
+            P.Klicke(8013)
+        End Try
+        Assert.False(CBool(Bat.IsWriteProtected))
+    End Sub
+
+    <Fact>
+    Public Sub Briefe_GedruckteUndNichtGedruckteWerdenGetrenntGezeigt()
+        Dim App = P.Hauptfenster.Application
+        For Each Brief In {Tuple.Create("Ring Filter-A", 0), Tuple.Create("Ring Filter-B", 1)}
+            App.NetObjects.Access.ExecuteNonQuery(App.Database.OLEDBConnection, "INSERT INTO tblBriefe (GUID_Brief, Datum, Empfaenger, Betreff, Inhalt, Flag_Gedruckt) VALUES (@p0, @p1, 'Beringer', @p2, 'x', @p3)",
+                                                  clsAccess.Parameter({"{" & Guid.NewGuid.ToString.ToUpperInvariant & "}", Date.Now, Brief.Item1, Brief.Item2}), Nothing, 0)
+        Next
+        P.Klicke(clsEnums.eMenus.Briefe)
+        Dim Briefe As Object = P.Rufe("get__Briefe")
+        Dim Betreffe = Function() Tabelle(Briefe).Rows.Cast(Of DataGridViewRow).Select(Function(z) CStr(z.Cells("Betreff").Value)).ToList()
+
+        P.Klicke(Global.MultiBaseCS.clsMainRibbon.eMainFormMenues.BriefeFilterNichtGedruckte)
+        Assert.Contains("Ring Filter-A", Betreffe())
+        Assert.DoesNotContain("Ring Filter-B", Betreffe())
+        ' a letter printed to a file counts as printed
+        Tabelle(Briefe).ClearSelection()
+        Tabelle(Briefe).Rows.Cast(Of DataGridViewRow).Single(Function(z) CStr(z.Cells("Betreff").Value) = "Ring Filter-A").Selected = True
+        Dim Datei = TempDatei(".html")
+        Assert.True(CBool(Briefe.Drucken(Datei)))
+        File.Delete(Datei)
+        Assert.DoesNotContain("Ring Filter-A", Betreffe())
+
+        P.Klicke(Global.MultiBaseCS.clsMainRibbon.eMainFormMenues.BriefeFilterGedruckte)
+        Assert.Contains("Ring Filter-A", Betreffe())
+        Assert.Contains("Ring Filter-B", Betreffe())
+    End Sub
+
+    <Fact>
+    Public Sub Etiketten_DasEinstellungsfeldBestimmtSpaltenUndBemerkung()
+        Dim GUIDs = Enumerable.Range(1, 3).Select(Function(i) Datensatz(0, "", 0, New Date(2026, 7, i))).ToList()
+        P.Klicke(clsEnums.eMenus.Liste)
+        P.Rufe("_Liste_AddToEtikettendruck", GUIDs)
+        Dim Etiketten As Object = P.Rufe("get__Etiketten")
+        Etiketten.DeleteLabels(True)
+        P.Rufe("_Liste_AddToEtikettendruck", GUIDs)
+        ' the panel of the navigation bar: two labels a row, without remark
+        Dim Einstellungen As Object = Etiketten.Einstellungen
+        CType(Einstellungen.GetType().GetField("_Spalten", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(Einstellungen), NumericUpDown).Value = 2
+        CType(Einstellungen.GetType().GetField("_MitBemerkung", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(Einstellungen), CheckBox).Checked = False
+        Dim Datei = TempDatei(".html")
+        Try
+            Assert.True(CBool(Etiketten.SaveLabels(Datei)))
+            Dim Text = File.ReadAllText(Datei)
+            Assert.Equal(2, Text.Split({"<tr>"}, StringSplitOptions.None).Length - 1)
+            Assert.Equal(3, Text.Split({"<td>"}, StringSplitOptions.None).Length - 1)
+            Assert.DoesNotContain("Bemerkung:", Text)
+        Finally
+            File.Delete(Datei)
+        End Try
+    End Sub
+
+End Class

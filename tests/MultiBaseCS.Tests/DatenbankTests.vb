@@ -1,0 +1,166 @@
+Imports System.IO
+Imports System.Reflection
+Imports NORNERIO.MultiBaseCS.BaseClasses
+Imports NORNERIO.MultiBaseCS.BaseClasses.clsEnums
+Imports Xunit
+
+''' <summary>Database, users and options of the application menu: a second database, backup, a second user, options after a restart.</summary>
+Public Class DatenbankTests
+    Implements IClassFixture(Of GestartetesProgramm)
+
+    Private ReadOnly P As GestartetesProgramm
+
+    Public Sub New(Programm As GestartetesProgramm)
+        P = Programm
+    End Sub
+
+#Region "Dialoge bedienen"
+
+    ''' <summary>Runs the action and serves the program's modal dialogs in turn; a dialog without a handler left is cancelled.</summary>
+    Private Shared Sub MitDialogen(Aufruf As Action, ParamArray Bedienungen As Action(Of Form)())
+        Dim Offen As New Queue(Of Action(Of Form))(Bedienungen)
+        ' forms already open before the call are not its dialogs
+        Dim Bedient As New HashSet(Of Form)(System.Windows.Forms.Application.OpenForms.Cast(Of Form))
+        Dim Fehler As New List(Of String)
+        Using Uhr As New Timer With {.Interval = 150}
+            AddHandler Uhr.Tick,
+                Sub()
+                    Dim Dialog As Form = Application.OpenForms.Cast(Of Form).LastOrDefault(Function(f) f.Modal AndAlso f.Visible AndAlso Not Bedient.Contains(f))
+                    If Dialog Is Nothing Then Return
+                    Bedient.Add(Dialog)
+                    Try
+                        If Offen.Count = 0 Then Throw New InvalidOperationException("Unerwarteter Dialog: " & Dialog.Text)
+                        Offen.Dequeue()(Dialog)
+                    Catch ex As Exception
+                        Fehler.Add(ex.Message)
+                        Dialog.DialogResult = DialogResult.Cancel
+                    End Try
+                End Sub
+            Uhr.Start()
+            Aufruf()
+            Uhr.Stop()
+        End Using
+        Assert.Empty(Fehler)
+        Assert.Empty(Offen)
+    End Sub
+
+    Private Shared Function Alle(Of T As Control)(c As Control) As IEnumerable(Of T)
+        Return c.Controls.Cast(Of Control).SelectMany(Function(k) If(TypeOf k Is T, {DirectCast(k, T)}, {}).Concat(Alle(Of T)(k)))
+    End Function
+
+    ''' <summary>A file dialog (Mono's own form): the file name typed in and confirmed.</summary>
+    Private Shared Function Datei(Name As String) As Action(Of Form)
+        Return Sub(f)
+                   Alle(Of ComboBox)(f).First(Function(c) c.DropDownStyle = ComboBoxStyle.DropDown).Text = Name
+                   DirectCast(f.AcceptButton, Button).PerformClick()
+               End Sub
+    End Function
+
+    ''' <summary>Fills the named text boxes of one of the program's dialogs and confirms it.</summary>
+    Private Shared Function Fuelle(ParamArray NameUndText As String()) As Action(Of Form)
+        Return Sub(f)
+                   For i As Integer = 0 To NameUndText.Length - 1 Step 2
+                       f.Controls.Find(NameUndText(i), True)(0).Text = NameUndText(i + 1)
+                   Next
+                   DirectCast(f.AcceptButton, Button).PerformClick()
+                   ' a dialog that refuses the input is cancelled, so the test never waits on it
+                   If f.DialogResult = DialogResult.None Then f.DialogResult = DialogResult.Cancel
+               End Sub
+    End Function
+
+    Private Function Tabelle(Sql As String) As DataTable
+        Dim App = P.Hauptfenster.Application
+        Return App.NetObjects.Access.GetDataTable(App.Database.OLEDBConnection, Sql, Nothing)
+    End Function
+
+#End Region
+
+    <Fact>
+    Public Sub NeueDatenbank_AngelegtGewechseltUndUnterDenLetztenDatenbanken()
+        Dim App = P.Hauptfenster.Application
+        Dim Neu = Path.Combine(Path.GetTempPath(), "MultiBaseCS_Zweite_" & Guid.NewGuid.ToString("N") & ".mbs")
+        Try
+            ' «Datenbank wechseln» with a file name not used yet: a new database
+            MitDialogen(Sub() P.Klicke(500), Fuelle("txtDatei", Neu))
+            Assert.Equal(Neu, App.Database.DataBasePath)
+            Assert.True(Tabelle("SELECT COUNT(*) AS n FROM tblArten").Rows(0)("n") > 0)
+            ' both databases are in the application menu's list of recent databases, the new one first
+            Dim Ribbon = P.Rufe("get__MainRibbon")
+            Dim Liste = CType(Ribbon.GetType().GetField("_LastDataBasesPanel", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(Ribbon), Control)
+            Dim Eintraege = Liste.Controls.Cast(Of Control).Where(Function(c) c.Tag IsNot Nothing).OrderBy(Function(c) c.Top).Select(Function(c) CStr(c.Tag)).ToList
+            Assert.Equal(Neu, Eintraege.First)
+            Assert.Contains(P.Datei, Eintraege)
+            ' a click on the entry of the first database switches back to it
+            P.Rufe("_MainRibbon_LastDataBaseClicked", P.Datei)
+            Assert.Equal(P.Datei, App.Database.DataBasePath)
+        Finally
+            If App.Database.DataBasePath <> P.Datei Then P.Rufe("ChangeDataBasePath", P.Datei)
+            File.Delete(Neu)
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub DatenbankSichern_SchreibtEineKopieDerDatenbankdatei()
+        Dim Kopie = Path.Combine(Path.GetTempPath(), "MultiBaseCS_Sicherung_" & Guid.NewGuid.ToString("N") & ".mbs")
+        Try
+            MitDialogen(Sub() P.Klicke(506), Datei(Kopie))
+            Assert.True(File.Exists(Kopie))
+            Dim Zweite As New clsApplication()
+            Assert.True(Zweite.Database.ConnectDataBase(Kopie, False))
+            Assert.Equal(Tabelle("SELECT COUNT(*) AS n FROM tblArten").Rows(0)("n"), Zweite.NetObjects.Access.DCount(Zweite.Database.OLEDBConnection, "*", "tblArten", "", 0, Nothing, True))
+            Zweite.Database.DisposeConnection()
+        Finally
+            File.Delete(Kopie)
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub ZweiterBenutzer_MeldetSichNachDemWechselAnUndAendertSeinKennwort()
+        Dim App = P.Hauptfenster.Application
+        Try
+            ' the administrator adds a user on the options page «Benutzerverwaltung»; the Windows account no longer signs in the administrator
+            MitDialogen(Sub() P.Klicke(505),
+                        Sub(f)
+                            Dim Benutzer = CType(CType(f.Controls.Find("gridBenutzer", True)(0), DataGridView).DataSource, DataTable)
+                            Benutzer.Rows(0)("WindowsLogin") = DBNull.Value
+                            Benutzer.Rows.Add("", "Erika", "Erika Muster", CLng(eUserGroup.User), DBNull.Value)
+                            Alle(Of PropertyGrid)(f).Select(Function(g) g.SelectedObject).OfType(Of clsOptionenUserManagementSettings).First.UseLogin = True
+                            DirectCast(f.AcceptButton, Button).PerformClick()
+                        End Sub)
+            ' after the switch the login asks; the new user signs in with the empty password and must change it
+            MitDialogen(Sub() P.Rufe("ChangeDataBasePath", P.Datei),
+                        Fuelle("txtUser", "Erika", "txtPassword", ""),
+                        Fuelle("txtAlt", "", "txtNeu", "geheim", "txtNeu2", "geheim"))
+            Assert.Equal("Erika", App.User.Login)
+            Assert.Equal(eUserGroup.User, App.User.UserGroup)
+            Assert.False(App.User.ChangePWD)
+            Assert.False(App.User.LoginUser("Erika", ""))
+            Assert.True(App.User.LoginUser("Erika", "geheim"))
+        Finally
+            App.Optionen.UserManagementSettings.UseLogin = False
+            App.Optionen.Store()
+            P.Rufe("ChangeDataBasePath", P.Datei)
+        End Try
+        Assert.Equal(eUserGroup.DatabaseAdmin, App.User.UserGroup)
+    End Sub
+
+    <Fact>
+    Public Sub Option_ImDialogGeaendert_GiltNachDemNeustart()
+        Dim App = P.Hauptfenster.Application
+        Try
+            MitDialogen(Sub() P.Klicke(902),
+                        Sub(f)
+                            Dim Ansicht = Alle(Of PropertyGrid)(f).Select(Function(g) g.SelectedObject).OfType(Of clsOptionenViewSettings).First
+                            Ansicht.MaxColumnWidthResizeToFit = 345
+                            DirectCast(f.AcceptButton, Button).PerformClick()
+                        End Sub)
+            Using Neustart As New GestartetesProgramm()
+                Assert.Equal(345, Neustart.Hauptfenster.Application.Optionen.ViewSettings.MaxColumnWidthResizeToFit)
+            End Using
+        Finally
+            App.Optionen.ViewSettings.MaxColumnWidthResizeToFit = 300
+            App.Optionen.Store()
+        End Try
+    End Sub
+
+End Class
