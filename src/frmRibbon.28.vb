@@ -371,7 +371,7 @@ Partial Public Class frmRibbon
     End Function
 
     ''' <summary>
-    ''' Works only when the current database is on SQL Server. It looks up the log file of the
+    ''' On SQLite the file is rebuilt by VACUUM. Otherwise works only when the current database is on SQL Server. It looks up the log file of the
     ''' current database through db_id(). TRUNCATEONLY releases only unused space at the end of the
     ''' log file and ignores the target size 0.
     ''' </summary>
@@ -383,19 +383,23 @@ Partial Public Class frmRibbon
         ' If _App is Nothing, FileID stays empty and Result stays 0, so the failure message is
         ' shown.
         If _App IsNot Nothing Then
-            If _App.Database.DBMS <> Enums.eDBMS.SQLServer Then
+            If _App.Database.DBMS = Enums.eDBMS.SQLite Then
+                ' SQLite has no transaction log: VACUUM rebuilds the file without its free pages (-1 = failed).
+                Result = If(_App.NetObjects.Access.Execute(_App.Database.OLEDBConnection, "VACUUM", _App.Database.CommandTimeOut, _App.Database.OLEDBTransaction, False) >= 0, 1, 0)
+            ElseIf _App.Database.DBMS <> Enums.eDBMS.SQLServer Then
                 ZeigeMeldung("Funktion nicht verfügbar",
                              "Diese Funktion steht für die aktuelle MultiBaseCS-Datenbank nicht zur Verfügung.",
                              TaskDialogIcon.Information,
                              TaskDialogCommonButtons.Ok)
                 Exit Sub
-            End If
+            Else
             FileID = NZ(_App.NetObjects.Access.ExecuteScalar(_App.Database.OLEDBConnection,
                                                                    "SELECT file_id FROM sys.master_files WHERE database_id=db_id() AND type_desc='LOG'",
                                                                    _App.Database.CommandTimeOut,
                                                                    _App.Database.OLEDBTransaction,
                                                                    True),
                                "")
+            End If
         End If
 
         ' If no LOG file row is found, no shrink is run.

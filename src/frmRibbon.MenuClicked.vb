@@ -292,6 +292,7 @@ Partial Public Class frmRibbon
                 Case 4014 : _OrteUndGebiete?.ResetFilterBar()
                 Case 4015 : _OrteUndGebiete.IsShowSQLFilter = Not _OrteUndGebiete.IsShowSQLFilter
                 Case 4016 : _OrteUndGebiete?.ShowSpaltenkonfiguration()
+                Case 4018 : If _OrteUndGebiete IsNot Nothing Then ctlZusatzmodule.Biberrevierkarte(_App, Me, _OrteUndGebiete.GUID_SelectedOrt)
                 Case 4019 : _OrteUndGebiete.Tree_IsListShowFoldersTop = Not _OrteUndGebiete.Tree_IsListShowFoldersTop
                 Case 4022 To 4025 : SetGeometrietypFilter(GetFilterItemValue(TryCast(e.Item, BarButtonItem)))
                 Case 30902 : _OrteUndGebiete.IsShowOrtsdatenOrDetails = Not _OrteUndGebiete.IsShowOrtsdatenOrDetails
@@ -544,6 +545,10 @@ Partial Public Class frmRibbon
                 Case 5901 : _ExportMap?.CreateMap(True)
                 Case 5902 : _ExportMap?.CreateMap(False)
                 Case 5910 : _ExportMap?.SaveMap()
+                Case 5911 : _ExportMap?.OpenVorlagenOrdner()
+                Case 5912 : _ExportMap?.AddVorlage()
+                Case 5913 : _ExportMap?.CreateVorlage()
+                Case 5914 : _ExportMap?.EditVorlage()
 
                 ' ---- Auswertung ----
                 Case 6001 : DoAnalysisBatBase()

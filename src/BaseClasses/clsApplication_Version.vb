@@ -157,6 +157,15 @@ Namespace Global.NORNERIO.MultiBaseCS.BaseClasses
             End Get
         End Property
 
+        ''' <summary>Address of the FTP server the Insectis export is uploaded to (env MULTIBASECS_FTPSERVER first), e.g. ftp://127.0.0.1:2121.</summary>
+        Public ReadOnly Property FtpServerURL As String
+            Get
+                Dim s As String = Environment.GetEnvironmentVariable("MULTIBASECS_FTPSERVER")
+                If Not String.IsNullOrWhiteSpace(s) Then Return s.Trim
+                Return Wert("FtpServerURL")
+            End Get
+        End Property
+
     End Class
 
 End Namespace

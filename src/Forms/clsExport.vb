@@ -99,9 +99,9 @@ Namespace Global.NORNERIO.MultiBaseCS.Interfaces
 
     ''' <summary>
     ''' Export engine for observations (rows of tblDaten): by the export type's file family it
-    ''' writes Excel (.xlsx), CSV (;), JSON, XML, a point Shape file (WGS 84), KML, GPX, GML or a
-    ''' MultiBaseCS exchange file (.mbs), or uploads them as CSV to an online portal; Access files
-    ''' need Windows and are refused with a message. The records are
+    ''' writes Excel (.xlsx), CSV (;), JSON, XML, a point Shape file or GeoPackage (WGS 84), KML, GPX, GML or a
+    ''' MultiBaseCS exchange file (.mbs), or uploads them as CSV to an online portal or as Excel to the
+    ''' FTP server (Insectis); Access files need Windows and MariaDB a server, both are refused with a message. The records are
     ''' Observations (GUIDs), Observations_IDs or GUID_Parents (observations of those places);
     ''' none given means the whole database.
     ''' </summary>
@@ -120,6 +120,9 @@ Namespace Global.NORNERIO.MultiBaseCS.Interfaces
             Gpx
             Gml
             Access
+            GeoPackage
+            Ftp
+            MariaDB
         End Enum
 
         ''' <summary>Name of the online portal of the export type on the portal server ("" = no portal).</summary>
@@ -175,8 +178,11 @@ Namespace Global.NORNERIO.MultiBaseCS.Interfaces
                 Case eExportTypes.GPX : Return eFormat.Gpx
                 Case eExportTypes.GML : Return eFormat.Gml
                 Case eExportTypes.Access_Observations, eExportTypes.Importvorlage_Access_Beobachtungen : Return eFormat.Access
-                Case eExportTypes.FTP_Insectis, eExportTypes.Sorter,
-                     eExportTypes.MariaDB_Observations, eExportTypes.MariaDB_Nest_Observations
+                Case eExportTypes.GeoPackage : Return eFormat.GeoPackage
+                Case eExportTypes.FTP_Insectis : Return eFormat.Ftp
+                Case eExportTypes.MariaDB_Observations, eExportTypes.MariaDB_Nest_Observations : Return eFormat.MariaDB
+                Case eExportTypes.Sorter
+                    ' The code names no file or target for this type (only Alt+A calls it).
                     Return eFormat.Keins
             End Select
             Dim Name As String = Type.ToString
@@ -200,6 +206,7 @@ Namespace Global.NORNERIO.MultiBaseCS.Interfaces
                 Case eFormat.Kml : Return "KML-Dateien (*.kml)|*.kml"
                 Case eFormat.Gpx : Return "GPX-Dateien (*.gpx)|*.gpx"
                 Case eFormat.Gml : Return "GML-Dateien (*.gml)|*.gml"
+                Case eFormat.GeoPackage : Return "GeoPackage-Dateien (*.gpkg)|*.gpkg"
             End Select
             Return "Alle Dateien (*.*)|*.*"
         End Function
@@ -207,21 +214,25 @@ Namespace Global.NORNERIO.MultiBaseCS.Interfaces
         ''' <summary>Asks for the target file and the records; False on cancel. A set FileName in a test run needs no dialog.</summary>
         Public Function ShowAssistent() As Boolean
             If Application Is Nothing Then Return False
-            ' Access files are not written here; StartExport says why.
-            If Format() = eFormat.Access Then Return True
+            ' Access files, MariaDB databases and unknown types are not written here; StartExport says why.
+            If Format() = eFormat.Access OrElse Format() = eFormat.MariaDB OrElse Format() = eFormat.Keins Then Return True
             ' A portal export goes to its portal on the portal server of the settings.
             If Format() = eFormat.Portal Then
                 Dim Server = Application.Version.INIFileData.PortalServerURL.TrimEnd("/"c)
                 FileName = If(Server = "", "", Server & "/portal/" & Portal())
-            ElseIf FileName.StartsWith("http", StringComparison.OrdinalIgnoreCase) Then
+            ElseIf Format() = eFormat.Ftp Then
+                ' The Insectis export goes as an Excel file to the FTP server of the settings.
+                Dim Server = Application.Version.INIFileData.FtpServerURL.TrimEnd("/"c)
+                FileName = If(Server = "", "", Server & "/Insectis_" & Now.ToString("yyyyMMdd_HHmmss") & ".xlsx")
+            ElseIf FileName.Contains("://") Then
                 FileName = ""
             End If
             If Application.TestLauf OrElse Application.TestLaufUnbeaufsichtigt Then Return FileName <> ""
             Dim Quellen As eDataSourceMode() = {eDataSourceMode.Liste_Alle_Eintraege, eDataSourceMode.ausgewaehlteBeobachtungen, eDataSourceMode.Datenbank}
             Using f As New Form
                 Dim Felder = InitDialog(f, "Export", 480, 230, "Exportieren")
-                Dim Online = Format() = eFormat.Portal
-                Dim txtDatei = AddField(Felder, If(Online, "Portal:", "Zieldatei:"), New TextBox With {.Text = FileName, .ReadOnly = Online})
+                Dim Online = Format() = eFormat.Portal OrElse Format() = eFormat.Ftp
+                Dim txtDatei = AddField(Felder, If(Online, If(Format() = eFormat.Ftp, "FTP-Server:", "Portal:"), "Zieldatei:"), New TextBox With {.Text = FileName, .ReadOnly = Online})
                 Dim btnDatei As New Button With {.Text = "Durchsuchen...", .AutoSize = True, .Visible = Not Online}
                 Felder.Controls.Add(btnDatei)
                 Dim cboQuelle = AddField(Felder, "Datensätze:", New ComboBox With {.DropDownStyle = ComboBoxStyle.DropDownList})
@@ -297,16 +308,21 @@ Namespace Global.NORNERIO.MultiBaseCS.Interfaces
                 sAction = "Microsoft Access-Datenbanken (.mdb, .accdb) werden über den Access-Datenbanktreiber (OLE DB) von Windows geschrieben; er steht hier nicht zur Verfügung."
                 Return False
             End If
+            If Format() = eFormat.MariaDB Then
+                sAction = "Der Export in eine MariaDB-Datenbank braucht einen MariaDB-Server; es wurde keiner gefunden."
+                Return False
+            End If
             If Format() = eFormat.Keins Then
                 sAction = "Der Exporttyp " & Type.ToString & " wird in dieser Version nicht unterstützt."
                 Return False
             End If
             If Format() = eFormat.Portal AndAlso FileName.Trim = "" Then sAction = "Die Adresse der Online-Portale fehlt (PortalServerURL in MultiBaseCS.ini oder MULTIBASECS_PORTALSERVER)." : Return False
+            If Format() = eFormat.Ftp AndAlso FileName.Trim = "" Then sAction = "Die Adresse des FTP-Servers fehlt (FtpServerURL in MultiBaseCS.ini oder MULTIBASECS_FTPSERVER)." : Return False
             If FileName.Trim = "" Then sAction = "Es wurde keine Zieldatei angegeben." : Return False
             RaiseEvent ShowWaitBar("Daten werden exportiert... Bitte warten...")
             Try
                 Dim Felder As List(Of String) = Nothing
-                If Format() = eFormat.Shape Then
+                If Format() = eFormat.Shape OrElse Format() = eFormat.GeoPackage Then
                     Felder = Properties_Export_Shape_Beobachtungen.ShapeFieldList
                 ElseIf Format() = eFormat.Excel Then
                     Felder = Properties_Export_Excel_Beobachtungen.ShapeFieldList
@@ -323,10 +339,15 @@ Namespace Global.NORNERIO.MultiBaseCS.Interfaces
                     UploadCsv(Daten, FileName)
                     Return True
                 End If
+                If Format() = eFormat.Ftp Then
+                    UploadExcel(Daten, FileName)
+                    Return True
+                End If
                 ' The writers need their own file extension.
                 Dim Endung As String = IO.Path.GetExtension(FileName).ToLowerInvariant
                 If Format() = eFormat.Excel AndAlso Endung <> ".xlsx" AndAlso Endung <> ".xlsm" Then FileName = IO.Path.ChangeExtension(FileName, ".xlsx")
                 If Format() = eFormat.Shape AndAlso Endung <> ".shp" Then FileName = IO.Path.ChangeExtension(FileName, ".shp")
+                If Format() = eFormat.GeoPackage AndAlso Endung <> ".gpkg" Then FileName = IO.Path.ChangeExtension(FileName, ".gpkg")
                 If Format() = eFormat.Mbs AndAlso Endung <> ".mbs" AndAlso Endung <> ".mbce" AndAlso Endung <> ".mbcex" Then FileName = IO.Path.ChangeExtension(FileName, ".mbs")
                 If (Format() = eFormat.Kml OrElse Format() = eFormat.Gpx OrElse Format() = eFormat.Gml) AndAlso Endung <> "." & Format().ToString.ToLowerInvariant Then FileName = IO.Path.ChangeExtension(FileName, "." & Format().ToString.ToLowerInvariant)
                 Dim Ordner = IO.Path.GetDirectoryName(IO.Path.GetFullPath(FileName))
@@ -342,13 +363,15 @@ Namespace Global.NORNERIO.MultiBaseCS.Interfaces
                             sAction = "Keine der Beobachtungen hat Koordinaten; es wurde keine Datei geschrieben."
                             Return False
                         End If
-                    Case eFormat.Shape
+                    Case eFormat.Shape, eFormat.GeoPackage
+                        Dim Art = If(Format() = eFormat.Shape, "Shape", "GeoPackage")
                         If Not Daten.Columns.Contains("xWGS84") OrElse Not Daten.Columns.Contains("yWGS84") Then
-                            sAction = "Für den Shape-Export werden die Felder xWGS84 und yWGS84 benötigt."
+                            sAction = "Für den " & Art & "-Export werden die Felder xWGS84 und yWGS84 benötigt."
                             Return False
                         End If
-                        If WriteShape(Daten, FileName, "xWGS84", "yWGS84") = 0 Then
-                            sAction = "Keine der Beobachtungen hat Koordinaten; es wurde keine Shape-Datei geschrieben."
+                        Dim Ebene = If(Properties_Export_Shape_Beobachtungen.Geopackage_LayerName = "", "Beobachtungen", Properties_Export_Shape_Beobachtungen.Geopackage_LayerName)
+                        If If(Format() = eFormat.Shape, WriteShape(Daten, FileName, "xWGS84", "yWGS84"), WriteGeoPackage(Daten, FileName, Ebene, "xWGS84", "yWGS84")) = 0 Then
+                            sAction = "Keine der Beobachtungen hat Koordinaten; es wurde keine " & Art & "-Datei geschrieben."
                             Return False
                         End If
                 End Select

@@ -135,6 +135,19 @@ Namespace Global.NORNERIO.MultiBaseCS.Forms
             End Try
         End Function
 
+        ''' <summary>Writes the rows as an Excel file and uploads it to the address (ftp://server/name.xlsx).</summary>
+        Friend Sub UploadExcel(dt As DataTable, Adresse As String)
+            Dim Datei = Path.Combine(Path.GetTempPath(), "MultiBaseCS_Upload_" & Guid.NewGuid.ToString("N") & ".xlsx")
+            Try
+                WriteExcel(dt, Datei)
+                Using c As New System.Net.WebClient
+                    c.UploadFile(Adresse, Datei)
+                End Using
+            Finally
+                If File.Exists(Datei) Then File.Delete(Datei)
+            End Try
+        End Sub
+
         ''' <summary>Opens a SQLite database file read-only.</summary>
         Friend Function OpenSQLite(Datei As String, Optional NurLesen As Boolean = True) As System.Data.SQLite.SQLiteConnection
             Dim con As New System.Data.SQLite.SQLiteConnection("Data Source=" & Datei & ";" & If(NurLesen, "Read Only=True;", ""))
@@ -258,10 +271,8 @@ Namespace Global.NORNERIO.MultiBaseCS.Forms
             System.Data.SQLite.SQLiteConnection.CreateFile(Datei)
             Using con = OpenSQLite(Datei, False)
                 Using tr = con.BeginTransaction()
-                    Dim Typ = Function(t As Type) If(t Is GetType(Date), "DATETIME", If(t Is GetType(String), "TEXT",
-                                                     If(t Is GetType(Double) OrElse t Is GetType(Single) OrElse t Is GetType(Decimal), "REAL", "INTEGER")))
                     Using cmd = con.CreateCommand()
-                        cmd.CommandText = "CREATE TABLE " & Tabelle & " (" & String.Join(", ", dt.Columns.Cast(Of DataColumn).Select(Function(c) "[" & c.ColumnName & "] " & Typ(c.DataType))) & ")"
+                        cmd.CommandText = "CREATE TABLE " & Tabelle & " (" & String.Join(", ", dt.Columns.Cast(Of DataColumn).Select(Function(c) "[" & c.ColumnName & "] " & SQLiteTyp(c.DataType))) & ")"
                         cmd.ExecuteNonQuery()
                     End Using
                     Using cmd = con.CreateCommand()
@@ -280,6 +291,58 @@ Namespace Global.NORNERIO.MultiBaseCS.Forms
                 End Using
             End Using
         End Sub
+
+        Private Function SQLiteTyp(t As Type) As String
+            Return If(t Is GetType(Date), "DATETIME", If(t Is GetType(String), "TEXT",
+                      If(t Is GetType(Double) OrElse t Is GetType(Single) OrElse t Is GetType(Decimal), "REAL", "INTEGER")))
+        End Function
+
+        ''' <summary>A GeoPackage (OGC, a SQLite file) with the rows as point features (WGS 84) of the table Ebene, every
+        ''' column along as a field; rows without coordinates are left out. Returns the number of points written.</summary>
+        Friend Function WriteGeoPackage(dt As DataTable, Datei As String, Ebene As String, SpalteX As String, SpalteY As String) As Integer
+            Dim Zeilen = dt.Rows.Cast(Of DataRow).Where(Function(r) Not r.IsNull(SpalteX) AndAlso Not r.IsNull(SpalteY) AndAlso
+                                                            (Convert.ToDouble(r(SpalteX)) <> 0 OrElse Convert.ToDouble(r(SpalteY)) <> 0)).ToList
+            If Zeilen.Count = 0 Then Return 0
+            If File.Exists(Datei) Then File.Delete(Datei)
+            System.Data.SQLite.SQLiteConnection.CreateFile(Datei)
+            Dim Fabrik As New GeometryFactory(New PrecisionModel(), 4326)
+            Dim Geometrie As New NetTopologySuite.IO.GeoPackageGeoWriter With {.HandleOrdinates = Ordinates.XY}
+            Using con = OpenSQLite(Datei, False)
+                Dim Ausfuehren = Sub(Sql As String, Werte As Object())
+                                     Using cmd = con.CreateCommand()
+                                         cmd.CommandText = Sql
+                                         For i = 0 To Werte.Length - 1
+                                             cmd.Parameters.AddWithValue("@p" & i, Werte(i))
+                                         Next
+                                         cmd.ExecuteNonQuery()
+                                     End Using
+                                 End Sub
+                Ausfuehren("PRAGMA application_id = 1196444487; PRAGMA user_version = 10200", {})
+                Using tr = con.BeginTransaction()
+                    Ausfuehren("CREATE TABLE gpkg_spatial_ref_sys (srs_name TEXT NOT NULL, srs_id INTEGER PRIMARY KEY, organization TEXT NOT NULL, " &
+                               "organization_coordsys_id INTEGER NOT NULL, definition TEXT NOT NULL, description TEXT)", {})
+                    Ausfuehren("INSERT INTO gpkg_spatial_ref_sys VALUES ('Undefined cartesian SRS', -1, 'NONE', -1, 'undefined', NULL), " &
+                               "('Undefined geographic SRS', 0, 'NONE', 0, 'undefined', NULL), ('WGS 84', 4326, 'EPSG', 4326, @p0, NULL)",
+                               {"GEOGCS[""WGS 84"",DATUM[""WGS_1984"",SPHEROID[""WGS 84"",6378137,298.257223563]],PRIMEM[""Greenwich"",0],UNIT[""degree"",0.0174532925199433],AUTHORITY[""EPSG"",""4326""]]"})
+                    Ausfuehren("CREATE TABLE gpkg_contents (table_name TEXT NOT NULL PRIMARY KEY, data_type TEXT NOT NULL, identifier TEXT UNIQUE, " &
+                               "description TEXT DEFAULT '', last_change DATETIME NOT NULL DEFAULT (strftime('%Y-%m-%dT%H:%M:%fZ','now')), " &
+                               "min_x DOUBLE, min_y DOUBLE, max_x DOUBLE, max_y DOUBLE, srs_id INTEGER)", {})
+                    Ausfuehren("INSERT INTO gpkg_contents (table_name, data_type, identifier, srs_id) VALUES (@p0, 'features', @p0, 4326)", {Ebene})
+                    Ausfuehren("CREATE TABLE gpkg_geometry_columns (table_name TEXT NOT NULL, column_name TEXT NOT NULL, geometry_type_name TEXT NOT NULL, " &
+                               "srs_id INTEGER NOT NULL, z TINYINT NOT NULL, m TINYINT NOT NULL, PRIMARY KEY (table_name, column_name))", {})
+                    Ausfuehren("INSERT INTO gpkg_geometry_columns VALUES (@p0, 'geom', 'POINT', 4326, 0, 0)", {Ebene})
+                    Ausfuehren("CREATE TABLE [" & Ebene & "] (fid INTEGER PRIMARY KEY AUTOINCREMENT, geom POINT, " &
+                               String.Join(", ", dt.Columns.Cast(Of DataColumn).Select(Function(c) "[" & c.ColumnName & "] " & SQLiteTyp(c.DataType))) & ")", {})
+                    Dim Einfuegen = "INSERT INTO [" & Ebene & "] VALUES (NULL, " & String.Join(", ", Enumerable.Range(0, dt.Columns.Count + 1).Select(Function(i) "@p" & i)) & ")"
+                    For Each r In Zeilen
+                        Dim Punkt = Fabrik.CreatePoint(New Coordinate(Convert.ToDouble(r(SpalteX)), Convert.ToDouble(r(SpalteY))))
+                        Ausfuehren(Einfuegen, New Object() {Geometrie.Write(Punkt)}.Concat(r.ItemArray).ToArray)
+                    Next
+                    tr.Commit()
+                End Using
+            End Using
+            Return Zeilen.Count
+        End Function
 
         ''' <summary>The rows with coordinates (xWGS84/yWGS84) as points of a KML, GPX or GML file (Art "kml", "gpx", "gml");
         ''' every column goes along as a value. Returns the number of points written.</summary>

@@ -50,6 +50,63 @@ Public Class ctlExportMap
         SaveImageDialog()
     End Sub
 
+    ''' <summary>Folder of the map templates: XML files holding the export settings (title, TK25 grid, visible layers).</summary>
+    Public ReadOnly Property VorlagenOrdner As String
+        Get
+            Return IO.Directory.CreateDirectory(IO.Path.Combine(Application.System.PublicUsersMBCSFolder, "Kartenvorlagen")).FullName
+        End Get
+    End Property
+
+    Private Const VorlagenFilter As String = "Kartenvorlagen (*.xml)|*.xml"
+    ''' <summary>File name of the template last created or loaded; offered when creating the next one.</summary>
+    Private _Vorlage As String = "Kartenvorlage.xml"
+
+    Public Sub OpenVorlagenOrdner()
+        Global.NORNERIO.Standard.Components.clsProzess.Oeffnen("explorer.exe", VorlagenOrdner)
+    End Sub
+
+    ''' <summary>Copies a template chosen by the user from an XML file into the templates folder.</summary>
+    Public Sub AddVorlage()
+        Using d As New OpenFileDialog With {.Filter = VorlagenFilter, .Title = "Kartenvorlage hinzufügen"}
+            If d.ShowDialog(Me) <> DialogResult.OK Then Return
+            LeseVorlage(d.FileName)
+            IO.File.Copy(d.FileName, IO.Path.Combine(VorlagenOrdner, IO.Path.GetFileName(d.FileName)), True)
+        End Using
+    End Sub
+
+    ''' <summary>Saves the current export settings as a template in the templates folder.</summary>
+    Public Sub CreateVorlage()
+        Using d As New SaveFileDialog With {.Filter = VorlagenFilter, .InitialDirectory = VorlagenOrdner, .FileName = _Vorlage, .Title = "Kartenvorlage erstellen"}
+            If d.ShowDialog(Me) <> DialogResult.OK Then Return
+            Dim x = <Kartenvorlage Titel=<%= Caption_Text %> Raster=<%= IsShowRaster %>>
+                        <%= From l In Layers Select <Layer Key=<%= l.Key %> Sichtbar=<%= l.Visible %>/> %>
+                    </Kartenvorlage>
+            x.Save(d.FileName)
+            _Vorlage = IO.Path.GetFileName(d.FileName)
+        End Using
+    End Sub
+
+    ''' <summary>Loads a template of the templates folder into the export page, to be changed and saved again with CreateVorlage.</summary>
+    Public Sub EditVorlage()
+        Using d As New OpenFileDialog With {.Filter = VorlagenFilter, .InitialDirectory = VorlagenOrdner, .Title = "Kartenvorlage bearbeiten"}
+            If d.ShowDialog(Me) <> DialogResult.OK Then Return
+            Dim x = LeseVorlage(d.FileName)
+            Caption_Text = If(x.@Titel, "")
+            IsShowRaster = CBool(If(x.@Raster, "false"))
+            For Each l In x.<Layer>
+                LayerVisible(l.@Key) = CBool(l.@Sichtbar)
+            Next
+            _Vorlage = IO.Path.GetFileName(d.FileName)
+            Invalidate()
+        End Using
+    End Sub
+
+    Private Shared Function LeseVorlage(Datei As String) As System.Xml.Linq.XElement
+        Dim x = System.Xml.Linq.XElement.Load(Datei)
+        If x.Name.LocalName <> "Kartenvorlage" Then Throw New IO.InvalidDataException(IO.Path.GetFileName(Datei) & " ist keine Kartenvorlage.")
+        Return x
+    End Function
+
     Private Sub btnSave_Click(sender As Object, e As EventArgs) Handles btnSave.Click
         SaveImageDialog()
     End Sub

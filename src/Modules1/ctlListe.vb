@@ -104,6 +104,7 @@ Public Class ctlListe
         _Menu.Items.Add("Zum Etikettendruck").Tag = "D"
         _Menu.Items.Add("Beobachtungen an diesen Orten suchen").Tag = "S"
         _Menu.Items.Add("Benutzercode ausführen...").Tag = "C"
+        _Menu.Items.Add("SQL-Editor...").Tag = "Q"
     End Sub
 
     ''' <summary>Text of the current filter; kept in the settings, so the list opens with it next time.</summary>
@@ -372,6 +373,8 @@ Public Class ctlListe
     End Sub
 
     Private Sub _Menu_ItemClicked(sender As Object, e As ToolStripItemClickedEventArgs) Handles _Menu.ItemClicked
+        ' the SQL editor of the master data needs no selected row
+        If CStr(e.ClickedItem.Tag) = "Q" Then RaiseEvent ShowMasterDataSQL() : Return
         Dim g = CStr(SelectedValues("GUID_Daten"))
         If g Is Nothing Then Return
         Select Case CStr(e.ClickedItem.Tag)

@@ -33,6 +33,9 @@ Public Class ctlMasterData
     Private _TypeWhere As String = ""
     Private _ID_Kategorie As Integer
     Private WithEvents _Menu As New ContextMenuStrip
+    ' The SQL editor (eMasterData.SQLEditor from the list, CustomSql from the navigation bar): a WHERE clause on the observations, sent to the list with «Ausführen».
+    Private _SQLText As New TextBox With {.Dock = DockStyle.Top, .Multiline = True, .Height = 80, .Visible = False}
+    Private WithEvents _SQLRun As New Button With {.Dock = DockStyle.Top, .Text = "Ausführen", .Visible = False}
 
     Public Property IsContextMenuEnabled As Boolean = True
     Public Property IsShowArtenAsTree As Boolean ' no tree: the species are always listed
@@ -55,6 +58,8 @@ Public Class ctlMasterData
         _Menu.Items.Add("Beobachtungen suchen").Tag = "S"
         _Menu.Items.Add("Artensteckbrief").Tag = "A"
         _Menu.Items.Add("In Webkarte zeigen").Tag = "K"
+        Controls.Add(_SQLRun)
+        Controls.Add(_SQLText)
     End Sub
 
     Public Sub Init()
@@ -124,6 +129,8 @@ Public Class ctlMasterData
         _TypeWhere = If(TypeWhereClause, "")
         _ID_Kategorie = 0
         FilterText = ""
+        _SQLText.Visible = nType = eMasterData.SQLEditor OrElse nType = eMasterData.CustomSql
+        _SQLRun.Visible = _SQLText.Visible
         Const cArt = "ID_Art, ID_Kategorie, Art_Deutsch, Art_Wissenschaftlich"
         Select Case nType
             Case eMasterData.Art, eMasterData.Arten, eMasterData.ArtListe, eMasterData.Gattung, eMasterData.Artenbaum, eMasterData.SpeciesTree,
@@ -343,6 +350,10 @@ Public Class ctlMasterData
         SetType(eMasterData.Art, 0, "", False)
         _ID_Kategorie = CInt(Kategorie)
         RefreshGrid(True, False)
+    End Sub
+
+    Private Sub _SQLRun_Click(sender As Object, e As EventArgs) Handles _SQLRun.Click
+        RaiseEvent ExecuteSQLStatement(_SQLText.Text.Trim, eTableTypes.Beobachtungen)
     End Sub
 
     Protected Overrides Sub OnGridSelectionChanged()

@@ -23,7 +23,13 @@ Public Class ctlOrteUndGebiete
     Private WithEvents _Menu As New ContextMenuStrip
 
     ' Only the list is shown (every display type); the switches of detail panes and folders are kept for the ribbon.
+    ''' <summary>A beaver territory map needs a selected place with a geometry.</summary>
     Public ReadOnly Property CanShowBiberrevierkarte As Boolean
+        Get
+            Return GUID_SelectedOrt <> "" AndAlso Application IsNot Nothing AndAlso
+                Application.NetObjects.Functions.GetGeometryFromGUID_Ort(Application.Database, GUID_SelectedOrt) IsNot Nothing
+        End Get
+    End Property
     Public Property IsShowFiles As Boolean
     Public Property IsShowGeographischeElemente As Boolean
     Public Property IsShowKorrekturElemente As Boolean

@@ -99,19 +99,28 @@ Namespace Global.NORNERIO.MultiBaseCS.Forms.BatBase.DevEx
 
         ''' <summary>Shows the marked cards (one block per record).</summary>
         Public Sub OpenMarkedKarten()
-            Dim Karten = clsModulDaten.Tabelle(_App, 0, "SELECT GUID_Daten, GUID_Ort, ID_Art, Datum, Anzahl, Ringnummer, Flag_Wiederfund, Bemerkung FROM tblDaten WHERE GUID_Daten IN (" &
-                                               String.Join(", ", Enumerable.Range(0, Math.Max(1, _Karten.Count)).Select(Function(i) "@p" & i)) & ")",
-                                               If(_Karten.Count = 0, New Object() {""}, _Karten.Cast(Of Object).ToArray()))
-            ZeigeText("Markierte Karten: " & _Karten.Count, Verlauf(Karten.Rows.Cast(Of DataRow)))
+            ZeigeText("Markierte Karten: " & _Karten.Count, Verlauf(MarkierteKarten()))
         End Sub
+
+        Private Function MarkierteKarten() As IEnumerable(Of DataRow)
+            Return clsModulDaten.Tabelle(_App, 0, "SELECT GUID_Daten, GUID_Ort, ID_Art, Datum, Anzahl, Ringnummer, Flag_Wiederfund, Bemerkung FROM tblDaten WHERE GUID_Daten IN (" &
+                                         String.Join(", ", Enumerable.Range(0, Math.Max(1, _Karten.Count)).Select(Function(i) "@p" & i)) & ")",
+                                         If(_Karten.Count = 0, New Object() {""}, _Karten.Cast(Of Object).ToArray())).Rows.Cast(Of DataRow)
+        End Function
 
         Public Sub DeleteMarkedKarten()
             _Karten.Clear()
         End Sub
 
-        Public Sub SaveMarkedKartenAsPDF()
-            NichtVerfuegbar("Karten als PDF speichern")
-        End Sub
+        ''' <summary>Writes the marked cards to an Adobe PDF file ("" asks for the file), one block per card.</summary>
+        Public Function SaveMarkedKartenAsPDF(Optional FileName As String = "") As Boolean
+            If _Karten.Count = 0 Then Return False
+            If String.IsNullOrEmpty(FileName) Then FileName = Dateiwahl(True, "Adobe PDF|*.pdf", "Karten.pdf")
+            If FileName = "" Then Return False
+            UserControls.clsPdfText.Schreibe(FileName, "Markierte Karten", MarkierteKarten().Select(Function(r) {If(IstWiederfund(r), "Wiederfundkarte", "Beringungskarte"), Verlauf({r}).Trim,
+                                "Art: " & Convert.ToString(r("ID_Art")) & "   Anzahl: " & Convert.ToString(r("Anzahl")), "Bemerkung: " & Convert.ToString(r("Bemerkung"))}), 1)
+            Return True
+        End Function
 
         Public Sub SendBeringungskarte()
             NichtVerfuegbar("Beringungskarte versenden")

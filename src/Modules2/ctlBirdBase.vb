@@ -57,8 +57,25 @@ Namespace Global.NORNERIO.MultiBaseCS.Forms.BirdBase.DevEx
             Return True
         End Function
 
+        ''' <summary>New ringing or recapture from a EURING 2000+ code typed into the code dialog: ring number (field 3), metal ring
+        ''' information (field 5: 1-3 = ring added, so a ringing) and date (field 21, ddmmyyyy); the whole code goes to the remark.</summary>
         Public Sub Beobachtung_AusEuringCode()
-            NichtVerfuegbar("Beobachtung aus EURING-Code")
+            Dim Code As String
+            Using F As New Global.MultiBaseCS.frmBBaseXCode
+                If F.ShowDialog(Me) <> DialogResult.OK Then Return
+                Code = F.Code
+            End Using
+            Dim Felder = Code.Split("|"c)
+            Dim Datum As Date
+            If Felder.Length < 21 OrElse Felder(2).Replace(".", "").Trim = "" OrElse Not Date.TryParseExact(Felder(20), "ddMMyyyy", Globalization.CultureInfo.InvariantCulture, Globalization.DateTimeStyles.None, Datum) Then
+                Hinweis("Euring 2000+ Import", "Das ist kein gültiger Euring 2000+ Code.")
+                Return
+            End If
+            Dim R = NeuerFund(Not {"1", "2", "3"}.Contains(Felder(4).Trim), True, "", 0, 0)
+            If R Is Nothing Then Return
+            R("Ringnummer") = Felder(2).Replace(".", "").Trim
+            R("Datum") = Datum
+            R("Bemerkung") = "EURING: " & Code
         End Sub
 
         Public Sub Beringung_Edit()

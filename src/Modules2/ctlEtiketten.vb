@@ -1,4 +1,4 @@
-' Label printing: collects observations (GUID_Daten) and writes their labels to a printable HTML file.
+' Label printing: collects observations (GUID_Daten) and writes their labels to a printable HTML or PDF file.
 Imports NORNERIO.MultiBaseCS.BaseClasses
 Imports NORNERIO.MultiBaseCS.Forms
 
@@ -38,9 +38,20 @@ Namespace Global.NORNERIO.MultiBaseCS.UserControls
             RefreshGrid()
         End Sub
 
-        Public Sub ExportPDF()
-            NichtVerfuegbar("Etiketten als PDF")
-        End Sub
+        ''' <summary>Writes the labels as on the grid to an Adobe PDF file ("" asks for the file), in the columns of the settings panel.</summary>
+        Public Function ExportPDF(Optional FileName As String = "") As Boolean
+            If String.IsNullOrEmpty(FileName) Then FileName = Dateiwahl(True, "Adobe PDF|*.pdf", "Etiketten.pdf")
+            If FileName = "" Then Return False
+            clsPdfText.Schreibe(FileName, "Etiketten", Grid.Rows.Cast(Of DataGridViewRow).Select(Function(z) Zellen(z).ToArray()), If(Einstellungen Is Nothing, 3, Einstellungen.Spalten))
+            Return Grid.Rows.Count > 0
+        End Function
+
+        ''' <summary>The lines of one label: "column: value" of its shown columns.</summary>
+        Private Function Zellen(Zeile As DataGridViewRow) As IEnumerable(Of String)
+            Return Zeile.Cells.Cast(Of DataGridViewCell).Where(Function(c) c.OwningColumn.Name <> "GUID_Daten" AndAlso
+                                                              Not (Einstellungen IsNot Nothing AndAlso Not Einstellungen.MitBemerkung AndAlso c.OwningColumn.Name = "Bemerkung")).
+                                                              Select(Function(c) c.OwningColumn.Name & ": " & Convert.ToString(c.FormattedValue))
+        End Function
 
         ''' <summary>Adds the labels stored in a label file written by SaveLabels; "" asks for the file.</summary>
         Public Sub LoadLabels(FileName As String)
@@ -97,9 +108,7 @@ Namespace Global.NORNERIO.MultiBaseCS.UserControls
             Dim Zeilen = Grid.Rows.Cast(Of DataGridViewRow).ToList()
             For i As Integer = 0 To Zeilen.Count - 1
                 If i Mod Spalten = 0 Then Sb.Append("<tr>")
-                Dim Zellen = Zeilen(i).Cells.Cast(Of DataGridViewCell).Where(Function(c) c.OwningColumn.Name <> "GUID_Daten" AndAlso
-                                                                                Not (Einstellungen IsNot Nothing AndAlso Not Einstellungen.MitBemerkung AndAlso c.OwningColumn.Name = "Bemerkung"))
-                Sb.Append("<td>").Append(String.Join("<br>", Zellen.Select(Function(c) System.Net.WebUtility.HtmlEncode(c.OwningColumn.Name & ": " & Convert.ToString(c.FormattedValue))))).Append("</td>")
+                Sb.Append("<td>").Append(String.Join("<br>", Zellen(Zeilen(i)).Select(AddressOf System.Net.WebUtility.HtmlEncode))).Append("</td>")
                 If i Mod Spalten = Spalten - 1 OrElse i = Zeilen.Count - 1 Then Sb.Append("</tr>")
             Next
             Sb.Append("</table><!--GUIDs:").Append(String.Join(",", _GUIDs)).Append(";Leer:").Append(_Leere).Append("--></body></html>")
@@ -110,6 +119,64 @@ Namespace Global.NORNERIO.MultiBaseCS.UserControls
         Protected Overrides Sub AuswahlGeaendert()
             RaiseEvent RefreshButtons()
         End Sub
+    End Class
+
+    ''' <summary>Text blocks (labels, cards, sheets) in columns on A4 pages of a PDF file, drawn with PDFsharp.</summary>
+    Public NotInheritable Class clsPdfText
+        Implements PdfSharp.Fonts.IFontResolver
+
+        Public Shared Sub Schreibe(FileName As String, Titel As String, Bloecke As IEnumerable(Of String()), Spalten As Integer)
+            If PdfSharp.Fonts.GlobalFontSettings.FontResolver Is Nothing Then PdfSharp.Fonts.GlobalFontSettings.FontResolver = New clsPdfText
+            Dim Schrift As New PdfSharp.Drawing.XFont("Arial", 9), Rand As Double = 36, Zeile As Double = 12
+            Using Doc As New PdfSharp.Pdf.PdfDocument
+                Doc.Info.Title = Titel
+                Doc.Options.NoCompression = True
+                Dim G As PdfSharp.Drawing.XGraphics = Nothing, Y As Double = 0
+                Dim Liste = Bloecke.ToList()
+                For i As Integer = 0 To Liste.Count - 1 Step Spalten
+                    Dim Reihe = Liste.Skip(i).Take(Spalten).ToList()
+                    Dim Hoehe = (Reihe.Max(Function(b) b.Length) + 1) * Zeile
+                    If G Is Nothing OrElse Y + Hoehe > G.PageSize.Height - Rand Then
+                        G?.Dispose()
+                        G = PdfSharp.Drawing.XGraphics.FromPdfPage(Doc.AddPage())
+                        Y = Rand
+                    End If
+                    Dim Breite = (G.PageSize.Width - 2 * Rand) / Spalten
+                    For s As Integer = 0 To Reihe.Count - 1
+                        G.DrawRectangle(PdfSharp.Drawing.XPens.Gray, Rand + s * Breite, Y, Breite, Hoehe)
+                        For z As Integer = 0 To Reihe(s).Length - 1
+                            G.DrawString(Reihe(s)(z), Schrift, PdfSharp.Drawing.XBrushes.Black, Rand + s * Breite + 4, Y + (z + 1) * Zeile)
+                        Next
+                    Next
+                    Y += Hoehe
+                Next
+                If G Is Nothing Then Doc.AddPage()
+                G?.Dispose()
+                Doc.Save(FileName)
+            End Using
+        End Sub
+
+        ''' <summary>Opens a written file with the program the system has for it; tells where it is when there is none.</summary>
+        Public Shared Sub Zeige(App As clsApplication, Owner As IWin32Window, FileName As String)
+            Try
+                Process.Start(New ProcessStartInfo(FileName) With {.UseShellExecute = True})
+            Catch ex As Exception
+                App.ShowTaskDialog(Owner, IO.Path.GetFileNameWithoutExtension(FileName), "Die Datei wurde unter " & FileName & " gespeichert.", Microsoft.Samples.TaskDialogIcon.Information)
+            End Try
+        End Sub
+
+        ' One system font for all text: Arial, DejaVu Sans or Liberation Sans, else the first TrueType font found.
+        Public Function ResolveTypeface(familyName As String, bold As Boolean, italic As Boolean) As PdfSharp.Fonts.FontResolverInfo Implements PdfSharp.Fonts.IFontResolver.ResolveTypeface
+            Return New PdfSharp.Fonts.FontResolverInfo("Standard")
+        End Function
+
+        Public Function GetFont(faceName As String) As Byte() Implements PdfSharp.Fonts.IFontResolver.GetFont
+            Dim Rang = Function(f As String) Array.IndexOf({"arial.ttf", "dejavusans.ttf", "liberationsans-regular.ttf"}, IO.Path.GetFileName(f).ToLowerInvariant())
+            Dim Datei = {Environment.GetFolderPath(Environment.SpecialFolder.Fonts), "/usr/share/fonts", "/Library/Fonts"}.Where(AddressOf IO.Directory.Exists).
+                SelectMany(Function(d) IO.Directory.EnumerateFiles(d, "*.ttf", IO.SearchOption.AllDirectories)).
+                OrderBy(Function(f) If(Rang(f) < 0, 99, Rang(f))).First()
+            Return IO.File.ReadAllBytes(Datei)
+        End Function
     End Class
 
     ''' <summary>Label layout settings (columns per row, with or without remark).</summary>

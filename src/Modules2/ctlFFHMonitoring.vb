@@ -415,8 +415,18 @@ Namespace Global.NORNERIO.MultiBaseCS.Forms.DevEx
             End Using
         End Sub
 
+        ''' <summary>Survey sheet of the chosen species/habitat type and year (all years when none is chosen): one block per site
+        ''' with its ratings, written as PDF to the temp folder and opened.</summary>
         Public Sub ShowErfassungsbogen()
-            _App.ShowTaskDialog(Me, "FFH-Monitoring", "«Erfassungsbogen» ist in dieser Ausgabe nicht verfügbar.", Microsoft.Samples.TaskDialogIcon.Information)
+            Dim Dt = Bewertungen()
+            If Dt Is Nothing OrElse Kontext() = 0 Then Return
+            Dim Namen = Orte().ToDictionary(Function(o) o.Item1, Function(o) o.Item2)
+            Dim Bloecke = Dt.Rows.Cast(Of DataRow).Where(Function(r) r.RowState <> DataRowState.Deleted AndAlso (Jahr() = 0 OrElse Convert.ToInt32(r("Jahr")) = Jahr())).
+                GroupBy(Function(r) Convert.ToString(r("GUID_Ort"))).Select(Function(g) {"Ort: " & If(Namen.ContainsKey(g.Key), Namen(g.Key), g.Key)}.Concat(
+                    g.OrderBy(Function(r) r("Jahr")).Select(Function(r) String.Format("Jahr {0}   Bewertung {1} (1 = A, 2 = B, 3 = C)   {2}", r("Jahr"), r("Bewertung"), r("Bemerkung")))).ToArray())
+            Dim Datei = IO.Path.Combine(IO.Path.GetTempPath(), "Erfassungsbogen " & If(IsLRT, "LRT ", "Art ") & Kontext() & If(Jahr() > 0, " " & Jahr(), "") & ".pdf")
+            UserControls.clsPdfText.Schreibe(Datei, "Erfassungsbogen " & Auswahl().Titel, {New String() {"Erfassungsbogen " & Auswahl().Titel & If(Jahr() > 0, " " & Jahr(), "")}}.Concat(Bloecke), 1)
+            UserControls.clsPdfText.Zeige(_App, Me, Datei)
         End Sub
 
         Public Sub SetKartentyp()

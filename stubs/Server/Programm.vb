@@ -6,6 +6,7 @@
 '   GET /version              -> <--refversion>                              (reference-list server)
 '   GET /referenzlisten.refx  -> SQLite file with tblArten and tblRefVersion (built at start)
 '   GET/POST /portal/<name>   -> the online portals (Portale.vb); the program reaches them through PortalServerURL= / MULTIBASECS_PORTALSERVER
+' With --ftpport <port> [--ftpdir <folder>] it also stands in for the FTP server of the Insectis export (Ftp.vb).
 Imports System.IO
 Imports System.Net
 Imports System.Text
@@ -27,12 +28,15 @@ Namespace Global.StandInServer
 
         Public Function Main(args As String()) As Integer
             Dim Port As Integer = 8765, Version As String = "1.0.0", DownloadURL As String = "", RefVersion As Integer = 2
+            Dim FtpPort As Integer = 0, FtpOrdner As String = Path.Combine(Path.GetTempPath(), "StandInServer_FTP")
             For i = 0 To args.Length - 2
                 Select Case args(i).ToLowerInvariant
                     Case "--port" : Port = CInt(args(i + 1))
                     Case "--version" : Version = args(i + 1)
                     Case "--url" : DownloadURL = args(i + 1)
                     Case "--refversion" : RefVersion = CInt(args(i + 1))
+                    Case "--ftpport" : FtpPort = CInt(args(i + 1))
+                    Case "--ftpdir" : FtpOrdner = args(i + 1)
                 End Select
             Next
 
@@ -40,6 +44,7 @@ Namespace Global.StandInServer
             Dim Latest As String = "{""version"":""" & Json(Version) & """,""url"":""" & Json(DownloadURL) & """}"
             Dim Adresse As String = "http://127.0.0.1:" & Port & "/"
 
+            If FtpPort > 0 Then Ftp.Starte(FtpPort, FtpOrdner)
             Using Listener As New HttpListener
                 Listener.Prefixes.Add(Adresse)
                 Listener.Start()

@@ -367,6 +367,73 @@ Public Class AuswertungTests
         Assert.Equal("Damm erneuert", CStr(Tabelle(Zusatz).Select("GUID_Daten = '" & G & "'").Single()("Bemerkung")))
     End Sub
 
+    ''' <summary>Page count and the drawn boxes (one per block of text) of a PDF file.</summary>
+    Private Shared Function PdfKaesten(Datei As String) As Tuple(Of Integer, Integer)
+        Dim Doc = PdfSharp.Pdf.IO.PdfReader.Open(Datei, PdfSharp.Pdf.IO.PdfDocumentOpenMode.Import)
+        Dim Text = String.Concat(Doc.Pages.Cast(Of PdfSharp.Pdf.PdfPage).Select(Function(s) System.Text.Encoding.ASCII.GetString(s.Contents.CreateSingleContent().Stream.UnfilteredValue)))
+        Return Tuple.Create(Doc.PageCount, Text.Split({" re" & vbLf}, StringSplitOptions.None).Length - 1)
+    End Function
+
+    <Fact>
+    Public Sub Erweiterung_QuartierbogenDesGezeigtenQuartiersWirdAlsPdfErstellt()
+        Dim Quartier = Ort("Kirchturm Wendelstein")
+        Dim G = Beobachtung(0, New Date(2023, 6, 1), 40, CInt(eAddInType.Biberkartierung), Quartier)
+        Beobachtung(0, New Date(2024, 6, 1), 55, CInt(eAddInType.Biberkartierung), Quartier)
+        P.Rufe("ShowAddIn", G, eAddInType.Biberkartierung)
+        Dim Datei = Path.Combine(Path.GetTempPath(), "Quartierbogen " & Quartier.Trim("{"c, "}"c) & ".pdf")
+        Try
+            P.Klicke(8613)
+            Assert.Equal(Tuple.Create(1, 3), PdfKaesten(Datei)) ' head, then one line per record
+        Finally
+            File.Delete(Datei)
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub Biberrevierkarte_ZeigtRevierUndFundpunkte_AusErweiterungUndOrten()
+        Dim Revier = Ort("Biberrevier Auenbach")
+        Sql("UPDATE tblGeometrie SET Geometrie = @p0, xWGS84 = 11.5, yWGS84 = 50.5 WHERE GUID_Ort = @p1", "POLYGON ((11.4 50.4, 11.6 50.4, 11.6 50.6, 11.4 50.4))", Revier)
+        Dim G = Beobachtung(0, New Date(2023, 5, 1), 1, CInt(eAddInType.AquaEis), Revier)
+        Sql("UPDATE tblDaten SET xWGS84 = 11.5, yWGS84 = 50.45 WHERE GUID_Daten = @p0", G)
+        Dim Karte As Action(Of Form) = Sub(Dialog)
+                                           Dim Ebene = Alle(Of Global.NORNERIO.MultiBaseCS.Forms.DevEx.MapView)(Dialog).Single().LayerProperties("Orte")
+                                           Assert.Equal(1, Ebene.Lines.Count)
+                                           Assert.Equal(1, Ebene.Points.Count)
+                                           Dialog.DialogResult = DialogResult.OK
+                                       End Sub
+        P.Rufe("ShowAddIn", G, eAddInType.AquaEis)
+        MitDialogen(Sub() P.Klicke(8610), Karte)
+        ' «Biberrevierkarte erstellen» of the places: the selected place
+        P.Klicke(eMenus.GISCoordinator)
+        P.Rufe("get__OrteUndGebiete").GUID_SelectedOrt = Revier
+        P.Rufe("RefreshButtons") ' a place with a geometry enables the button
+        Assert.True(P.Hauptfenster.RibbonControl.Items.First(Function(i) i.Id = 4018).Enabled)
+        MitDialogen(Sub() P.Klicke(4018), Karte)
+    End Sub
+
+    <Fact>
+    Public Sub FFH_ErfassungsbogenDerArtWirdAlsPdfErstellt()
+        P.Klicke(eMenus.FFH_Monitoring)
+        P.Klicke(9609) ' Arten (EHZ)
+        P.Klicke(9621)
+        Dim FFH As Object = P.Rufe("get__FFHMonitoring")
+        Feld(Of Object)(FFH, "_Arten").WaehleID(103)
+        Dim Jahr = CInt(FFH.GetType().GetMethod("Jahr", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(FFH, Nothing))
+        Dim UG = Ort("Molchtümpel")
+        For Each J In {If(Jahr > 0, Jahr, 2018), If(Jahr > 0, Jahr, 2018) - 1}
+            Sql("INSERT INTO tblFFHBewertungen (GUID_Bewertung, ID_Art, ID_LRT, GUID_Ort, Jahr, Bewertung) VALUES (@p0, 103, 0, @p1, @p2, 2)", NeueGUID(), UG, J)
+        Next
+        P.Klicke(9620) : P.Klicke(9621) ' loaded again
+        Dim Orte = CInt(Wert("SELECT COUNT(DISTINCT GUID_Ort) FROM tblFFHBewertungen WHERE ID_Art = 103 AND ID_LRT = 0 AND ({0} = 0 OR Jahr = {0})", Jahr))
+        Dim Datei = Path.Combine(Path.GetTempPath(), "Erfassungsbogen Art 103" & If(Jahr > 0, " " & Jahr, "") & ".pdf")
+        Try
+            P.Klicke(9614)
+            Assert.Equal(Tuple.Create(1, 1 + Orte), PdfKaesten(Datei)) ' title, then one block per site
+        Finally
+            File.Delete(Datei)
+        End Try
+    End Sub
+
     <Fact>
     Public Sub Erweiterung_KnopfBiber_ZeigtUndSpeichertDieBiberAufnahmen()
         Dim Biber = Beobachtung(0, New Date(2022, 3, 1), 2, CInt(eAddInType.Biber))

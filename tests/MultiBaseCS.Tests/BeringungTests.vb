@@ -194,6 +194,106 @@ Public Class BeringungTests
         Assert.Contains("Ring Filter-B", Betreffe())
     End Sub
 
+    ''' <summary>Page count and the drawn boxes (one per label or card) of a PDF file.</summary>
+    Private Shared Function PdfKaesten(Datei As String) As Tuple(Of Integer, Integer)
+        Dim Doc = PdfSharp.Pdf.IO.PdfReader.Open(Datei, PdfSharp.Pdf.IO.PdfDocumentOpenMode.Import)
+        Dim Text = String.Concat(Doc.Pages.Cast(Of PdfSharp.Pdf.PdfPage).Select(Function(s) System.Text.Encoding.ASCII.GetString(s.Contents.CreateSingleContent().Stream.UnfilteredValue)))
+        Return Tuple.Create(Doc.PageCount, Text.Split({" re" & vbLf}, StringSplitOptions.None).Length - 1)
+    End Function
+
+    <Fact>
+    Public Sub Etiketten_WerdenAlsPdfGespeichert()
+        Dim GUIDs = Enumerable.Range(1, 4).Select(Function(i) Datensatz(0, "", 0, New Date(2026, 4, i))).ToList()
+        P.Klicke(clsEnums.eMenus.Liste)
+        P.Rufe("_Liste_AddToEtikettendruck", GUIDs)
+        Dim Etiketten As Object = P.Rufe("get__Etiketten")
+        Etiketten.DeleteLabels(True)
+        P.Rufe("_Liste_AddToEtikettendruck", GUIDs)
+        Etiketten.AddEmptyLabel()
+        Dim Datei = TempDatei(".pdf")
+        Try
+            Assert.True(CBool(Etiketten.ExportPDF(Datei))) ' what «Adobe PDF-Datei» (7001) writes after asking for the file
+            Assert.Equal(Tuple.Create(1, 5), PdfKaesten(Datei))
+        Finally
+            File.Delete(Datei)
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub BatBase_MarkierteKartenWerdenAlsPdfGespeichert()
+        Datensatz(clsEnums.eAddInType.BatBase, "FMK 31", 0, New Date(2025, 7, 1))
+        Datensatz(clsEnums.eAddInType.BatBase, "FMK 31", 1, New Date(2026, 1, 10))
+        P.Klicke(clsEnums.eMenus.BatBase)
+        Dim Bat As Object = P.Rufe("get__BatBase")
+        Kontextmenue(400004) ' alte Markierungen löschen
+        Assert.True(CBool(P.Rufe("SearchData", "FMK 31")))
+        For Each Zeile As DataGridViewRow In Tabelle(Bat).Rows
+            Tabelle(Bat).CurrentCell = Zeile.Cells("Ringnummer")
+            Kontextmenue(400002) ' Beringungskarte markieren (only for the ringing)
+            Kontextmenue(200006) ' Wiederfundkarte markieren (only for the recapture)
+        Next
+        Dim Datei = TempDatei(".pdf")
+        Try
+            Assert.True(CBool(Bat.SaveMarkedKartenAsPDF(Datei))) ' what 400005 writes after asking for the file
+            Assert.Equal(Tuple.Create(1, 2), PdfKaesten(Datei))
+        Finally
+            File.Delete(Datei)
+        End Try
+        Kontextmenue(400004)
+        Assert.False(CBool(Bat.SaveMarkedKartenAsPDF(Datei)))
+    End Sub
+
+    ''' <summary>Clicks the item with this id in the BatBase context menus of the navigation pane.</summary>
+    Private Sub Kontextmenue(Id As Integer)
+        Dim Ribbon = P.Rufe("get__MainRibbon")
+        GetType(Global.MultiBaseCS.clsMainRibbon).GetMethod("CreateContextMenus", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(Ribbon, Nothing) ' as ShowContextMenu does first
+        Dim Menues = CType(GetType(Global.MultiBaseCS.clsMainRibbon).GetField("_ContextMenus", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(Ribbon), System.Collections.IDictionary)
+        Menues.Values.Cast(Of DevExpress.XtraBars.PopupMenu).SelectMany(Function(m) m.ItemLinks.Cast(Of DevExpress.XtraBars.BarItemLink)).First(Function(l) l.Item.Id = Id).Item.PerformClick()
+    End Sub
+
+    ''' <summary>Clicks the ribbon item and types Code into the EURING dialog that opens.</summary>
+    Private Sub EuringCode(Code As String)
+        Dim Bedient As Boolean
+        Using Uhr As New Timer With {.Interval = 150}
+            AddHandler Uhr.Tick, Sub()
+                                     Dim F = Application.OpenForms.OfType(Of Global.MultiBaseCS.frmBBaseXCode).FirstOrDefault(Function(x) x.Visible)
+                                     If F Is Nothing OrElse Bedient Then Return
+                                     Bedient = True
+                                     F.Controls.OfType(Of TextBox).Single().Text = Code
+                                     F.DialogResult = DialogResult.OK
+                                 End Sub
+            Uhr.Start()
+            P.Klicke(9515)
+            Uhr.Stop()
+        End Using
+        Assert.True(Bedient)
+    End Sub
+
+    <Fact>
+    Public Sub BirdBase_EuringCodeErgibtBeringungOderWiederfund()
+        P.Klicke(clsEnums.eMenus.BirdBase)
+        Dim Bird As Object = P.Rufe("get__BirdBase")
+        Try
+            ' field 3 ring (dots are padding), field 5 metal ring information (2 = ring added), field 21 date
+            EuringCode("DEH|A0|KA....1234|0|2|ZZ|15490|15490|N|0|M|U|U|U|3|3|U|--|--|-|12062025|0|----|DE42|+534900+0082600|0|1|20|00|0|-|-|-|-|-|-|-|-|-|-|-|-|-|-|")
+            Dim Zeile = Tabelle(Bird).CurrentRow
+            Assert.Equal("KA1234", CStr(Zeile.Cells("Ringnummer").Value))
+            Assert.Equal(0, CInt(Zeile.Cells("Flag_Wiederfund").Value))
+            Assert.Equal(New Date(2025, 6, 12), CDate(Zeile.Cells("Datum").Value))
+            ' 4 = ring already present: a recapture
+            EuringCode("DEH|A0|KA....1234|0|4|ZZ|15490|15490|N|0|M|U|U|U|4|4|U|--|--|-|03032026|0|----|DE42|+534900+0082600|0|1|20|00|0|-|")
+            Zeile = Tabelle(Bird).CurrentRow
+            Assert.Equal(1, CInt(Zeile.Cells("Flag_Wiederfund").Value))
+            Assert.Equal(New Date(2026, 3, 3), CDate(Zeile.Cells("Datum").Value))
+            ' no date: nothing is added
+            Dim Zeilen = Tabelle(Bird).Rows.Count
+            EuringCode("DEH|A0|KA....1234|0|4")
+            Assert.Equal(Zeilen, Tabelle(Bird).Rows.Count)
+        Finally
+            Bird.CancelChanges()
+        End Try
+    End Sub
+
     <Fact>
     Public Sub Etiketten_DasEinstellungsfeldBestimmtSpaltenUndBemerkung()
         Dim GUIDs = Enumerable.Range(1, 3).Select(Function(i) Datensatz(0, "", 0, New Date(2026, 7, i))).ToList()

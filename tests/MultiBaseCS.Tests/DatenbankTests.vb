@@ -163,4 +163,19 @@ Public Class DatenbankTests
         End Try
     End Sub
 
+    <Fact>
+    Public Sub DatenbankVerkleinern_GibtDieFreienSeitenDerSQLiteDateiFrei()
+        Dim App = P.Hauptfenster.Application
+        Dim Sql = Sub(Text As String) App.NetObjects.Access.Execute(App.Database.OLEDBConnection, Text, 0, Nothing, True)
+        Sql("CREATE TABLE tmpVerkleinern (x BLOB)")
+        Sql("WITH RECURSIVE n(i) AS (SELECT 1 UNION ALL SELECT i + 1 FROM n WHERE i < 2000) INSERT INTO tmpVerkleinern SELECT randomblob(1000) FROM n")
+        Sql("DELETE FROM tmpVerkleinern")
+        Sql("DROP TABLE tmpVerkleinern")
+        Dim Vorher = New FileInfo(App.Database.DataBasePath).Length
+        Assert.True(CLng(Tabelle("PRAGMA freelist_count").Rows(0)(0)) > 0)
+        P.Klicke(508)
+        Assert.Equal(0L, CLng(Tabelle("PRAGMA freelist_count").Rows(0)(0)))
+        Assert.True(New FileInfo(App.Database.DataBasePath).Length < Vorher - 1000000)
+    End Sub
+
 End Class

@@ -56,6 +56,9 @@ Public Class ImportExportTests
         ' forms already open before the call are not its dialogs
         Dim Bedient As New HashSet(Of Form)(System.Windows.Forms.Application.OpenForms.Cast(Of Form))
         Dim Fehler As New List(Of String)
+        ' a dialog still being built under Mono (its fields not there yet) gets its handler again for a few ticks
+        Dim Erstmals As New Dictionary(Of Form, Date)
+        Dim Wartend As Action(Of Form) = Nothing, WartendFuer As Form = Nothing
         App.TestLaufUnbeaufsichtigt = False
         Try
             Using Uhr As New Timer With {.Interval = 150}
@@ -64,11 +67,18 @@ Public Class ImportExportTests
                         Dim Dialog As Form = Application.OpenForms.Cast(Of Form).LastOrDefault(Function(f) f.Modal AndAlso f.Visible AndAlso Not Bedient.Contains(f))
                         If Dialog Is Nothing Then Return
                         Bedient.Add(Dialog)
+                        Dim Bedienung As Action(Of Form) = If(Dialog Is WartendFuer, Wartend, Nothing)
+                        WartendFuer = Nothing
+                        If Bedienung Is Nothing AndAlso Offen.Count > 0 Then Bedienung = Offen.Dequeue() : Erstmals(Dialog) = Date.Now
                         Try
-                            If Offen.Count = 0 Then Throw New InvalidOperationException("Unerwarteter Dialog: " & Dialog.Text & " " & Texte(Dialog))
-                            Offen.Dequeue()(Dialog)
+                            If Bedienung Is Nothing Then Throw New InvalidOperationException("Unerwarteter Dialog: " & Dialog.Text & " " & Texte(Dialog))
+                            Bedienung(Dialog)
                         Catch ex As Exception
-                            Fehler.Add(ex.Message)
+                            If Bedienung IsNot Nothing AndAlso Dialog.Visible AndAlso Date.Now < Erstmals(Dialog).AddSeconds(3) Then
+                                Bedient.Remove(Dialog) : Wartend = Bedienung : WartendFuer = Dialog
+                                Return
+                            End If
+                            Fehler.Add(Dialog.Text & ": " & ex.Message)
                             Dialog.DialogResult = DialogResult.Cancel
                         End Try
                     End Sub
@@ -423,6 +433,62 @@ Public Class ImportExportTests
         App.NetObjects.Access.ExecuteNonQuery(App.Database.OLEDBConnection, "DELETE FROM tblDaten WHERE Bemerkung = @p0", New Dictionary(Of String, Object) From {{"@p0", Marke}})
         MitDialogen(Sub() P.Klicke(9532), Datei(Shp), Sub(f) Knopf(f, "Importieren"), Meldung("3 Beobachtungen wurden importiert"))
         Assert.Equal(3, Anzahl("tblDaten", "Bemerkung = @p0 AND ABS(yWGS84 - 52.3) < 0.001", Marke))
+    End Sub
+
+    <Fact>
+    Public Sub Export_GeoPackage_SchreibtDieBeobachtungenDerListeAlsPunkte()
+        Dim Marke = ImportiereExcel()
+        ' Export tab, Geodaten, "Geo-Package"
+        Dim Gpkg = Path.Combine(_Ordner, "export.gpkg")
+        MitDialogen(Sub() P.Klicke(5217), Datei(Gpkg, "Exportieren"))
+        Using con As New System.Data.SQLite.SQLiteConnection("Data Source=" & Gpkg)
+            con.Open()
+            Using cmd = con.CreateCommand
+                cmd.CommandText = "SELECT c.table_name, g.srs_id FROM gpkg_contents c JOIN gpkg_geometry_columns g ON g.table_name = c.table_name WHERE c.data_type = 'features'"
+                Dim Ebene As String
+                Using r = cmd.ExecuteReader
+                    Assert.True(r.Read)
+                    Ebene = r.GetString(0)
+                    Assert.Equal(4326L, r.GetInt64(1))
+                End Using
+                cmd.CommandText = "SELECT geom, Bemerkung FROM [" & Ebene & "] ORDER BY ID_Art"
+                Dim Punkte As New List(Of NetTopologySuite.Geometries.Geometry)
+                Using r = cmd.ExecuteReader
+                    While r.Read
+                        Assert.Equal(Marke, r.GetString(1))
+                        Punkte.Add(New NetTopologySuite.IO.GeoPackageGeoReader().Read(CType(r(0), Byte())))
+                    End While
+                End Using
+                Assert.Equal(3, Punkte.Count)
+                Assert.Equal(9.71, Punkte(0).Coordinate.X, 3)
+                Assert.Equal(52.3, Punkte(0).Coordinate.Y, 3)
+            End Using
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub Export_Insectis_WirdAufDenFtpServerDerEinstellungenHochgeladen()
+        Dim Marke = ImportiereExcel()
+        Dim Frei As New Net.Sockets.TcpListener(Net.IPAddress.Loopback, 0)
+        Frei.Start()
+        Dim FtpPort = CType(Frei.LocalEndpoint, Net.IPEndPoint).Port
+        Frei.Stop()
+        Dim Ablage = Path.Combine(_Ordner, "ftp")
+        Using Server As New LaufenderServer("--ftpport", CStr(FtpPort), "--ftpdir", """" & Ablage & """")
+            Environment.SetEnvironmentVariable("MULTIBASECS_FTPSERVER", "ftp://127.0.0.1:" & FtpPort)
+            Try
+                ' the shortcut of the Insectis upload, Alt+L (its ribbon item 5269 is only in the Profi edition)
+                MitDialogen(Sub() P.Rufe("KeyDownExt", Keys.L, False, Keys.Alt Or Keys.L), Sub(f) Knopf(f, "Exportieren"))
+            Finally
+                Environment.SetEnvironmentVariable("MULTIBASECS_FTPSERVER", Nothing)
+            End Try
+        End Using
+        Using wb As New ClosedXML.Excel.XLWorkbook(Directory.GetFiles(Ablage, "Insectis_*.xlsx").Single)
+            Dim ws = wb.Worksheets.First
+            Dim Spalte = ws.Row(1).CellsUsed.First(Function(c) c.GetString = "Bemerkung").Address.ColumnNumber
+            Assert.Equal(3, ws.RowsUsed.Count - 1)
+            Assert.All(ws.RowsUsed.Skip(1), Sub(r) Assert.Equal(Marke, r.Cell(Spalte).GetString))
+        End Using
     End Sub
 
 End Class

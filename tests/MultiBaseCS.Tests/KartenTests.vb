@@ -287,6 +287,29 @@ Public Class KartenTests
     End Sub
 
     <Fact>
+    Public Sub Kartenvorlage_ErstellenUndBearbeitenStelltDieEinstellungenWiederHer()
+        P.Klicke(clsEnums.eMenus.Kartenexport)
+        Dim Export = CType(P.Rufe("get__ExportMap"), Global.NORNERIO.MultiBaseCS.Forms.DevEx.ctlExportMap)
+        Dim Datei = Path.Combine(Export.VorlagenOrdner, "Test_" & Guid.NewGuid.ToString("N") & ".xml")
+        Dim Dateiwahl = Function(Knopf As String) CType(Sub(f As Form)
+                                                            Alle(Of ComboBox)(f).First(Function(c) c.DropDownStyle = ComboBoxStyle.DropDown).Text = Datei
+                                                            Alle(Of Button)(f).First(Function(b) b.Text.Replace("&", "") = Knopf).PerformClick()
+                                                        End Sub, Action(Of Form))
+        Try
+            Export.Caption_Text = "Fledermäuse 2026"
+            MitDialogen(Sub() P.Klicke(5913), Dateiwahl("Save")) ' Kartenvorlage erstellen
+            Assert.True(File.Exists(Datei))
+            Export.Caption_Text = "anders"
+            Export.LayerVisible("Beobachtungen") = False
+            MitDialogen(Sub() P.Klicke(5914), Dateiwahl("Open")) ' Kartenvorlage bearbeiten
+            Assert.Equal("Fledermäuse 2026", Export.Caption_Text)
+            Assert.True(Export.LayerVisible("Beobachtungen"))
+        Finally
+            File.Delete(Datei)
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub Ortsfilter_TypUndGeometrietypGeltenZusammen()
         Dim Ctl = Orte()
         Waehle(Ribbon.OrteUndGebiete_MaxOrteDropButton, 0)

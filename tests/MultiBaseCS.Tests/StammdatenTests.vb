@@ -234,4 +234,26 @@ Public Class StammdatenTests
         Next
     End Sub
 
+    <Fact>
+    Public Sub SQLEditor_AnweisungFiltertDieBeobachtungsliste()
+        Dim App = P.Hauptfenster.Application
+        Dim Guids As New List(Of String)
+        For Each Anzahl In {3, 77}
+            Guids.Add("{" & Guid.NewGuid.ToString.ToUpperInvariant & "}")
+            App.NetObjects.Access.ExecuteNonQuery(App.Database.OLEDBConnection, "INSERT INTO tblDaten (GUID_Daten, ID_Art, Datum, Jahr, Anzahl, Flag_Deleted) VALUES (@p0, 1, @p1, 2026, @p2, 0)",
+                New Dictionary(Of String, Object) From {{"@p0", Guids.Last}, {"@p1", New Date(2026, 5, 1)}, {"@p2", Anzahl}})
+        Next
+        ' the list's context menu opens the SQL editor of the master data
+        P.Klicke(clsEnums.eMenus.Liste)
+        Dim Liste As Object = P.Rufe("get__Liste")
+        Dim Menue = CType(Feld(Liste, "__Menu"), ContextMenuStrip)
+        Dim Eintrag = Menue.Items.Cast(Of ToolStripItem).First(Function(i) CStr(i.Tag) = "Q")
+        ' (a menu that was never shown has no parent under Mono, so its handler is called as a click on it calls it)
+        Liste.GetType().GetMethod("_Menu_ItemClicked", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(Liste, {Menue, New ToolStripItemClickedEventArgs(Eintrag)})
+        Dim Stammdaten = P.Rufe("get__Stammdaten")
+        CType(Feld(Stammdaten, "_SQLText"), TextBox).Text = "WHERE tblDaten.Anzahl = 77"
+        CType(Feld(Stammdaten, "__SQLRun"), Button).PerformClick()
+        Assert.Equal({Guids(1)}, CType(Liste.FilterItems, List(Of clsBeobachtungData)).Select(Function(d) d.GUID_Daten))
+    End Sub
+
 End Class
