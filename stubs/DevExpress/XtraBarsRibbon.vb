@@ -69,6 +69,9 @@ Namespace DevExpress.XtraBars.Ribbon
         Private ReadOnly _message As New Panel With {.Dock = DockStyle.Top, .Height = 26, .Visible = False, .BackColor = SystemColors.Info}
         Private ReadOnly _messageLabel As New Label With {.Dock = DockStyle.Fill, .TextAlign = ContentAlignment.MiddleLeft, .AutoEllipsis = True}
         Private ReadOnly _messageButtons As New FlowLayoutPanel With {.Dock = DockStyle.Right, .AutoSize = True, .WrapContents = False}
+        ' One font for every group caption: the captions are rebuilt on each ribbon refresh, and fonts left to the
+        ' finalizer race libgdiplus/fontconfig under Mono (a double free that ends the process).
+        Private Shared ReadOnly _groupFont As New Font(SystemFonts.DefaultFont.FontFamily, 7.0F)
         Private ReadOnly _appButton As New ToolStripDropDownButton With {.ShowDropDownArrow = False, .Font = New Font(SystemFonts.DefaultFont, FontStyle.Bold)}
         Private _currentMessage As RibbonMessageArgs
         Private _selected As RibbonPage
@@ -237,7 +240,7 @@ Namespace DevExpress.XtraBars.Ribbon
                 For Each g In _selected.Groups
                     If Not g.Visible Then Continue For
                     If _pageStrip.Items.Count > 0 Then _pageStrip.Items.Add(New ToolStripSeparator)
-                    _pageStrip.Items.Add(New ToolStripLabel(g.Text) With {.ForeColor = SystemColors.GrayText, .Font = New Font(SystemFonts.DefaultFont.FontFamily, 7.0F)})
+                    _pageStrip.Items.Add(New ToolStripLabel(g.Text) With {.ForeColor = SystemColors.GrayText, .Font = _groupFont})
                     For Each l As BarItemLink In g.ItemLinks.ToArray()
                         BarViews.AddToolItem(_pageStrip, l, False)
                     Next

@@ -595,10 +595,12 @@ Namespace DevExpress.XtraLayout
             Next
         End Sub
 
+        ' One shared font: fonts left to the finalizer race libgdiplus/fontconfig under Mono.
+        Private Shared ReadOnly _HeaderFont As New Font(Control.DefaultFont, FontStyle.Bold)
         Private Sub EnsureHeader(lc As LayoutControl)
             If _header IsNot Nothing Then Return
             _header = New Panel With {.BackColor = SystemColors.ControlLight}
-            _headerLabel = New Label With {.Dock = DockStyle.Left, .AutoSize = True, .TextAlign = ContentAlignment.MiddleLeft, .Padding = New Windows.Forms.Padding(4, 5, 4, 0), .Font = New Font(Control.DefaultFont, FontStyle.Bold)}
+            _headerLabel = New Label With {.Dock = DockStyle.Left, .AutoSize = True, .TextAlign = ContentAlignment.MiddleLeft, .Padding = New Windows.Forms.Padding(4, 5, 4, 0), .Font = _HeaderFont}
             _headerButtons = New FlowLayoutPanel With {.Dock = DockStyle.Fill, .WrapContents = False, .FlowDirection = If(HeaderButtonsLocation = GroupElementLocation.AfterText, FlowDirection.LeftToRight, FlowDirection.RightToLeft)}
             _header.Controls.Add(_headerButtons)
             _header.Controls.Add(_headerLabel)

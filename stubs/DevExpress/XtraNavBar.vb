@@ -186,7 +186,9 @@ Namespace DevExpress.XtraNavBar
         Public Event NavPaneStateChanged As EventHandler
 
         Private ReadOnly _header As New Panel With {.Dock = DockStyle.Top, .Height = 26, .BackColor = SystemColors.ControlLight}
-        Private ReadOnly _caption As New Label With {.Dock = DockStyle.Fill, .TextAlign = ContentAlignment.MiddleLeft, .Font = New Font(Control.DefaultFont, FontStyle.Bold), .AutoEllipsis = True}
+        ' One shared font: fonts left to the finalizer race libgdiplus/fontconfig under Mono.
+        Private Shared ReadOnly _CaptionFont As New Font(Control.DefaultFont, FontStyle.Bold)
+        Private ReadOnly _caption As New Label With {.Dock = DockStyle.Fill, .TextAlign = ContentAlignment.MiddleLeft, .Font = _CaptionFont, .AutoEllipsis = True}
         Private ReadOnly _collapse As New Button With {.Dock = DockStyle.Right, .Width = 26, .FlatStyle = FlatStyle.Flat, .Text = "«"}
         Private ReadOnly _content As New Panel With {.Dock = DockStyle.Fill}
         Private ReadOnly _buttons As New Panel With {.Dock = DockStyle.Bottom}

@@ -9,7 +9,9 @@ Namespace NORNERIO.Standard.Components.Forms.DevEx
     Public Class frmListSearch
         Inherits NORNERIO.Standard.Controls.DevEx.frmBase
 
-        Private ReadOnly _Header As New Label With {.Dock = DockStyle.Top, .Height = 26, .Font = New Font(SystemFonts.DefaultFont.FontFamily, 10, FontStyle.Bold), .Name = "lblHeader"}
+        ' One shared font: fonts left to the finalizer race libgdiplus/fontconfig under Mono.
+        Private Shared ReadOnly _HeaderFont As New Font(SystemFonts.DefaultFont.FontFamily, 10, FontStyle.Bold)
+        Private ReadOnly _Header As New Label With {.Dock = DockStyle.Top, .Height = 26, .Font = _HeaderFont, .Name = "lblHeader"}
         Private ReadOnly _Suche As New TextBox With {.Dock = DockStyle.Top, .Name = "txtSuche"}
         Private ReadOnly _Grid As New DataGridView With {.Dock = DockStyle.Fill, .ReadOnly = True, .AllowUserToAddRows = False, .AllowUserToDeleteRows = False,
                                                         .SelectionMode = DataGridViewSelectionMode.FullRowSelect, .RowHeadersVisible = False,

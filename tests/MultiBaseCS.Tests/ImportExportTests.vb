@@ -78,7 +78,7 @@ Public Class ImportExportTests
                                 Bedient.Remove(Dialog) : Wartend = Bedienung : WartendFuer = Dialog
                                 Return
                             End If
-                            Fehler.Add(Dialog.Text & ": " & ex.Message)
+                            Fehler.Add(Dialog.Text & ": " & ex.Message & " | " & Texte(Dialog))
                             Dialog.DialogResult = DialogResult.Cancel
                         End Try
                     End Sub
@@ -89,6 +89,9 @@ Public Class ImportExportTests
         Finally
             App.TestLaufUnbeaufsichtigt = True
         End Try
+        For Each f In Fehler
+            Console.WriteLine("[Dialog] " & f)
+        Next
         Assert.Empty(Fehler)
         Assert.Empty(Offen)
     End Sub
