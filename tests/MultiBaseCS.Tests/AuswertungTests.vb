@@ -65,47 +65,6 @@ Public Class AuswertungTests
         Return CType(Objekt.GetType().GetField(Name, BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(Objekt), T)
     End Function
 
-    Private Sub MitDialogen(Aufruf As Action, ParamArray Bedienungen As Action(Of Form)())
-        Dim Offen As New Queue(Of Action(Of Form))(Bedienungen)
-        ' forms already open before the call are not its dialogs
-        Dim Bedient As New HashSet(Of Form)(System.Windows.Forms.Application.OpenForms.Cast(Of Form))
-        Dim Fehler As New List(Of String)
-        ' a dialog still being built under Mono (its fields not there yet) gets its handler again for a few ticks
-        Dim Erstmals As New Dictionary(Of Form, Date)
-        Dim Wartend As Action(Of Form) = Nothing, WartendFuer As Form = Nothing
-        Using Uhr As New Timer With {.Interval = 150}
-            AddHandler Uhr.Tick,
-                Sub()
-                    Dim Dialog As Form = Application.OpenForms.Cast(Of Form).LastOrDefault(Function(f) f.Modal AndAlso f.Visible AndAlso Not Bedient.Contains(f))
-                    If Dialog Is Nothing Then Return
-                    Bedient.Add(Dialog)
-                    Dim Bedienung As Action(Of Form) = If(Dialog Is WartendFuer, Wartend, Nothing)
-                    WartendFuer = Nothing
-                    If Bedienung Is Nothing AndAlso Offen.Count > 0 Then Bedienung = Offen.Dequeue() : Erstmals(Dialog) = Date.Now
-                    Try
-                        If Bedienung Is Nothing Then Throw New InvalidOperationException("Unerwarteter Dialog: " & Dialog.Text)
-                        Bedienung(Dialog)
-                    Catch ex As Exception
-                        If Bedienung IsNot Nothing AndAlso Dialog.Visible AndAlso Date.Now < Erstmals(Dialog).AddSeconds(3) Then
-                            Bedient.Remove(Dialog) : Wartend = Bedienung : WartendFuer = Dialog
-                            Return
-                        End If
-                        Fehler.Add(ex.Message)
-                        Dialog.DialogResult = DialogResult.Cancel
-                    End Try
-                End Sub
-            Uhr.Start()
-            Aufruf()
-            Uhr.Stop()
-        End Using
-        Assert.Empty(Fehler)
-        Assert.Empty(Offen)
-    End Sub
-
-    Private Shared Function Alle(Of T As Control)(c As Control) As IEnumerable(Of T)
-        Return c.Controls.Cast(Of Control).SelectMany(Function(k) If(TypeOf k Is T, {DirectCast(k, T)}, {}).Concat(Alle(Of T)(k)))
-    End Function
-
     ''' <summary>The analysis assistant: data source "Ganze Datenbank", OK.</summary>
     Private Shared Sub GanzeDatenbank(Dialog As Form)
         Dim Quelle = Alle(Of ListBox)(Dialog).First(Function(l) l.Items.Contains("Ganze Datenbank"))

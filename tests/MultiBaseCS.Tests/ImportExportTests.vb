@@ -96,10 +96,6 @@ Public Class ImportExportTests
         Assert.Empty(Offen)
     End Sub
 
-    Private Shared Function Alle(Of T As Control)(c As Control) As IEnumerable(Of T)
-        Return c.Controls.Cast(Of Control).SelectMany(Function(k) If(TypeOf k Is T, {DirectCast(k, T)}, {}).Concat(Alle(Of T)(k)))
-    End Function
-
     Private Shared Function Texte(f As Form) As String
         Return String.Join(" ", Alle(Of Control)(f).Where(Function(c) TypeOf c Is Label OrElse TypeOf c Is TextBox).Select(Function(c) c.Text))
     End Function

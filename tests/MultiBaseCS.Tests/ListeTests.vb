@@ -114,10 +114,6 @@ Public Class ListeTests
         Assert.Empty(Offen)
     End Sub
 
-    Private Shared Function Alle(Of T As Control)(c As Control) As IEnumerable(Of T)
-        Return c.Controls.Cast(Of Control).SelectMany(Function(k) If(TypeOf k Is T, {DirectCast(k, T)}, {}).Concat(Alle(Of T)(k)))
-    End Function
-
     ''' <summary>Clicks the dialog's button with this text.</summary>
     Private Shared Sub Knopf(f As Form, Text As String)
         Alle(Of Button)(f).First(Function(b) b.Text.Replace("&", "") = Text).PerformClick()
