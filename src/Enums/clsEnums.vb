@@ -1,4 +1,4 @@
-' Enumerations of the program (nested in clsEnums, imported as NORNERIO.MultiBaseCS.BaseClasses.clsEnums).
+﻿' Enumerations of the program (nested in clsEnums, imported as NORNERIO.MultiBaseCS.BaseClasses.clsEnums).
 Imports System.ComponentModel
 Imports System.Runtime.CompilerServices
 
@@ -176,8 +176,13 @@ Namespace Global.NORNERIO.MultiBaseCS.BaseClasses
             Wolf_Rasterliste = 32
         End Enum
 
+        ' The bat analyses of the BatBase assistant: each counts the BatBase records like the analysis of its name.
         Public Enum eAnalysisTypeBatBase As Integer
             Undefiniert = 0
+            Artenliste = 1
+            Funde_pro_Jahr = 2
+            Phaenogramm_Monat = 3
+            Gebietsliste = 4
         End Enum
 
         ' Product editions (no order is implied).

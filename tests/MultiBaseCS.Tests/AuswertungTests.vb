@@ -127,6 +127,23 @@ Public Class AuswertungTests
     End Sub
 
     <Fact>
+    Public Sub BatBaseAuswertung_ZaehltNurDieFledermausdaten()
+        Dim Fledermaus = Beobachtung(101, New Date(1976, 8, 1), 5, CInt(eAddInType.BatBase))
+        Beobachtung(101, New Date(1976, 8, 2), 2, CInt(eAddInType.BatBase))
+        Beobachtung(101, New Date(1976, 8, 3), 9) ' no bat record
+
+        MitDialogen(Sub() P.Klicke(6001), ' BatBase-Auswertungen: the assistant offers the bat analyses
+                    Sub(Dialog)
+                        Alle(Of ListBox)(Dialog).First(Function(l) l.Items.Contains("Funde_pro_Jahr")).SelectedItem = "Funde_pro_Jahr"
+                        GanzeDatenbank(Dialog)
+                    End Sub)
+        Dim J1976 = Tabelle(P.Rufe("get__Auswertungen")).Select("Jahr = '1976'").Single()
+        Assert.Equal(2, CInt(J1976("Beobachtungen")))
+        Assert.Equal(7L, CLng(J1976("Individuen")))
+        Assert.Contains(Fledermaus, CStr(J1976("_Daten")))
+    End Sub
+
+    <Fact>
     Public Sub Datenpruefung_FindetFehlerInDerOffenenDatenbankUndInEinerDatei()
         Dim Fehlerhaft = Beobachtung(99999, Date.Today.AddDays(30), -2)
         Dim Gut = Beobachtung(101, New Date(2020, 1, 1), 1)
