@@ -246,7 +246,7 @@ Namespace Global.NORNERIO.MultiBaseCS.Forms
                     For k = 0 To 4
                         Dim Y = Rand.Bottom - CInt(Rand.Height * k / 4)
                         G.DrawLine(Stift, Rand.Left, Y, Rand.Right, Y)
-                        G.DrawString((Max * k / 4).ToString("#,##0"), Font, Brushes.Black, Flaeche.Left + 2, Y - Font.Height \ 2)
+                        G.DrawString((Max * k / 4).ToString("#,##0.##"), Font, Brushes.Black, Flaeche.Left + 2, Y - Font.Height \ 2)
                     Next
                 End Using
             End If
