@@ -123,6 +123,13 @@ Namespace Global.NORNERIO.MultiBaseCS.BaseClasses
             Return ""
         End Function
 
+        ''' <summary>A server address: the environment variable first (tests and runs point it at this machine), else the INI key.</summary>
+        Private Function Adresse(Umgebung As String, Key As String) As String
+            Dim s As String = Environment.GetEnvironmentVariable(Umgebung)
+            If Not String.IsNullOrWhiteSpace(s) Then Return s.Trim
+            Return Wert(Key)
+        End Function
+
         ''' <summary>Database (file path or connection string) used when none is given.</summary>
         Public ReadOnly Property Default_ConnectionString_DataBase As String
             Get
@@ -142,27 +149,21 @@ Namespace Global.NORNERIO.MultiBaseCS.BaseClasses
         ''' <summary>Address of the reference-list server (RefX file download).</summary>
         Public ReadOnly Property ReferenzServerURL As String
             Get
-                Dim s As String = Environment.GetEnvironmentVariable("MULTIBASECS_REFSERVER")
-                If Not String.IsNullOrWhiteSpace(s) Then Return s.Trim
-                Return Wert("ReferenzServerURL")
+                Return Adresse("MULTIBASECS_REFSERVER", "ReferenzServerURL")
             End Get
         End Property
 
         ''' <summary>Address of the server of the online portals (env MULTIBASECS_PORTALSERVER first); each portal is &lt;address&gt;/portal/&lt;name&gt;.</summary>
         Public ReadOnly Property PortalServerURL As String
             Get
-                Dim s As String = Environment.GetEnvironmentVariable("MULTIBASECS_PORTALSERVER")
-                If Not String.IsNullOrWhiteSpace(s) Then Return s.Trim
-                Return Wert("PortalServerURL")
+                Return Adresse("MULTIBASECS_PORTALSERVER", "PortalServerURL")
             End Get
         End Property
 
         ''' <summary>Address of the FTP server the Insectis export is uploaded to (env MULTIBASECS_FTPSERVER first), e.g. ftp://127.0.0.1:2121.</summary>
         Public ReadOnly Property FtpServerURL As String
             Get
-                Dim s As String = Environment.GetEnvironmentVariable("MULTIBASECS_FTPSERVER")
-                If Not String.IsNullOrWhiteSpace(s) Then Return s.Trim
-                Return Wert("FtpServerURL")
+                Return Adresse("MULTIBASECS_FTPSERVER", "FtpServerURL")
             End Get
         End Property
 

@@ -45,4 +45,17 @@ Public Module Dialoge
         Return c.Controls.Cast(Of Control).SelectMany(Function(k) If(TypeOf k Is T, {DirectCast(k, T)}, {}).Concat(Alle(Of T)(k)))
     End Function
 
+    ''' <summary>The program's messages of the action (they go to the console in unattended runs).</summary>
+    Public Function Meldungen(Aufruf As Action) As String
+        Dim Vorher = Console.Out
+        Dim Mitschrift As New IO.StringWriter
+        Console.SetOut(Mitschrift)
+        Try
+            Aufruf()
+        Finally
+            Console.SetOut(Vorher)
+        End Try
+        Return Mitschrift.ToString
+    End Function
+
 End Module

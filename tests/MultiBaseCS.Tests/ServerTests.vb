@@ -96,19 +96,6 @@ Public Class ServerTests
         File.Delete(Ziel)
     End Sub
 
-    ''' <summary>The program's messages of the action (they go to the console in unattended runs).</summary>
-    Private Shared Function Meldungen(Aufruf As Action) As String
-        Dim Vorher = Console.Out
-        Dim Mitschrift As New StringWriter
-        Console.SetOut(Mitschrift)
-        Try
-            Aufruf()
-        Finally
-            Console.SetOut(Vorher)
-        End Try
-        Return Mitschrift.ToString
-    End Function
-
     <Fact>
     Public Sub Referenzlistenpruefung_MeldetAktuellOderNichtErreichbar()
         Dim App = P.Hauptfenster.Application

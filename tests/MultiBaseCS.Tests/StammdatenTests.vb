@@ -25,19 +25,6 @@ Public Class StammdatenTests
         Throw New MissingFieldException(Name)
     End Function
 
-    ''' <summary>The program's messages of the action (they go to the text log and the console in unattended runs).</summary>
-    Private Shared Function Meldungen(Aufruf As Action) As String
-        Dim Vorher = Console.Out
-        Dim Mitschrift As New StringWriter
-        Console.SetOut(Mitschrift)
-        Try
-            Aufruf()
-        Finally
-            Console.SetOut(Vorher)
-        End Try
-        Return Mitschrift.ToString
-    End Function
-
     ''' <summary>The save dialog: types the file name and confirms.</summary>
     Private Shared Function Datei(Name As String) As Action(Of Form)
         Return Sub(f)
