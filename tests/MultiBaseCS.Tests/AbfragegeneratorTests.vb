@@ -61,10 +61,6 @@ Public Class AbfragegeneratorTests
         MitDialogen(Sub() P.Klicke(Id), Bedienungen)
     End Sub
 
-    Private Shared Sub Knopf(f As Form, Text As String)
-        Alle(Of Button)(f).First(Function(b) b.Text.Replace("&", "") = Text).PerformClick()
-    End Sub
-
     ''' <summary>The builder dialog: the table tblDaten, all fields, no filter.</summary>
     Private Shared Sub WaehleTblDaten(f As Form)
         Alle(Of ListBox)(f).First(Function(l) TypeOf l IsNot CheckedListBox).SelectedItem = "tblDaten"
@@ -77,14 +73,6 @@ Public Class AbfragegeneratorTests
                    f.Controls.Find("txtTitel", True)(0).Text = Titel
                    f.Controls.Find("txtBeschreibung", True)(0).Text = Beschreibung
                    DirectCast(f.Controls.Find("btnOK", True)(0), Button).PerformClick()
-               End Sub
-    End Function
-
-    ''' <summary>A file dialog (Mono's own form): the file name typed in and confirmed.</summary>
-    Private Shared Function Datei(Name As String) As Action(Of Form)
-        Return Sub(f)
-                   Alle(Of ComboBox)(f).First(Function(c) c.DropDownStyle = ComboBoxStyle.DropDown).Text = Name
-                   DirectCast(f.AcceptButton, Button).PerformClick()
                End Sub
     End Function
 
@@ -191,11 +179,11 @@ Public Class AbfragegeneratorTests
     Public Sub Datei_WirdGeschriebenUndWiederGelesen()
         Dim Pfad = Path.Combine(Path.GetTempPath(), "Abfrage_" & Guid.NewGuid.ToString("N") & ".mbsquery")
         NeueAbfrageUeberTblDaten()
-        KlickeMitDialogen(CInt(Menues.AbfrageGeneratorAbfrageAlsDateiSpeichern), Benenne("Aus der Datei"), Datei(Pfad))
+        KlickeMitDialogen(CInt(Menues.AbfrageGeneratorAbfrageAlsDateiSpeichern), Benenne("Aus der Datei"), Dateidialog(Pfad))
         Assert.Equal("MultiBaseCSAbfrage", XElement.Load(Pfad).Name.LocalName)
 
         NeueAbfrageUeberTblDaten()
-        KlickeMitDialogen(CInt(Menues.AbfrageGeneratorAusDateiOeffnen), Datei(Pfad))
+        KlickeMitDialogen(CInt(Menues.AbfrageGeneratorAusDateiOeffnen), Dateidialog(Pfad))
         Assert.Equal("Aus der Datei", Generator.Titel)
         Assert.Equal(AnzahlDaten, Generator.NumFilteredRows)
         File.Delete(Pfad)
@@ -205,7 +193,7 @@ Public Class AbfragegeneratorTests
     Public Sub ExportExcel_SchreibtDieZeilenInEineXlsxDatei()
         Dim Pfad = Path.Combine(Path.GetTempPath(), "Abfrage_" & Guid.NewGuid.ToString("N") & ".xlsx")
         NeueAbfrageUeberTblDaten()
-        KlickeMitDialogen(CInt(Menues.AbfrageGeneratorAbfrageExcelExport), Datei(Pfad), Antworte("OK"))
+        KlickeMitDialogen(CInt(Menues.AbfrageGeneratorAbfrageExcelExport), Dateidialog(Pfad), Antworte("OK"))
         Using Mappe As New ClosedXML.Excel.XLWorkbook(Pfad)
             ' the header row and one row a record
             Assert.Equal(AnzahlDaten + 1, Mappe.Worksheet(1).LastRowUsed().RowNumber())

@@ -34,10 +34,6 @@ Public Class AuswertungTests
         Return CType(GetType(Global.MultiBaseCS.frmRibbon).GetProperty("NavBarControlEx", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(P.Hauptfenster), Global.MultiBaseCS.DevEx.NavBar).SelectedPage
     End Function
 
-    Private Shared Function NeueGUID() As String
-        Return "{" & Guid.NewGuid.ToString.ToUpperInvariant & "}"
-    End Function
-
     Private Function Beobachtung(ID_Art As Integer, Datum As Date, Anzahl As Integer, Optional ID_AddIn As Integer = 0, Optional GUID_Ort As String = Nothing) As String
         Dim G = NeueGUID()
         Sql("INSERT INTO tblDaten (GUID_Daten, ID_Art, Datum, Jahr, Anzahl, ID_AddIn, GUID_Ort, Flag_Deleted) VALUES (@p0, @p1, @p2, @p3, @p4, @p5, @p6, 0)",
@@ -162,21 +158,13 @@ Public Class AuswertungTests
         Sql("DELETE FROM tblDaten WHERE GUID_Daten = @p0", Fehlerhaft)
         Try
             App.TestLaufUnbeaufsichtigt = False
-            MitDialogen(Sub() P.Klicke(9513), Sub(Dialog) Dateiwahl(Dialog, Kopie))
+            MitDialogen(Sub() P.Klicke(9513), Dateidialog(Kopie))
         Finally
             App.TestLaufUnbeaufsichtigt = True
             File.Delete(Kopie)
         End Try
         Assert.Equal(3, CType(Analyse.ErrorsTable, DataTable).Select("GUID_Daten = '" & Fehlerhaft & "'").Length)
         Assert.Equal("Datenbank prüfen: Dateiname: " & Path.GetFileName(Kopie), CStr(Analyse.Title))
-    End Sub
-
-    ''' <summary>Types a full path into the file dialog's name box and opens it.</summary>
-    Private Shared Sub Dateiwahl(Dialog As Form, Datei As String)
-        Dim Name = Alle(Of ComboBox)(Dialog).First(Function(c) c.DropDownStyle = ComboBoxStyle.DropDown)
-        Name.Text = Datei
-        Dim Oeffnen = Alle(Of Button)(Dialog).First(Function(b) b.Text.Replace("&", "").StartsWith("Open", StringComparison.OrdinalIgnoreCase) OrElse b.Text.Replace("&", "").StartsWith("Öffnen"))
-        Oeffnen.PerformClick()
     End Sub
 
     <Fact>
@@ -352,13 +340,6 @@ Public Class AuswertungTests
         P.Rufe("ShowAddIn", G, eAddInType.Biberkartierung)
         Assert.Equal("Damm erneuert", CStr(Tabelle(Zusatz).Select("GUID_Daten = '" & G & "'").Single()("Bemerkung")))
     End Sub
-
-    ''' <summary>Page count and the drawn boxes (one per block of text) of a PDF file.</summary>
-    Private Shared Function PdfKaesten(Datei As String) As Tuple(Of Integer, Integer)
-        Dim Doc = PdfSharp.Pdf.IO.PdfReader.Open(Datei, PdfSharp.Pdf.IO.PdfDocumentOpenMode.Import)
-        Dim Text = String.Concat(Doc.Pages.Cast(Of PdfSharp.Pdf.PdfPage).Select(Function(s) System.Text.Encoding.ASCII.GetString(s.Contents.CreateSingleContent().Stream.UnfilteredValue)))
-        Return Tuple.Create(Doc.PageCount, Text.Split({" re" & vbLf}, StringSplitOptions.None).Length - 1)
-    End Function
 
     <Fact>
     Public Sub Erweiterung_QuartierbogenDesGezeigtenQuartiersWirdAlsPdfErstellt()

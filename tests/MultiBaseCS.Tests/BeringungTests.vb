@@ -194,13 +194,6 @@ Public Class BeringungTests
         Assert.Contains("Ring Filter-B", Betreffe())
     End Sub
 
-    ''' <summary>Page count and the drawn boxes (one per label or card) of a PDF file.</summary>
-    Private Shared Function PdfKaesten(Datei As String) As Tuple(Of Integer, Integer)
-        Dim Doc = PdfSharp.Pdf.IO.PdfReader.Open(Datei, PdfSharp.Pdf.IO.PdfDocumentOpenMode.Import)
-        Dim Text = String.Concat(Doc.Pages.Cast(Of PdfSharp.Pdf.PdfPage).Select(Function(s) System.Text.Encoding.ASCII.GetString(s.Contents.CreateSingleContent().Stream.UnfilteredValue)))
-        Return Tuple.Create(Doc.PageCount, Text.Split({" re" & vbLf}, StringSplitOptions.None).Length - 1)
-    End Function
-
     <Fact>
     Public Sub Etiketten_WerdenAlsPdfGespeichert()
         Dim GUIDs = Enumerable.Range(1, 4).Select(Function(i) Datensatz(0, "", 0, New Date(2026, 4, i))).ToList()

@@ -22,10 +22,6 @@ Public Class DateienTests
         App.NetObjects.Access.ExecuteNonQuery(App.Database.OLEDBConnection, Text, clsAccess.Parameter(Werte))
     End Sub
 
-    Private Shared Function NeueGUID() As String
-        Return "{" & Guid.NewGuid.ToString.ToUpperInvariant & "}"
-    End Function
-
     ''' <summary>A stored observation (as the input module writes it); returns its GUID.</summary>
     Private Function Beobachtung() As String
         Dim g = NeueGUID()

@@ -16,14 +16,6 @@ Public Class DatenbankTests
 
 #Region "Dialoge bedienen"
 
-    ''' <summary>A file dialog (Mono's own form): the file name typed in and confirmed.</summary>
-    Private Shared Function Datei(Name As String) As Action(Of Form)
-        Return Sub(f)
-                   Alle(Of ComboBox)(f).First(Function(c) c.DropDownStyle = ComboBoxStyle.DropDown).Text = Name
-                   DirectCast(f.AcceptButton, Button).PerformClick()
-               End Sub
-    End Function
-
     ''' <summary>Fills the named text boxes of one of the program's dialogs and confirms it.</summary>
     Private Shared Function Fuelle(ParamArray NameUndText As String()) As Action(Of Form)
         Return Sub(f)
@@ -71,7 +63,7 @@ Public Class DatenbankTests
     Public Sub DatenbankSichern_SchreibtEineKopieDerDatenbankdatei()
         Dim Kopie = Path.Combine(Path.GetTempPath(), "MultiBaseCS_Sicherung_" & Guid.NewGuid.ToString("N") & ".mbs")
         Try
-            MitDialogen(Sub() P.Klicke(506), Datei(Kopie))
+            MitDialogen(Sub() P.Klicke(506), Dateidialog(Kopie))
             Assert.True(File.Exists(Kopie))
             Dim Zweite As New clsApplication()
             Assert.True(Zweite.Database.ConnectDataBase(Kopie, False))

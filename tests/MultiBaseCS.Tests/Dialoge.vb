@@ -1,8 +1,9 @@
 Imports Xunit
 
-''' <summary>Runs a call of the program while its modal dialogs are served, in order, by the given handlers.</summary>
+''' <summary>Helpers shared by the test classes: serving the program's dialogs, its messages, PDF contents.</summary>
 Public Module Dialoge
 
+    ''' <summary>Runs a call of the program while its modal dialogs are served, in order, by the given handlers.</summary>
     Public Sub MitDialogen(Aufruf As Action, ParamArray Bedienungen As Action(Of Form)())
         Dim Offen As New Queue(Of Action(Of Form))(Bedienungen)
         ' forms already open before the call are not its dialogs
@@ -56,6 +57,30 @@ Public Module Dialoge
             Console.SetOut(Vorher)
         End Try
         Return Mitschrift.ToString
+    End Function
+
+    ''' <summary>Clicks the dialog's button with this text.</summary>
+    Public Sub Knopf(f As Form, Text As String)
+        Alle(Of Button)(f).First(Function(b) b.Text.Replace("&", "") = Text).PerformClick()
+    End Sub
+
+    ''' <summary>A file dialog (Mono's own form): the file name typed in and confirmed.</summary>
+    Public Function Dateidialog(Name As String) As Action(Of Form)
+        Return Sub(f)
+                   Alle(Of ComboBox)(f).First(Function(c) c.DropDownStyle = ComboBoxStyle.DropDown).Text = Name
+                   DirectCast(f.AcceptButton, Button).PerformClick()
+               End Sub
+    End Function
+
+    Public Function NeueGUID() As String
+        Return "{" & Guid.NewGuid.ToString.ToUpperInvariant & "}"
+    End Function
+
+    ''' <summary>Page count and the drawn boxes (one per label, card or block of text) of a PDF file.</summary>
+    Public Function PdfKaesten(Datei As String) As Tuple(Of Integer, Integer)
+        Dim Doc = PdfSharp.Pdf.IO.PdfReader.Open(Datei, PdfSharp.Pdf.IO.PdfDocumentOpenMode.Import)
+        Dim Text = String.Concat(Doc.Pages.Cast(Of PdfSharp.Pdf.PdfPage).Select(Function(s) System.Text.Encoding.ASCII.GetString(s.Contents.CreateSingleContent().Stream.UnfilteredValue)))
+        Return Tuple.Create(Doc.PageCount, Text.Split({" re" & vbLf}, StringSplitOptions.None).Length - 1)
     End Function
 
 End Module

@@ -100,10 +100,6 @@ Public Class ImportExportTests
         Return String.Join(" ", Alle(Of Control)(f).Where(Function(c) TypeOf c Is Label OrElse TypeOf c Is TextBox).Select(Function(c) c.Text))
     End Function
 
-    Private Shared Sub Knopf(f As Form, Text As String)
-        Alle(Of Button)(f).First(Function(b) b.Text.Replace("&", "") = Text).PerformClick()
-    End Sub
-
     ''' <summary>The program's own file field (first text box): the path, then the OK button.</summary>
     Private Shared Function Datei(Pfad As String, Optional Schaltflaeche As String = "Weiter", Optional Dienst As Boolean = False) As Action(Of Form)
         Return Sub(f)

@@ -114,11 +114,6 @@ Public Class ListeTests
         Assert.Empty(Offen)
     End Sub
 
-    ''' <summary>Clicks the dialog's button with this text.</summary>
-    Private Shared Sub Knopf(f As Form, Text As String)
-        Alle(Of Button)(f).First(Function(b) b.Text.Replace("&", "") = Text).PerformClick()
-    End Sub
-
     ''' <summary>Types the text into the dialog's first multi-line text box and confirms.</summary>
     Private Shared Function Eintippen(Text As String, Knopftext As String) As Action(Of Form)
         Return Sub(f)

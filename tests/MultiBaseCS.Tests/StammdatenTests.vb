@@ -25,18 +25,10 @@ Public Class StammdatenTests
         Throw New MissingFieldException(Name)
     End Function
 
-    ''' <summary>The save dialog: types the file name and confirms.</summary>
-    Private Shared Function Datei(Name As String) As Action(Of Form)
-        Return Sub(f)
-                   Alle(Of ComboBox)(f).First(Function(c) c.DropDownStyle = ComboBoxStyle.DropDown).Text = Name
-                   DirectCast(f.AcceptButton, Button).PerformClick()
-               End Sub
-    End Function
-
     ''' <summary>Exports the reference list of the birds (Export tab, Referenzlisten, «Vögel») into this file.</summary>
     Private Function ExportiereVoegel(Endung As String) As String
         Dim Pfad = Path.Combine(Path.GetTempPath(), "Referenzliste_" & Guid.NewGuid.ToString("N") & Endung)
-        Dim Log = Meldungen(Sub() MitDialogen(Sub() P.Klicke(5294), Datei(Pfad)))
+        Dim Log = Meldungen(Sub() MitDialogen(Sub() P.Klicke(5294), Dateidialog(Pfad)))
         Return Log & "|" & Pfad
     End Function
 
