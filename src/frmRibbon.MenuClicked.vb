@@ -258,6 +258,7 @@ Partial Public Class frmRibbon
                 Case 3109 : _Stammdaten?.ExportExcel()
                 Case 3110 : _Stammdaten?.ExportXML()
                 Case 3111 : If _Stammdaten IsNot Nothing Then ShowArtensteckbrief(eBrowserType.BrowserIntern, _Stammdaten.SelectedID)
+                Case 3113 : ShowStammdaten(eMasterData.Literature) ' Literaturzitate
                 Case 3114 : _Stammdaten.IsShowFilterBar = Not _Stammdaten.IsShowFilterBar
                 Case 3115 : _Stammdaten?.ResetFilterBar()
                 Case 3116 : _Stammdaten?.SetFilter("")

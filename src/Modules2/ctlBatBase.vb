@@ -30,8 +30,14 @@ Namespace Global.NORNERIO.MultiBaseCS.Forms.BatBase.DevEx
             Return Store(IsAsk)
         End Function
 
+        ''' <summary>Lists the literature (tblQuellen, the master data "Literatur") whose text contains Suchtext ("" = all).</summary>
         Public Sub ShowLiteraturzitate(Suchtext As String, IsAuswahl As Boolean)
-            _App.ShowTaskDialog(Me, "Literaturzitate", "In dieser Datenbank sind keine Literaturzitate erfasst.", Microsoft.Samples.TaskDialogIcon.Information)
+            Dim Zitate = clsModulDaten.Tabelle(_App, 0, "SELECT Quelle FROM tblQuellen WHERE Quelle LIKE @p0 ORDER BY Quelle", "%" & If(Suchtext, "") & "%")
+            If Zitate.Rows.Count = 0 Then
+                _App.ShowTaskDialog(Me, "Literaturzitate", "In dieser Datenbank sind keine Literaturzitate erfasst.", Microsoft.Samples.TaskDialogIcon.Information)
+                Return
+            End If
+            ZeigeText("Literaturzitate", String.Join(vbCrLf, Zitate.Rows.Cast(Of DataRow).Select(Function(r) Convert.ToString(r(0)))))
         End Sub
 
         Private ReadOnly _Karten As New List(Of String)

@@ -172,6 +172,25 @@ Public Class StammdatenTests
     End Sub
 
     <Fact>
+    Public Sub Literaturzitate_ZeigenDieLiteraturDerDatenbank()
+        Dim App = P.Hauptfenster.Application
+        App.NetObjects.Access.ExecuteNonQuery(App.Database.OLEDBConnection, "INSERT INTO tblQuellen (GUID_Quelle, Quelle) VALUES (@p0, @p1)",
+                                              clsAccess.Parameter("{" & Guid.NewGuid.ToString.ToUpperInvariant & "}", "Dietz (2007): Handbuch der Fledermäuse"))
+        ' master-data tab, «Literaturzitate»: the literature list
+        P.Hauptfenster.ShowStammdaten(eMasterData.Beobachter, 0, "")
+        P.Klicke(3113)
+        Assert.Equal(eMasterData.Literature, CType(CObj(P.Rufe("get__Stammdaten")).Type, eMasterData))
+        ' BatBase panel, «Literaturzitate»: the citations as text
+        P.Klicke(eMenus.BatBase)
+        Dim Text = ""
+        MitDialogen(Sub() P.Rufe("NavBarControlEx_BatBaseAction", eMenuConstants.BatBase_Literaturzitate), Sub(f)
+                                                                                                             Text = Alle(Of TextBox)(f).First.Text
+                                                                                                             f.Close()
+                                                                                                         End Sub)
+        Assert.Contains("Dietz (2007): Handbuch der Fledermäuse", Text)
+    End Sub
+
+    <Fact>
     Public Sub StammdatenTypenDerNavigation_ZeigenIhreTabelle()
         For Each Typ In {eMasterData.Beobachter, eMasterData.SpeciesGroups, eMasterData.SpeciesGroupsSpecial, eMasterData.Ortstypen, eMasterData.Literature, eMasterData.Herkunft}
             P.Hauptfenster.ShowStammdaten(Typ, 0, "")
