@@ -54,30 +54,6 @@ Public Class DateienTests
         G.ContextMenuStrip.Items.Cast(Of ToolStripItem).First(Function(i) i.Text = Eintrag).PerformClick()
     End Sub
 
-    ''' <summary>Runs Aufruf; Bedienung serves the modal dialog that opens, which is then closed.</summary>
-    Private Shared Function MitDialog(Aufruf As Action, Bedienung As Action(Of Form)) As Integer
-        ' forms already open before the call are not its dialogs
-        Dim Vorher = System.Windows.Forms.Application.OpenForms.Cast(Of Form).ToList()
-        Dim Bedient As New HashSet(Of Form)(Vorher)
-        Using Uhr As New Timer With {.Interval = 150}
-            AddHandler Uhr.Tick,
-                Sub()
-                    Dim Dialog As Form = System.Windows.Forms.Application.OpenForms.Cast(Of Form).LastOrDefault(Function(f) f.Modal AndAlso f.Visible AndAlso Not Bedient.Contains(f))
-                    If Dialog Is Nothing Then Return
-                    Bedient.Add(Dialog)
-                    Try
-                        Bedienung(Dialog)
-                    Finally
-                        Dialog.DialogResult = DialogResult.Cancel
-                    End Try
-                End Sub
-            Uhr.Start()
-            Aufruf()
-            Uhr.Stop()
-        End Using
-        Return Bedient.Count - Vorher.Count
-    End Function
-
     <Fact>
     Public Sub Dateien_ZeigenIhreBeobachtungInDerEingabeUndInDerListe()
         Dim d1 = Beobachtung(), d2 = Beobachtung()

@@ -46,6 +46,30 @@ Public Module Dialoge
         Return c.Controls.Cast(Of Control).SelectMany(Function(k) If(TypeOf k Is T, {DirectCast(k, T)}, {}).Concat(Alle(Of T)(k)))
     End Function
 
+    ''' <summary>Runs Aufruf; each modal dialog that opens is served by Bedienung (if given) and then closed. Returns how many opened.</summary>
+    Public Function MitDialog(Aufruf As Action, Optional Bedienung As Action(Of Form) = Nothing) As Integer
+        ' forms already open before the call are not its dialogs
+        Dim Vorher = System.Windows.Forms.Application.OpenForms.Cast(Of Form).ToList()
+        Dim Bedient As New HashSet(Of Form)(Vorher)
+        Using Uhr As New Timer With {.Interval = 150}
+            AddHandler Uhr.Tick,
+                Sub()
+                    Dim Dialog As Form = System.Windows.Forms.Application.OpenForms.Cast(Of Form).LastOrDefault(Function(f) f.Modal AndAlso f.Visible AndAlso Not Bedient.Contains(f))
+                    If Dialog Is Nothing Then Return
+                    Bedient.Add(Dialog)
+                    Try
+                        Bedienung?.Invoke(Dialog)
+                    Finally
+                        Dialog.DialogResult = DialogResult.Cancel
+                    End Try
+                End Sub
+            Uhr.Start()
+            Aufruf()
+            Uhr.Stop()
+        End Using
+        Return Bedient.Count - Vorher.Count
+    End Function
+
     ''' <summary>The program's messages of the action (they go to the console in unattended runs).</summary>
     Public Function Meldungen(Aufruf As Action) As String
         Dim Vorher = Console.Out

@@ -57,26 +57,6 @@ Public Class EingabeTests
         Return Eingabe
     End Function
 
-    ''' <summary>Runs Aufruf and closes each modal dialog that opens, counting them.</summary>
-    Private Function MitDialog(Aufruf As Action) As Integer
-        ' forms already open before the call are not its dialogs
-        Dim Vorher = System.Windows.Forms.Application.OpenForms.Cast(Of Form).ToList()
-        Dim Bedient As New HashSet(Of Form)(Vorher)
-        Using Uhr As New Timer With {.Interval = 150}
-            AddHandler Uhr.Tick,
-                Sub()
-                    Dim Dialog As Form = System.Windows.Forms.Application.OpenForms.Cast(Of Form).LastOrDefault(Function(f) f.Modal AndAlso f.Visible AndAlso Not Bedient.Contains(f))
-                    If Dialog Is Nothing Then Return
-                    Bedient.Add(Dialog)
-                    Dialog.DialogResult = DialogResult.Cancel
-                End Sub
-            Uhr.Start()
-            Aufruf()
-            Uhr.Stop()
-        End Using
-        Return Bedient.Count - Vorher.Count
-    End Function
-
     ''' <summary>Fills a field of the input form as the user does.</summary>
     Private Sub Eingeben(Eingabe As Object, Feld As String, Wert As Object)
         Dim f = Eingabe.GetType().GetField(Feld, BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(Eingabe)
