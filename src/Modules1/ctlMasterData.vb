@@ -119,9 +119,58 @@ Public Class ctlMasterData
         End Get
     End Property
 
-    Private Shared Function Info(name As String, table As String, key As String, cols As String, datenCol As String) As clsMasterDataInfo
-        Return New clsMasterDataInfo With {.MasterDataNameEx = name, .TableName = table, .KeyColumn = key, .Columns = cols, .DatenColumn = datenCol}
-    End Function
+    Private Const cArt = "Arten|tblArten|ID_Art, ID_Kategorie, Art_Deutsch, Art_Wissenschaftlich|ID_Art"
+    Private Const cOrt = "Orte|tblGeometrie|GUID_Ort, Ortsbezeichnung, ID_Ortstyp, ID_Geometrietyp, xWGS84, yWGS84, Bemerkung|GUID_Ort"
+    Private Const cQuellen = "Literatur|tblQuellen|GUID_Quelle, Quelle|"
+    Private Const cSpezielle = "Spezielle Artengruppen|tblSpezielleArtengruppen|ID_SpezielleGruppe, Artengruppe, ID_Kategorie|"
+    Private Const cBenutzer = "Benutzer|tblUser|GUID_User, Login, UserName, ID_UserGroup, WindowsLogin|"
+    Private Const cBiotope = "Biotoptypen|tblBiotoptypen|ID_Biotoptyp, Biotoptyp|"
+    Private Shared ReadOnly Kategorien As New Dictionary(Of eMasterData, eKategorie) From {
+        {eMasterData.Species_AmphibienReptilien, eKategorie.Amphibien_Reptilien}, {eMasterData.Species_Fische, eKategorie.Fische},
+        {eMasterData.Species_Pflanzen, eKategorie.Pflanzen}, {eMasterData.Species_Pilze, eKategorie.Pilze},
+        {eMasterData.Species_Saeugetiere, eKategorie.Saeugetiere}, {eMasterData.Species_Voegel, eKategorie.Voegel},
+        {eMasterData.Species_Wirbellose, eKategorie.Wirbellose}}
+    ''' <summary>Type → "name|table|columns|tblDaten column"; the key is the first column. A type not listed shows no table.</summary>
+    Private Shared ReadOnly Tabellen As New Dictionary(Of eMasterData, String) From {
+        {eMasterData.Art, cArt}, {eMasterData.Arten, cArt}, {eMasterData.ArtListe, cArt}, {eMasterData.Gattung, cArt}, {eMasterData.Artenbaum, cArt},
+        {eMasterData.SpeciesTree, cArt}, {eMasterData.FaunaFloraTree, cArt}, {eMasterData.Species_AlleArten, cArt}, {eMasterData.STAArten, cArt},
+        {eMasterData.Species_AmphibienReptilien, cArt}, {eMasterData.Species_Fische, cArt}, {eMasterData.Species_Pflanzen, cArt}, {eMasterData.Species_Pilze, cArt},
+        {eMasterData.Species_Saeugetiere, cArt}, {eMasterData.Species_Voegel, cArt}, {eMasterData.Species_Wirbellose, cArt},
+        {eMasterData.Beobachter, "Beobachter|tblBeobachter|GUID_Beobachter, Beobachter, Bemerkung, GUID_Region|GUID_Beobachter"},
+        {eMasterData.Ort, cOrt}, {eMasterData.CityOrLand, cOrt}, {eMasterData.GeoEntity, cOrt},
+        {eMasterData.Regions, "Regionen|tblRegionen|GUID_Region, Region, ID_Regiontyp|"},
+        {eMasterData.Spezielle_Arten_Gruppen, cSpezielle}, {eMasterData.SpeciesGroupsSpecial, cSpezielle},
+        {eMasterData.SpeciesGroups, "Artengruppen|tblArtengruppen|ID_Gruppe, Artengruppe, ID_Kategorie|"},
+        {eMasterData.Ortstypen, "Ortstypen|tblOrtstypen|ID_Ortstyp, Ortstyp|"},
+        {eMasterData.Literature, cQuellen}, {eMasterData.Sources, cQuellen},
+        {eMasterData.Herkunft, "Herkunft|tblHerkunft|GUID_Herkunft, Herkunft|GUID_Herkunft"},
+        {eMasterData.Atlas, "Atlanten|tblAtlas|GUID_Atlas, Atlas|"},
+        {eMasterData.Sammlungen, "Sammlungen|tblSammlungen|GUID_Sammlung, Sammlung|"},
+        {eMasterData.Age, "Alter|tblStadien|ID_Stadium, Stadium, ID_Kategorie|ID_Stadium"},
+        {eMasterData.BiotopTypen, cBiotope}, {eMasterData.BiotopTypenRingserien, cBiotope},
+        {eMasterData.DatenbankHerkunft, "Datenbankherkunft|tblDBHerkunft|ID_DBHerkunft, DBHerkunft|ID_DB_Herkunft"},
+        {eMasterData.Units, "Einheiten|tblEinheiten|ID_Einheit, Einheit|"},
+        {eMasterData.FFH_BewertungsKriterienArt, "FFH-Bewertungsmerkmale (Arten)|tblFFHKBSArt|ID_KBSArt, ID_Art, Bezeichnung|"},
+        {eMasterData.FFH_BewertungsKriterienLrt, "FFH-Bewertungsmerkmale (LRT)|tblFFHKBSLRT|ID_KBSLRT, ID_LRT, KBSLRTGruppe, Bezeichnung|"},
+        {eMasterData.FFH_Lrt, "FFH-LRT|tblFFHLRT|ID_LRT, CodeFFH, Bezeichnung, Titel|"},
+        {eMasterData.Gewaesser, "Gewässer|tblGewaesser|ID_Gewaesser, Gewaesser|"},
+        {eMasterData.Habitate, "Habitate|tblHabitate|ID_Habitat, Habitat|"},
+        {eMasterData.MapService, "Kartendienste (WMS)|tblKartendiensteWMS|ID_Kartendienst, Kartendienst, URL|"},
+        {eMasterData.MapServiceWMTS, "Kartendienste (WMTS)|tblKartendiensteWMTS|ID_Kartendienst, Kartendienst, URL|"},
+        {eMasterData.Nachweistypen, "Nachweistypen|tblNachweistypen|ID_Nachweistyp, Nachweistyp, ID_Kategorie|ID_Nachweis"},
+        {eMasterData.Ortsdetail, "Ortsdetails|tblOrtsdetails|ID_UF, Ortsdetail|"},
+        {eMasterData.Ortsdetail_Referenz, "Ortsdetail-Referenzen|tblOrtsdetailReferenzen|ID_Referenz, ID_UF, Wert|"},
+        {eMasterData.Qualitaet, "Qualität|tblQualitaeten|ID_Qualitaet, Qualitaet|"},
+        {eMasterData.QuartierTypen, "Quartiertypen|tblQuartiertypen|ID_Quartiertyp, Quartiertyp|ID_Quartiertyp"},
+        {eMasterData.Reproduction, "Reproduktion|tblReproduktion|ID_Reproduktion, Reproduktion, ID_Kategorie|ID_Reproduktion"},
+        {eMasterData.Toleranz, "Toleranz|tblToleranzen|ID_Toleranz, Toleranz|"},
+        {eMasterData.BehaviourState, "Verhalten/Zustand|tblVerhalten|ID_Verhalten, Verhalten, ID_Kategorie|ID_Verhalten"},
+        {eMasterData.Annotations, "Zusatzfelder|tblZusatzfelder|ID_UF, Zusatzfeld|"},
+        {eMasterData.Annotation_Referenz, "Zusatzfeld-Referenzen|tblUserRefList|ID_URef, ItemValue|"},
+        {eMasterData.User, cBenutzer}, {eMasterData.Benutzer, cBenutzer},
+        {eMasterData.WorkTask, "Arbeitsaufträge|tblWorkerItems|GUID_WorkerItem, ID_WorkerTyp, FileName, DateCreated, ID_Status|"},
+        {eMasterData.BeringungszentralenBatBase, "Beringungszentralen|tblBeringungszentralen|ID_Beringungszentrale, Beringungszentrale|"},
+        {eMasterData.RingfarbenBatBase, "Ringfarben|tblRingfarben|ID_Ringfarbe, Ringfarbe|"}}
 
     ''' <summary>Chooses the master data (ID: a species category for species lists; TypeWhereClause limits the rows).</summary>
     Public Sub SetType(nType As eMasterData, ID As Integer, TypeWhereClause As String, Reload As Boolean)
@@ -131,38 +180,14 @@ Public Class ctlMasterData
         FilterText = ""
         _SQLText.Visible = nType = eMasterData.SQLEditor OrElse nType = eMasterData.CustomSql
         _SQLRun.Visible = _SQLText.Visible
-        Const cArt = "ID_Art, ID_Kategorie, Art_Deutsch, Art_Wissenschaftlich"
-        Select Case nType
-            Case eMasterData.Art, eMasterData.Arten, eMasterData.ArtListe, eMasterData.Gattung, eMasterData.Artenbaum, eMasterData.SpeciesTree,
-                 eMasterData.FaunaFloraTree, eMasterData.Species_AlleArten
-                _Data = Info("Arten", "tblArten", "ID_Art", cArt, "ID_Art")
-            Case eMasterData.Species_AmphibienReptilien To eMasterData.Species_Wirbellose
-                _Data = Info("Arten", "tblArten", "ID_Art", cArt, "ID_Art")
-                Dim kat As New Dictionary(Of eMasterData, eKategorie) From {
-                    {eMasterData.Species_AmphibienReptilien, eKategorie.Amphibien_Reptilien}, {eMasterData.Species_Fische, eKategorie.Fische},
-                    {eMasterData.Species_Pflanzen, eKategorie.Pflanzen}, {eMasterData.Species_Pilze, eKategorie.Pilze},
-                    {eMasterData.Species_Saeugetiere, eKategorie.Saeugetiere}, {eMasterData.Species_Voegel, eKategorie.Voegel},
-                    {eMasterData.Species_Wirbellose, eKategorie.Wirbellose}}
-                _ID_Kategorie = kat(nType)
-            Case eMasterData.Beobachter
-                _Data = Info("Beobachter", "tblBeobachter", "GUID_Beobachter", "GUID_Beobachter, Beobachter, Bemerkung, GUID_Region", "GUID_Beobachter")
-            Case eMasterData.Ort, eMasterData.CityOrLand
-                _Data = Info("Orte", "tblGeometrie", "GUID_Ort", "GUID_Ort, Ortsbezeichnung, ID_Ortstyp, ID_Geometrietyp, xWGS84, yWGS84, Bemerkung", "GUID_Ort")
-            Case eMasterData.Regions
-                _Data = Info("Regionen", "tblRegionen", "GUID_Region", "GUID_Region, Region, ID_Regiontyp", "")
-            Case eMasterData.Spezielle_Arten_Gruppen, eMasterData.SpeciesGroupsSpecial
-                _Data = Info("Spezielle Artengruppen", "tblSpezielleArtengruppen", "ID_SpezielleGruppe", "ID_SpezielleGruppe, Artengruppe, ID_Kategorie", "")
-            Case eMasterData.SpeciesGroups
-                _Data = Info("Artengruppen", "tblArtengruppen", "ID_Gruppe", "ID_Gruppe, Artengruppe, ID_Kategorie", "")
-            Case eMasterData.Ortstypen
-                _Data = Info("Ortstypen", "tblOrtstypen", "ID_Ortstyp", "ID_Ortstyp, Ortstyp", "")
-            Case eMasterData.Literature, eMasterData.Sources
-                _Data = Info("Literatur", "tblQuellen", "GUID_Quelle", "GUID_Quelle, Quelle", "")
-            Case eMasterData.Herkunft
-                _Data = Info("Herkunft", "tblHerkunft", "GUID_Herkunft", "GUID_Herkunft, Herkunft", "GUID_Herkunft")
-            Case Else
-                _Data = Nothing
-        End Select
+        Dim t As String = Nothing
+        _Data = Nothing
+        If Tabellen.TryGetValue(nType, t) Then
+            Dim f = t.Split("|"c)
+            _Data = New clsMasterDataInfo With {.MasterDataNameEx = f(0), .TableName = f(1), .KeyColumn = f(2).Split(","c)(0), .Columns = f(2), .DatenColumn = f(3)}
+        End If
+        Dim k As eKategorie
+        If Kategorien.TryGetValue(nType, k) Then _ID_Kategorie = k
         If Reload Then RefreshGrid(True, False)
     End Sub
 
@@ -232,7 +257,8 @@ Public Class ctlMasterData
                 RaiseEvent ItemDeleted(If(isGuid, k.ToString, ""), If(isGuid, 0, CInt(k)))
                 Continue For
             End If
-            Dim cols = dt.Columns.Cast(Of DataColumn).Where(Function(c) c.ColumnName <> key).ToList
+            ' a new row leaves its empty cells to the table's defaults
+            Dim cols = dt.Columns.Cast(Of DataColumn).Where(Function(c) c.ColumnName <> key AndAlso Not (r.RowState = DataRowState.Added AndAlso IsDBNull(r(c.ColumnName)))).ToList
             Dim args = cols.Select(Function(c) r(c.ColumnName)).ToList
             If r.RowState = DataRowState.Added Then
                 Dim k As Object = If(isGuid, CObj(NewGUID()), CObj(CInt(If(GetValue(Application, "SELECT MAX(" & key & ") FROM " & _Data.TableName), 0)) + 1))

@@ -37,15 +37,12 @@ Public Class StammdatenTests
         Return App.NetObjects.Access.GetDataTable(App.Database.OLEDBConnection, "SELECT Art_Deutsch FROM tblArten WHERE ID_Kategorie = 4", Nothing).Rows.Cast(Of DataRow).Select(Function(r) CStr(r(0))).ToList
     End Function
 
-#End Region
-
-    <Fact>
-    Public Sub NeueArtInDenStammdaten_StehtInDerArtenauswahlDerEingabe()
-        P.Hauptfenster.ShowStammdaten(eMasterData.Species_Voegel, 0, "")
+    ''' <summary>«Neuer Eintrag» in the master data shown, the values (column=value) typed in, stored with «Änderungen speichern».</summary>
+    Private Sub NeuerEintrag(ParamArray Werte As String())
         Dim Stammdaten = P.Rufe("get__Stammdaten")
         Dim Grid = CType(Feld(Stammdaten, "_Grid"), DataGridView)
         P.Klicke(3102) ' Neuer Eintrag: an empty row to type in
-        For Each Wert In {"ID_Kategorie=4", "Art_Deutsch=Testsänger", "Art_Wissenschaftlich=Sylvia probatoria"}
+        For Each Wert In Werte
             Grid.CurrentCell = Grid.CurrentRow.Cells(Wert.Split("="c)(0))
             Grid.BeginEdit(True)
             Grid.EditingControl.Text = Wert.Split("="c)(1)
@@ -56,6 +53,14 @@ Public Class StammdatenTests
         Dim Menue = CType(Feld(Stammdaten, "__Menu"), ContextMenuStrip)
         ' (Mono's PerformClick raises only the item's Click: the strip's click event is raised as a mouse click does)
         GetType(ToolStrip).GetMethod("OnItemClicked", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(Menue, {New ToolStripItemClickedEventArgs(Menue.Items(0))})
+    End Sub
+
+#End Region
+
+    <Fact>
+    Public Sub NeueArtInDenStammdaten_StehtInDerArtenauswahlDerEingabe()
+        P.Hauptfenster.ShowStammdaten(eMasterData.Species_Voegel, 0, "")
+        NeuerEintrag("ID_Kategorie=4", "Art_Deutsch=Testsänger", "Art_Wissenschaftlich=Sylvia probatoria")
 
         P.Rufe("Eingabe_New", CInt(eKategorie.Voegel), 0, 0)
         Dim Eingabe As Object = P.Rufe("get__Eingabe")
@@ -191,12 +196,25 @@ Public Class StammdatenTests
     End Sub
 
     <Fact>
-    Public Sub StammdatenTypenDerNavigation_ZeigenIhreTabelle()
-        For Each Typ In {eMasterData.Beobachter, eMasterData.SpeciesGroups, eMasterData.SpeciesGroupsSpecial, eMasterData.Ortstypen, eMasterData.Literature, eMasterData.Herkunft}
-            P.Hauptfenster.ShowStammdaten(Typ, 0, "")
+    Public Sub StammdatenDerNavigation_ZeigenIhreZeilen_NeueEintraegeWerdenGespeichert()
+        Dim App = P.Hauptfenster.Application
+        Dim Anzahl = Function(Tabelle As String) CInt(App.NetObjects.Access.DCount(App.Database.OLEDBConnection, "*", Tabelle, "", 0, Nothing, True))
+        Dim Panel = CType(Feld(P.Rufe("get_NavBarControlEx"), "_ModuleControls"), IDictionary)(NORNERIO.MultiBaseCS.UserControls.ShortcutBar.eModule.Stammdaten)
+        ' each entry of the navigation bar's «Weitere Stammdaten» and «Stammdaten BatBase» lists the rows of its table
+        For Each Eintrag As DevExpress.Utils.Menu.DXMenuItem In CType(Feld(Panel, "_mnuWeitereStammdaten"), DevExpress.Utils.Menu.DXPopupMenu).Items.Concat(CType(Feld(Panel, "_mnuBatBase"), DevExpress.Utils.Menu.DXPopupMenu).Items)
+            Eintrag.GenerateClickEvent()
+            System.Windows.Forms.Application.DoEvents()
             Dim Stammdaten As Object = P.Rufe("get__Stammdaten")
-            Assert.True(CBool(Stammdaten.IsGridVisible), Typ.ToString)
-            Assert.True(CInt(Stammdaten.NumColumns) >= 2, Typ.ToString)
+            If CType(Stammdaten.Type, eMasterData) = eMasterData.CustomSql Then Continue For ' the SQL editor, no table
+            Assert.True(CBool(Stammdaten.IsGridVisible), Eintrag.Caption)
+            Assert.Equal(Anzahl(CStr(Stammdaten.Data.TableName)), CInt(Stammdaten.NumRows))
+        Next
+        For Each Typ In {eMasterData.Nachweistypen, eMasterData.Units}
+            P.Hauptfenster.ShowStammdaten(Typ, 0, "")
+            Dim Daten As Object = CObj(P.Rufe("get__Stammdaten")).Data
+            Dim Tabelle = CStr(Daten.TableName), Vorher = Anzahl(Tabelle)
+            NeuerEintrag(CStr(Daten.Columns).Split(","c)(1).Trim & "=Testeintrag") ' the name column
+            Assert.Equal(Vorher + 1, Anzahl(Tabelle))
         Next
     End Sub
 
