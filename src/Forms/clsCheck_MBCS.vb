@@ -74,6 +74,8 @@ Namespace Global.NORNERIO.MultiBaseCS.BaseClasses
                     Dim ArtenDatei = ReadSQLiteTable(FileName, "tblArten")
                     If ArtenDatei.Columns.Contains("ID_Art") Then Arten = New HashSet(Of String)(ArtenDatei.Rows.Cast(Of DataRow).Select(Function(r) r("ID_Art").ToString))
                 End If
+                ' the recycle bin (Flag_Deleted = 1) is not checked
+                If Daten.Columns.Contains("Flag_Deleted") Then Daten.Select("Flag_Deleted = 1").ToList.ForEach(AddressOf Daten.Rows.Remove)
             Catch ex As Exception
                 _App.AddErrorLog(ex.Message, "MultiBaseCS", "clsCheck_MBCS", "Do_CheckData", 0, 0, "", False)
                 Return False

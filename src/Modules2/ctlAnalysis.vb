@@ -133,8 +133,8 @@ Namespace Global.NORNERIO.MultiBaseCS.Forms
             LastErrorMsg = ""
             _HasFFH = False
             Try
-                Dim Quelle = clsModulDaten.Tabelle(_App, 0, "SELECT d.GUID_Daten, d.ID_Art, d.Datum, d.Anzahl, d.GUID_Ort, d.MTB, d.MTBQ, d.Raster, g.Ortsbezeichnung FROM tblDaten d " &
-                                                   "LEFT JOIN tblGeometrie g ON g.GUID_Ort = d.GUID_Ort" & If(IsBatBase, " WHERE d.ID_AddIn = @p0", ""),
+                Dim Quelle = clsModulDaten.Tabelle(_App, 0, "SELECT d.GUID_Daten, a.Art_Deutsch AS Art, d.Datum, d.Anzahl, d.GUID_Ort, d.MTB, d.MTBQ, d.Raster, g.Ortsbezeichnung FROM tblDaten d " &
+                                                   "LEFT JOIN tblGeometrie g ON g.GUID_Ort = d.GUID_Ort LEFT JOIN tblArten a ON a.ID_Art = d.ID_Art WHERE d.Flag_Deleted = 0" & If(IsBatBase, " AND d.ID_AddIn = @p0", ""),
                                                    If(IsBatBase, New Object() {CInt(eAddInType.BatBase)}, New Object() {}))
                 Dim Menge As HashSet(Of String) = If(GUIDs Is Nothing OrElse GUIDs.GUIDs Is Nothing OrElse GUIDs.GUIDs.Count = 0, Nothing,
                                                      New HashSet(Of String)(GUIDs.GUIDs, StringComparer.OrdinalIgnoreCase))
@@ -159,15 +159,15 @@ Namespace Global.NORNERIO.MultiBaseCS.Forms
                 ElseIf N.Contains("ort") OrElse N.Contains("flaeche") OrElse N.Contains("region") OrElse N.Contains("gebiet") Then
                     Kopf = "Ort" : Schluessel = Function(r) Convert.ToString(r("Ortsbezeichnung"))
                 Else
-                    Kopf = "ID_Art" : Schluessel = Function(r) Convert.ToString(r("ID_Art"))
+                    Kopf = "Art" : Schluessel = Function(r) Convert.ToString(r("Art"))
                 End If
                 Dim Dt As New DataTable
                 Dt.Columns.Add(Kopf)
                 Dt.Columns.Add("Beobachtungen", GetType(Integer))
                 Dt.Columns.Add("Individuen", GetType(Long))
                 Dt.Columns.Add("ErsterFund", GetType(Date))
-                If Kopf <> "ID_Art" OrElse GroupListFields.LetzterFund Then Dt.Columns.Add("LetzterFund", GetType(Date))
-                If Kopf <> "ID_Art" OrElse GroupListFields.Nachweisjahre Then Dt.Columns.Add("Nachweisjahre")
+                If Kopf <> "Art" OrElse GroupListFields.LetzterFund Then Dt.Columns.Add("LetzterFund", GetType(Date))
+                If Kopf <> "Art" OrElse GroupListFields.Nachweisjahre Then Dt.Columns.Add("Nachweisjahre")
                 Dt.Columns.Add("_Daten")
                 Dt.Columns.Add("_Orte")
                 For Each Gruppe In Zeilen.GroupBy(Schluessel).OrderBy(Function(g) g.Key)

@@ -109,7 +109,7 @@ Namespace Global.NORNERIO.MultiBaseCS.Forms.BatBase.DevEx
         End Sub
 
         Private Function MarkierteKarten() As IEnumerable(Of DataRow)
-            Return clsModulDaten.Tabelle(_App, 0, "SELECT GUID_Daten, GUID_Ort, ID_Art, Datum, Anzahl, Ringnummer, Flag_Wiederfund, Bemerkung FROM tblDaten WHERE GUID_Daten IN (" &
+            Return clsModulDaten.Tabelle(_App, 0, "SELECT GUID_Daten, GUID_Ort, (SELECT Art_Deutsch FROM tblArten WHERE tblArten.ID_Art = tblDaten.ID_Art) AS Art, Datum, Anzahl, Ringnummer, Flag_Wiederfund, Bemerkung FROM tblDaten WHERE GUID_Daten IN (" &
                                          String.Join(", ", Enumerable.Range(0, Math.Max(1, _Karten.Count)).Select(Function(i) "@p" & i)) & ")",
                                          If(_Karten.Count = 0, New Object() {""}, _Karten.Cast(Of Object).ToArray())).Rows.Cast(Of DataRow)
         End Function
@@ -124,7 +124,7 @@ Namespace Global.NORNERIO.MultiBaseCS.Forms.BatBase.DevEx
             If String.IsNullOrEmpty(FileName) Then FileName = Dateiwahl(True, "Adobe PDF|*.pdf", "Karten.pdf")
             If FileName = "" Then Return False
             UserControls.clsPdfText.Schreibe(FileName, "Markierte Karten", MarkierteKarten().Select(Function(r) {If(IstWiederfund(r), "Wiederfundkarte", "Beringungskarte"), Verlauf({r}).Trim,
-                                "Art: " & Convert.ToString(r("ID_Art")) & "   Anzahl: " & Convert.ToString(r("Anzahl")), "Bemerkung: " & Convert.ToString(r("Bemerkung"))}), 1)
+                                "Art: " & Convert.ToString(r("Art")) & "   Anzahl: " & Convert.ToString(r("Anzahl")), "Bemerkung: " & Convert.ToString(r("Bemerkung"))}), 1)
             Return True
         End Function
 

@@ -32,7 +32,7 @@ Namespace Global.NORNERIO.MultiBaseCS.UserControls
         Public Sub AddArt()
             Dim ID_Art As Integer
             If Not Integer.TryParse(InputBox("ID der Art:", "Etiketten einer Art"), ID_Art) Then Return
-            For Each R As DataRow In clsModulDaten.Tabelle(_App, 1000, "SELECT GUID_Daten FROM tblDaten WHERE ID_Art = @p0 ORDER BY Datum", ID_Art).Rows
+            For Each R As DataRow In clsModulDaten.Tabelle(_App, 1000, "SELECT GUID_Daten FROM tblDaten WHERE ID_Art = @p0 AND Flag_Deleted = 0 ORDER BY Datum", ID_Art).Rows
                 If Not _GUIDs.Contains(CStr(R(0))) Then _GUIDs.Add(CStr(R(0)))
             Next
             RefreshGrid()
@@ -87,8 +87,8 @@ Namespace Global.NORNERIO.MultiBaseCS.UserControls
         Public Sub RefreshGrid()
             Dim Dt As New DataTable
             If _GUIDs.Count > 0 Then
-                Dt = clsModulDaten.Tabelle(_App, 0, "SELECT d.GUID_Daten, d.ID_Art, d.Datum, d.Anzahl, g.Ortsbezeichnung, d.Bemerkung FROM tblDaten d " &
-                                           "LEFT JOIN tblGeometrie g ON g.GUID_Ort = d.GUID_Ort WHERE d.GUID_Daten IN (" &
+                Dt = clsModulDaten.Tabelle(_App, 0, "SELECT d.GUID_Daten, a.Art_Deutsch AS Art, d.Datum, d.Anzahl, g.Ortsbezeichnung, d.Bemerkung FROM tblDaten d " &
+                                           "LEFT JOIN tblGeometrie g ON g.GUID_Ort = d.GUID_Ort LEFT JOIN tblArten a ON a.ID_Art = d.ID_Art WHERE d.Flag_Deleted = 0 AND d.GUID_Daten IN (" &
                                            String.Join(", ", Enumerable.Range(0, _GUIDs.Count).Select(Function(i) "@p" & i)) & ")", _GUIDs.Cast(Of Object).ToArray())
             End If
             If Dt.Columns.Count = 0 AndAlso _Leere > 0 Then Dt.Columns.Add("GUID_Daten") : Dt.Columns.Add("Bemerkung")

@@ -43,7 +43,7 @@ Namespace Global.NORNERIO.MultiBaseCS.Forms.DevEx
 
         Private Shared ReadOnly cSpalten() As String = {"ID_Art", "ID_LRT", "GUID_Ort", "Jahr", "Bewertung", "Bemerkung"}
         Private WithEvents _Seiten As New ctlFFHMonitoringArten With {.Dock = DockStyle.Fill}
-        Private ReadOnly _Bewertungen As New DataGridView With {.Dock = DockStyle.Fill, .AllowUserToDeleteRows = True}
+        Private _Bewertungen As New DataGridView With {.Dock = DockStyle.Fill, .AllowUserToDeleteRows = True}
         Private ReadOnly _Uebersicht As New DataGridView With {.Dock = DockStyle.Fill, .ReadOnly = True, .AllowUserToAddRows = False}
         Private ReadOnly _Beobachtungen As New DataGridView With {.Dock = DockStyle.Fill, .ReadOnly = True, .AllowUserToAddRows = False,
                                                                     .SelectionMode = DataGridViewSelectionMode.FullRowSelect, .ContextMenuStrip = New ContextMenuStrip}
@@ -181,6 +181,10 @@ Namespace Global.NORNERIO.MultiBaseCS.Forms.DevEx
                         Dt.Columns(Feld).DefaultValue = Kontext()
                         Dt.Columns(If(IsLRT, "ID_Art", "ID_LRT")).DefaultValue = 0
                     End If
+                    ' a new grid for each load: Mono's grid keeps a stale new-row state once rows were added to its table, and then hides stored rows
+                    _Bewertungen.Dispose()
+                    _Bewertungen = New DataGridView With {.Dock = DockStyle.Fill, .AllowUserToDeleteRows = True}
+                    _Seiten.TabPages(0).Controls.Add(_Bewertungen)
                     _Bewertungen.DataSource = Dt
                     IsWriteProtected = _IsWriteProtected
                     RaiseEvent BewertungenLoaded()
@@ -285,22 +289,22 @@ Namespace Global.NORNERIO.MultiBaseCS.Forms.DevEx
 
         ''' <summary>One entry per site: shows the observations there.</summary>
         Public Function KartenMenue() As DXPopupMenu
-            Return OrtsMenue("Beobachtungen an ", ctlFFHMonitoringArten.ePages_FFHMonitoring.Uebersicht, _Beobachtungen)
+            Return OrtsMenue("Beobachtungen an ", ctlFFHMonitoringArten.ePages_FFHMonitoring.Uebersicht, Function() _Beobachtungen)
         End Function
 
         ''' <summary>One entry per site: shows its ratings for editing.</summary>
         Public Function BearbeitenMenue() As DXPopupMenu
-            Return OrtsMenue("Bewertungen von ", ctlFFHMonitoringArten.ePages_FFHMonitoring.Eingabe, _Bewertungen)
+            Return OrtsMenue("Bewertungen von ", ctlFFHMonitoringArten.ePages_FFHMonitoring.Eingabe, Function() _Bewertungen)
         End Function
 
-        Private Function OrtsMenue(Text As String, Seite As ctlFFHMonitoringArten.ePages_FFHMonitoring, Ziel As DataGridView) As DXPopupMenu
+        Private Function OrtsMenue(Text As String, Seite As ctlFFHMonitoringArten.ePages_FFHMonitoring, Ziel As Func(Of DataGridView)) As DXPopupMenu
             Dim Menue As New DXPopupMenu
             If Kontext() = 0 Then Return Menue
             For Each Ort In Orte()
                 Dim GUID_Ort = Ort.Item1
                 Menue.Items.Add(New DXMenuItem(Text & Ort.Item2, Sub()
                                                                      SelectedPage = Seite
-                                                                     Dim Dt = TryCast(Ziel.DataSource, DataTable)
+                                                                     Dim Dt = TryCast(Ziel().DataSource, DataTable)
                                                                      If Dt IsNot Nothing Then Dt.DefaultView.RowFilter = "GUID_Ort = '" & GUID_Ort.Replace("'", "''") & "'"
                                                                  End Sub))
             Next

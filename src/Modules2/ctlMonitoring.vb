@@ -22,8 +22,11 @@ Namespace Global.NORNERIO.MultiBaseCS.Forms
         ''' <summary>Detail page shown (Monitoring.eDetailModus value).</summary>
         Public Property DetailModusInt As Integer
 
+        ' every kind chosen for new records so far: a record of another kind leaves the earlier ones in the list
+        Private ReadOnly _Arten As New List(Of Integer)
+
         Protected Overrides Function AddIns() As Integer()
-            Return {CInt(AddInType), CInt(_ID_AddIn)}.Distinct().ToArray()
+            Return {CInt(AddInType), CInt(_ID_AddIn)}.Concat(_Arten).Distinct().ToArray()
         End Function
 
         Public Overloads Sub Navigate(Richtung As clsEnums.eNavigation, AddIn As clsEnums.eAddInType)
@@ -48,6 +51,7 @@ Namespace Global.NORNERIO.MultiBaseCS.Forms
             End Get
             Set(value As clsEnums.eAddInType)
                 _AddInType = value
+                _Arten.Add(value)
                 Lade("")
             End Set
         End Property

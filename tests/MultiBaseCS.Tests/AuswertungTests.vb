@@ -34,10 +34,10 @@ Public Class AuswertungTests
         Return CType(GetType(Global.MultiBaseCS.frmRibbon).GetProperty("NavBarControlEx", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(P.Hauptfenster), Global.MultiBaseCS.DevEx.NavBar).SelectedPage
     End Function
 
-    Private Function Beobachtung(ID_Art As Integer, Datum As Date, Anzahl As Integer, Optional ID_AddIn As Integer = 0, Optional GUID_Ort As String = Nothing) As String
+    Private Function Beobachtung(ID_Art As Integer, Datum As Date, Anzahl As Integer, Optional ID_AddIn As Integer = 0, Optional GUID_Ort As String = Nothing, Optional Papierkorb As Integer = 0) As String
         Dim G = NeueGUID()
-        Sql("INSERT INTO tblDaten (GUID_Daten, ID_Art, Datum, Jahr, Anzahl, ID_AddIn, GUID_Ort, Flag_Deleted) VALUES (@p0, @p1, @p2, @p3, @p4, @p5, @p6, 0)",
-            G, ID_Art, Datum, Datum.Year, Anzahl, ID_AddIn, If(GUID_Ort, CObj(DBNull.Value)))
+        Sql("INSERT INTO tblDaten (GUID_Daten, ID_Art, Datum, Jahr, Anzahl, ID_AddIn, GUID_Ort, Flag_Deleted) VALUES (@p0, @p1, @p2, @p3, @p4, @p5, @p6, @p7)",
+            G, ID_Art, Datum, Datum.Year, Anzahl, ID_AddIn, If(GUID_Ort, CObj(DBNull.Value)), Papierkorb)
         Return G
     End Function
 
@@ -98,6 +98,15 @@ Public Class AuswertungTests
         Raster.ContextMenuStrip.Items.Cast(Of ToolStripItem).Single(Function(i) i.Text = "Beobachtungen anzeigen").PerformClick()
         Assert.Equal(eModule.Datensaetze_Kategorien, Seite())
         Assert.Equal(3, CInt(CType(P.Rufe("get__Liste"), Object).FilterItems.Count))
+    End Sub
+
+    <Fact>
+    Public Sub Auswertung_GruppierteArtenliste_NenntDieArt_UndZaehltDenPapierkorbNicht()
+        Beobachtung(104, New Date(1977, 4, 1), 2)
+        Dim Geloescht = Beobachtung(104, New Date(1977, 4, 2), 10, Papierkorb:=1)
+        Dim Zauneidechse = Auswertung(6002).Select("Art = 'Zauneidechse'").Single() ' Gruppierte Artenliste
+        Assert.Equal(CLng(Wert("SELECT COUNT(*) FROM tblDaten WHERE ID_Art = 104 AND Flag_Deleted = 0")), CLng(Zauneidechse("Beobachtungen")))
+        Assert.DoesNotContain(Geloescht, CStr(Zauneidechse("_Daten")))
     End Sub
 
     <Fact>
@@ -165,6 +174,13 @@ Public Class AuswertungTests
         End Try
         Assert.Equal(3, CType(Analyse.ErrorsTable, DataTable).Select("GUID_Daten = '" & Fehlerhaft & "'").Length)
         Assert.Equal("Datenbank prüfen: Dateiname: " & Path.GetFileName(Kopie), CStr(Analyse.Title))
+    End Sub
+
+    <Fact>
+    Public Sub Datenpruefung_PrueftDenPapierkorbNicht()
+        Dim Geloescht = Beobachtung(99998, Date.Today.AddDays(30), -2, Papierkorb:=1)
+        P.Klicke(6061) ' Beobachtungen prüfen
+        Assert.Empty(CType(CObj(P.Rufe("get__Auswertungen")).ErrorsTable, DataTable).Select("GUID_Daten = '" & Geloescht & "'"))
     End Sub
 
     <Fact>
@@ -237,6 +253,27 @@ Public Class AuswertungTests
     End Sub
 
     <Fact>
+    Public Sub FFH_ArtWiederGewaehlt_ZeigtJedeGespeicherteBewertung()
+        P.Klicke(eMenus.FFH_Monitoring)
+        P.Klicke(9609) ' Arten (EHZ)
+        P.Klicke(9621)
+        Dim FFH As Object = P.Rufe("get__FFHMonitoring")
+        Dim Arten = Feld(Of Object)(FFH, "_Arten")
+        Arten.WaehleID(304) ' Fischotter, not yet rated
+        Dim UG = Ort("Otterbach")
+        For Each Jahr In {2022, 2023}
+            Dim Dt = CType(Feld(Of DataGridView)(FFH, "_Bewertungen").DataSource, DataTable)
+            Dim R = Dt.NewRow()
+            R("GUID_Ort") = UG : R("Jahr") = Jahr : R("Bewertung") = Jahr - 2021
+            Dt.Rows.Add(R)
+        Next
+        P.Klicke(9604) ' speichern
+        ' another species and back: both stored ratings are shown
+        Arten.WaehleID(302) : Arten.WaehleID(304)
+        Assert.Equal(2, Feld(Of DataGridView)(FFH, "_Bewertungen").Rows.Cast(Of DataGridViewRow).Count(Function(z) Not z.IsNewRow AndAlso CStr(z.Cells("GUID_Ort").Value) = UG))
+    End Sub
+
+    <Fact>
     Public Sub Diagramm_ReihenFarbeUndSichtbarkeitAusDemMenueband()
         Beobachtung(105, New Date(1975, 8, 1), 40)
         Auswertung(6003)
@@ -304,6 +341,17 @@ Public Class AuswertungTests
         P.Rufe("ShowAddIn", G, eAddInType.Wolf)
         Assert.Equal(eModule.MonitoringWolf, Seite())
         Assert.Equal("Rüde am Waldrand", CStr(Aktuell(Wolf)("Bemerkung")))
+    End Sub
+
+    <Fact>
+    Public Sub Wolf_BeobachtungEinerZweitenArt_LaesstDieErsteInDerListe()
+        P.Klicke(eMenus.MonitoringWolf)
+        P.Klicke(eMenuConstants.Beobachtung_Wolf_Eingabe)
+        Dim Wolf As Object = P.Rufe("get__MonitoringWolf")
+        Dim Erste = CStr(Aktuell(Wolf)("GUID_Daten"))
+        P.Klicke(9041) ' speichern
+        P.Klicke(eMenuConstants.Beobachtung_Lynx_Eingabe)
+        Assert.Contains(Erste, Tabelle(Wolf).Rows.Cast(Of DataRow).Select(Function(r) CStr(r("GUID_Daten"))))
     End Sub
 
     <Fact>

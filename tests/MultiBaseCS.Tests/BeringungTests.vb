@@ -35,12 +35,12 @@ Public Class BeringungTests
     End Function
 
     ''' <summary>A stored record of tblDaten (ring "" = a plain observation); returns its GUID.</summary>
-    Private Function Datensatz(ID_AddIn As Integer, Ringnummer As String, Wiederfund As Integer, Datum As Date) As String
+    Private Function Datensatz(ID_AddIn As Integer, Ringnummer As String, Wiederfund As Integer, Datum As Date, Optional Papierkorb As Integer = 0) As String
         Dim App = P.Hauptfenster.Application
         Dim sGUID As String = "{" & Guid.NewGuid.ToString.ToUpperInvariant & "}"
         App.NetObjects.Access.ExecuteNonQuery(App.Database.OLEDBConnection,
-            "INSERT INTO tblDaten (GUID_Daten, ID_AddIn, ID_Art, Datum, Jahr, Anzahl, Ringnummer, Flag_Wiederfund, Flag_Deleted) VALUES (@p0, @p1, @p2, @p3, 2026, 1, @p4, @p5, 0)",
-            clsAccess.Parameter({sGUID, ID_AddIn, Art(), Datum, Ringnummer, Wiederfund}), Nothing, 0)
+            "INSERT INTO tblDaten (GUID_Daten, ID_AddIn, ID_Art, Datum, Jahr, Anzahl, Ringnummer, Flag_Wiederfund, Flag_Deleted) VALUES (@p0, @p1, @p2, @p3, 2026, 1, @p4, @p5, @p6)",
+            clsAccess.Parameter({sGUID, ID_AddIn, Art(), Datum, Ringnummer, Wiederfund, Papierkorb}), Nothing, 0)
         Return sGUID
     End Function
 
@@ -117,12 +117,26 @@ Public Class BeringungTests
         Try
             Assert.True(CBool(Etiketten.SaveLabels(Datei)))
             Dim Text = File.ReadAllText(Datei)
-            ' one cell per observation, holding its data
+            ' one cell per observation, holding its data; the species by name
             Assert.Equal(2, Text.Split({"<td>"}, StringSplitOptions.None).Length - 1)
-            Assert.Equal(2, Text.Split({"<td>ID_Art: " & Art() & "<br>Datum: 2026-05-0"}, StringSplitOptions.None).Length - 1)
+            Dim Name = CStr(P.Hauptfenster.Application.NetObjects.Access.DLookup(P.Hauptfenster.Application.Database.OLEDBConnection, "Art_Deutsch", "tblArten", "ID_Art = " & Art(), 0, Nothing, True))
+            Assert.Equal(2, Text.Split({"<td>Art: " & Net.WebUtility.HtmlEncode(Name) & "<br>Datum: 2026-05-0"}, StringSplitOptions.None).Length - 1)
         Finally
             File.Delete(Datei)
         End Try
+    End Sub
+
+    <Fact>
+    Public Sub Etiketten_ArtHinzufuegen_LaesstDenPapierkorbAus()
+        Dim Geloescht = Datensatz(0, "", 0, New Date(2026, 6, 2), Papierkorb:=1)
+        P.Klicke(clsEnums.eMenus.Etiketten)
+        Dim Etiketten As Object = P.Rufe("get__Etiketten")
+        Etiketten.DeleteLabels(True)
+        MitDialogen(Sub() P.Klicke(7006), Sub(f) ' «Art hinzufügen»: the species id asked for
+                                                Alle(Of TextBox)(f).First.Text = CStr(Art())
+                                                DirectCast(f.AcceptButton, Button).PerformClick()
+                                            End Sub)
+        Assert.Equal(Zaehle("SELECT COUNT(*) FROM tblDaten WHERE ID_Art = @p0 AND Flag_Deleted = 0", Art()), CInt(Etiketten.Count))
     End Sub
 
     <Fact>
