@@ -361,9 +361,11 @@ Partial Public Class frmRibbon
                         With _Karte
                         End With
                     End If
-                    If _App.Version.AppType = eAppType.BirdBase Then
-                    Else
-
+                    ' The list's «In Übersichtskarte zeigen» sets both flags: its marked observations are drawn, for every
+                    ' program type; the navigation bar's «In Karte anzeigen» draws its own choice after the switch.
+                    If _RefreshFundpunkte AndAlso _DrawOnlyMarkierte Then
+                        ShowFundPunkte("Beobachtungen", ShortcutBar.eModule.Karte, eDataSourceMode.ausgewaehlteBeobachtungen, eFundpunkte.FundpunkteMarker, Color.Empty, 2, True)
+                        _DrawOnlyMarkierte = False
                     End If
                 Case ShortcutBar.eModule.WebTileKarte
                     _App?.AddApplicationLog(cRegistryName, "Select_Modul", "Do: RefreshButtons", "WebTileKarte")

@@ -113,6 +113,7 @@ Public Class MapViewer
     Public ReadOnly Property MapLayers As clsMapLayers
         Get
             Dim m As New clsMapLayers
+            If Hintergrund().HasValue Then m.Add("Hintergrundkarte", IO.Path.GetFileName(Application.Map.OverviewMap_ImageFile), True) ' the user's map picture, drawn first
             For Each l In Layers
                 m.Add(l.Key, l.Title, l.Visible)
             Next

@@ -41,8 +41,10 @@ Public Class ctlExportMap
         RaiseEvent GUIDsDatenSet()
     End Sub
 
-    Public Sub CreateMap(ZoomToData As Boolean)
-        If ZoomToData Then ZoomToExtent()
+    ''' <summary>Draws the map of the observations given (Gefiltert: ShowFundPunkte has loaded them) or of all observations of the database.</summary>
+    Public Sub CreateMap(Gefiltert As Boolean)
+        If Not Gefiltert Then Add_Beobachtungen(GetTable(Application, "SELECT GUID_Daten, ID_Daten FROM tblDaten WHERE Flag_Deleted = 0").Rows.Cast(Of DataRow).Select(Function(r) New clsBeobachtungData(CStr(r(0)), CInt(r(1)))).ToList, 0)
+        ZoomToExtent()
         Invalidate()
     End Sub
 

@@ -12,6 +12,7 @@ Public Class frmEditOrt
     Private ReadOnly numOrtstyp As New NumericUpDown With {.Maximum = 100000, .Width = 100}
     Private ReadOnly txtX As New TextBox With {.Width = 140}
     Private ReadOnly txtY As New TextBox With {.Width = 140}
+    Private ReadOnly cboRegion As New ComboBox With {.Width = 300, .DropDownStyle = ComboBoxStyle.DropDownList, .DisplayMember = "Region", .ValueMember = "GUID_Region"}
     Private ReadOnly txtBemerkung As New TextBox With {.Width = 300, .Height = 60, .Multiline = True}
     Private WithEvents btnOK As New Button With {.Text = "Speichern", .AutoSize = True}
 
@@ -22,13 +23,14 @@ Public Class frmEditOrt
         StartPosition = FormStartPosition.CenterParent
         AutoSize = True : AutoSizeMode = AutoSizeMode.GrowAndShrink
         Dim p As New TableLayoutPanel With {.ColumnCount = 2, .AutoSize = True, .Padding = New Padding(8), .Dock = DockStyle.Fill}
-        For Each item In {("Bezeichnung *", CType(txtName, Control)), ("Ortstyp", numOrtstyp), ("X (WGS84)", txtX), ("Y (WGS84)", txtY), ("Bemerkung", txtBemerkung), ("", btnOK)}
+        For Each item In {("Bezeichnung *", CType(txtName, Control)), ("Ortstyp", numOrtstyp), ("X (WGS84)", txtX), ("Y (WGS84)", txtY), ("Region", cboRegion), ("Bemerkung", txtBemerkung), ("", btnOK)}
             p.Controls.Add(New Label With {.Text = item.Item1, .AutoSize = True, .Anchor = AnchorStyles.Left})
             p.Controls.Add(item.Item2)
         Next
         Controls.Add(p)
         AcceptButton = btnOK
-        Dim dt = GetTable(app, "SELECT Ortsbezeichnung, ID_Ortstyp, xWGS84, yWGS84, Bemerkung FROM tblGeometrie WHERE GUID_Ort = @p0", GUID_Ort)
+        cboRegion.DataSource = GetTable(app, "SELECT '' AS GUID_Region, '' AS Region UNION ALL SELECT GUID_Region, Region FROM tblRegionen WHERE Flag_Deleted = 0 ORDER BY 2")
+        Dim dt = GetTable(app, "SELECT Ortsbezeichnung, ID_Ortstyp, xWGS84, yWGS84, Bemerkung, GUID_Region FROM tblGeometrie WHERE GUID_Ort = @p0", GUID_Ort)
         If dt.Rows.Count = 0 Then Return
         Dim r = dt.Rows(0)
         txtName.Text = r(0).ToString
@@ -36,6 +38,7 @@ Public Class frmEditOrt
         txtX.Text = If(r(2) Is DBNull.Value, "", CDbl(r(2)).ToString(Globalization.CultureInfo.InvariantCulture))
         txtY.Text = If(r(3) Is DBNull.Value, "", CDbl(r(3)).ToString(Globalization.CultureInfo.InvariantCulture))
         txtBemerkung.Text = r(4).ToString
+        cboRegion.SelectedValue = r(5).ToString
     End Sub
 
     Private Shared Function Koordinate(s As String) As Object
@@ -49,8 +52,12 @@ Public Class frmEditOrt
             _App.ShowTaskDialog(Me, Text, "Bitte eine Bezeichnung eingeben.", Microsoft.Samples.TaskDialogIcon.Information)
             Return
         End If
-        ExecSQL(_App, "UPDATE tblGeometrie SET Ortsbezeichnung = @p0, ID_Ortstyp = @p1, xWGS84 = @p2, yWGS84 = @p3, Bemerkung = @p4 WHERE GUID_Ort = @p5",
-                txtName.Text.Trim, CInt(numOrtstyp.Value), Koordinate(txtX.Text), Koordinate(txtY.Text), txtBemerkung.Text, _GUID_Ort)
+        ' A place with coordinates is a point (Geometrietyp 1, its WKT the geometry read); lines (3) and areas (5) keep theirs.
+        Dim x = Koordinate(txtX.Text), y = Koordinate(txtY.Text)
+        Dim Punkt = If(x Is Nothing OrElse y Is Nothing, Nothing, String.Format(Globalization.CultureInfo.InvariantCulture, "POINT ({0} {1})", x, y))
+        ExecSQL(_App, "UPDATE tblGeometrie SET Ortsbezeichnung = @p0, ID_Ortstyp = @p1, xWGS84 = @p2, yWGS84 = @p3, Bemerkung = @p4, GUID_Region = NULLIF(@p6, ''), " &
+                "ID_Geometrietyp = CASE WHEN ID_Geometrietyp > 1 THEN ID_Geometrietyp ELSE @p7 END, Geometrie = CASE WHEN ID_Geometrietyp > 1 THEN Geometrie ELSE @p8 END WHERE GUID_Ort = @p5",
+                txtName.Text.Trim, CInt(numOrtstyp.Value), x, y, txtBemerkung.Text, _GUID_Ort, cboRegion.SelectedValue, If(Punkt Is Nothing, 0, 1), Punkt)
         DialogResult = DialogResult.OK
     End Sub
 

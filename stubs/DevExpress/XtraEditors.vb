@@ -294,7 +294,7 @@ Namespace DevExpress.XtraEditors
         Private _arrowClick As Boolean
 
         Protected Overrides Sub OnClick(e As EventArgs)
-            If _arrowClick Then
+            If _arrowClick OrElse ActAsDropDown Then
                 _arrowClick = False
                 RaiseEvent ArrowButtonClick(Me, EventArgs.Empty)
                 ShowDropDown()

@@ -143,17 +143,74 @@ Public Class KartenTests
 
     <Fact>
     Public Sub Regionen_ListeAuswahlUndBeobachtungenEinerRegion()
-        P.Klicke(clsEnums.eMenus.RE)
-        Dim Reg = CType(P.Rufe("get__Regionen"), Global.NORNERIO.MultiBaseCS.Forms.DevEx.ctlRegionen)
-        Assert.NotNull(Reg)
-        Dim Grid = CType(Feld(Reg, "_Grid"), DataGridView)
-        Grid.ClearSelection()
-        Grid.Rows.Cast(Of DataGridViewRow).First(Function(r) CStr(r.Cells("Region").Value) = "Bayern").Selected = True
+        Dim Reg = Region("Bayern")
         Assert.Equal("Anzahl Einträge: " & Reg.List_NumFilteredRows & " (1)", Ribbon.StatusBar_RowNums_Bundesland.Caption)
 
         Menuepunkt(Reg, 0) ' Beobachtungen in dieser Region suchen
         Dim Liste As Object = P.Rufe("get__Liste")
         Assert.Equal("1 von 1 Beobachtungen", CStr(Liste.TrefferText))
+    End Sub
+
+    ''' <summary>The regions module with the region of this name selected.</summary>
+    Private Function Region(Name As String) As Global.NORNERIO.MultiBaseCS.Forms.DevEx.ctlRegionen
+        P.Klicke(clsEnums.eMenus.RE)
+        Dim Reg = CType(P.Rufe("get__Regionen"), Global.NORNERIO.MultiBaseCS.Forms.DevEx.ctlRegionen)
+        Dim Grid = CType(Feld(Reg, "_Grid"), DataGridView)
+        Grid.ClearSelection()
+        Grid.Rows.Cast(Of DataGridViewRow).First(Function(r) CStr(r.Cells("Region").Value) = Name).Selected = True
+        Return Reg
+    End Function
+
+    <Fact>
+    Public Sub Ortseditor_GibtDemOrtSeineRegion()
+        Orte()
+        MitDialogen(Sub() P.Rufe("EditOrtIntern", Beta),
+                    Sub(f)
+                        Dim c = Alle(Of ComboBox)(f).Single
+                        c.SelectedIndex = c.FindStringExact("Hessen")
+                        Knopf(f, "Speichern")
+                    End Sub)
+        Menuepunkt(Region("Hessen"), 0) ' Beobachtungen in dieser Region suchen
+        Assert.Equal("1 von 1 Beobachtungen", CStr(CType(P.Rufe("get__Liste"), Object).TrefferText))
+    End Sub
+
+    <Fact>
+    Public Sub Ortseditor_MachtEinenOrtMitKoordinatenZumPunkt()
+        Dim Ctl = Orte()
+        Sql("UPDATE tblGeometrie SET ID_Geometrietyp = 0 WHERE GUID_Ort = @p0", Gamma) ' as the editor left it before
+        MitDialogen(Sub() P.Rufe("EditOrtIntern", Gamma), Sub(f) Knopf(f, "Speichern"))
+        P.Klicke(4023) ' Geometrietyp «Punkt»
+        Ctl.GUID_SelectedOrt = Gamma
+        Dim Gefunden = Ctl.GUID_SelectedOrt
+        P.Klicke(4022)
+        Assert.Equal(Gamma, Gefunden)
+    End Sub
+
+    <Fact>
+    Public Sub Liste_ZeigtIhreMarkiertenBeobachtungenInDerUebersichtskarte()
+        P.Klicke(clsEnums.eMenus.Liste)
+        P.Klicke(5120)
+        CType(P.Rufe("get__Karte"), Global.NORNERIO.MultiBaseCS.Forms.DevEx.OverViewMap)?.Clear_Layer("Beobachtungen")
+        Dim Liste = CType(P.Rufe("get__Liste"), Control), Grid = CType(Feld(Liste, "_Grid"), DataGridView)
+        Grid.ClearSelection()
+        Grid.Rows(0).Selected = True
+        Grid.Rows(1).Selected = True
+        Menuepunkt(Liste, 5) ' In Übersichtskarte zeigen
+        Dim Karte = CType(P.Rufe("get__Karte"), Global.NORNERIO.MultiBaseCS.Forms.DevEx.OverViewMap)
+        Assert.Equal(2, Punkte(Karte, Karte.LayerProperties("Beobachtungen").PointStyle(2026).Farbe).Count)
+    End Sub
+
+    <Fact>
+    Public Sub Navigationsleiste_InKarteAnzeigenOeffnetSeinMenue()
+        P.Klicke(clsEnums.eMenus.Liste)
+        P.Klicke(5120)
+        CType(P.Rufe("get__Karte"), Global.NORNERIO.MultiBaseCS.Forms.DevEx.OverViewMap)?.Clear_Layer("Beobachtungen")
+        Dim Knopf = CType(Feld(Feld(P.Feld("_NavBarControlEx"), "__NavBarListe"), "_cmdShowInMap"), DevExpress.XtraEditors.DropDownButton)
+        Dim Menue = CType(Knopf.DropDownControl, DevExpress.Utils.Menu.DXPopupMenu)
+        AddHandler Menue.BeforePopup, Sub() Menue.Items(1).GenerateClickEvent() ' «Aktueller Filter» of the opened menu
+        Knopf.PerformClick()
+        Dim Karte = CType(P.Rufe("get__Karte"), Global.NORNERIO.MultiBaseCS.Forms.DevEx.OverViewMap)
+        Assert.Equal(4, Punkte(Karte, Karte.LayerProperties("Beobachtungen").PointStyle(2026).Farbe).Count)
     End Sub
 
     <Fact>
@@ -252,6 +309,15 @@ Public Class KartenTests
         Finally
             File.Delete(Datei)
         End Try
+    End Sub
+
+    <Fact>
+    Public Sub Kartenexport_AusGesamterDatenbankZeigtAlleBeobachtungen()
+        P.Klicke(clsEnums.eMenus.Kartenexport)
+        Dim Export = CType(P.Rufe("get__ExportMap"), Global.NORNERIO.MultiBaseCS.Forms.DevEx.ctlExportMap)
+        Export.ClearData()
+        P.Klicke(5902) ' Aus gesamter Datenbank
+        Assert.Equal(4, Punkte(Export, Color.Red).Count)
     End Sub
 
     <Fact>
@@ -354,13 +420,7 @@ Public Class KartenTests
 
     <Fact>
     Public Sub EigeneKarte_LiegtNachIhrerWorldFileUnterDenPunkten()
-        ' a blue picture of 100 x 100 pixels covering 8°-12°E, 50°-54°N
-        Dim Bild = Path.Combine(Path.GetTempPath(), "Karte_" & Guid.NewGuid.ToString("N") & ".png")
-        Using b As New Bitmap(100, 100), g = Graphics.FromImage(b)
-            g.Clear(Color.Blue)
-            b.Save(Bild, Imaging.ImageFormat.Png)
-        End Using
-        File.WriteAllLines(Path.ChangeExtension(Bild, ".pgw"), {"0.04", "0", "0", "-0.04", "8.02", "53.98"})
+        Dim Bild = BlaueKarte()
         Try
             ListeInKarte(eModule.Karte)
             Dim Karte = CType(P.Rufe("get__Karte"), Global.NORNERIO.MultiBaseCS.Forms.DevEx.OverViewMap)
@@ -379,9 +439,37 @@ Public Class KartenTests
                 Assert.Equal(Color.White.ToArgb, Farbe(10, 54.3))
             End Using
         Finally
-            P.Rufe("LoadMyMaps", "")
-            File.Delete(Path.ChangeExtension(Bild, ".pgw"))
-            File.Delete(Bild)
+            KarteEntfernen(Bild)
+        End Try
+    End Sub
+
+    ''' <summary>A blue picture of 100 x 100 pixels covering 8°-12°E, 50°-54°N (its world file beside it).</summary>
+    Private Shared Function BlaueKarte() As String
+        Dim Bild = Path.Combine(Path.GetTempPath(), "Karte_" & Guid.NewGuid.ToString("N") & ".png")
+        Using b As New Bitmap(100, 100), g = Graphics.FromImage(b)
+            g.Clear(Color.Blue)
+            b.Save(Bild, Imaging.ImageFormat.Png)
+        End Using
+        File.WriteAllLines(Path.ChangeExtension(Bild, ".pgw"), {"0.04", "0", "0", "-0.04", "8.02", "53.98"})
+        Return Bild
+    End Function
+
+    Private Sub KarteEntfernen(Bild As String)
+        P.Rufe("LoadMyMaps", "")
+        File.Delete(Path.ChangeExtension(Bild, ".pgw"))
+        File.Delete(Bild)
+    End Sub
+
+    <Fact>
+    Public Sub EigeneKarte_StehtInDerEbenenlisteDerNavigationsleiste()
+        Dim Bild = BlaueKarte()
+        Try
+            ListeInKarte(eModule.Karte)
+            P.Rufe("LoadUserMaps", Bild) ' Kartenauswahl -> Karte hinzufügen, the file chosen
+            Dim Ebenen As Object = Feld(P.Feld("_NavBarControlEx"), "__MapLayersKarte")
+            Assert.Equal(Path.GetFileName(Bild), CStr(Ebenen.MapLayers.Layer(0).Caption))
+        Finally
+            KarteEntfernen(Bild)
         End Try
     End Sub
 
