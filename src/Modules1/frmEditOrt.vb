@@ -52,9 +52,9 @@ Public Class frmEditOrt
             _App.ShowTaskDialog(Me, Text, "Bitte eine Bezeichnung eingeben.", Microsoft.Samples.TaskDialogIcon.Information)
             Return
         End If
-        ' A place with coordinates is a point (Geometrietyp 1, its WKT the geometry read); lines (3) and areas (5) keep theirs.
+        ' A place with coordinates (0/0: none) is a point (Geometrietyp 1, its WKT the geometry read); lines (3) and areas (5) keep theirs.
         Dim x = Koordinate(txtX.Text), y = Koordinate(txtY.Text)
-        Dim Punkt = If(x Is Nothing OrElse y Is Nothing, Nothing, String.Format(Globalization.CultureInfo.InvariantCulture, "POINT ({0} {1})", x, y))
+        Dim Punkt = If(x Is Nothing OrElse y Is Nothing OrElse x = 0 AndAlso y = 0, Nothing, String.Format(Globalization.CultureInfo.InvariantCulture, "POINT ({0} {1})", x, y))
         ExecSQL(_App, "UPDATE tblGeometrie SET Ortsbezeichnung = @p0, ID_Ortstyp = @p1, xWGS84 = @p2, yWGS84 = @p3, Bemerkung = @p4, GUID_Region = NULLIF(@p6, ''), " &
                 "ID_Geometrietyp = CASE WHEN ID_Geometrietyp > 1 THEN ID_Geometrietyp ELSE @p7 END, Geometrie = CASE WHEN ID_Geometrietyp > 1 THEN Geometrie ELSE @p8 END WHERE GUID_Ort = @p5",
                 txtName.Text.Trim, CInt(numOrtstyp.Value), x, y, txtBemerkung.Text, _GUID_Ort, cboRegion.SelectedValue, If(Punkt Is Nothing, 0, 1), Punkt)
