@@ -24,7 +24,7 @@ Namespace Global.NORNERIO.MultiBaseCS.BaseClasses
         Public Property ID_Session As Integer
         Public Property URLBrowserPage As String = ""
 
-        ''' <summary>The federal state of the open database; a change raises BundeslandChanged.</summary>
+        ''' <summary>The federal state of the open database; a change is stored and raises BundeslandChanged.</summary>
         Public Property Bundesland As eBundeslaender
             Get
                 Return _Bundesland
@@ -32,6 +32,8 @@ Namespace Global.NORNERIO.MultiBaseCS.BaseClasses
             Set(value As eBundeslaender)
                 If value = _Bundesland Then Return
                 _Bundesland = value
+                ' kept in tblParameter, from where every connect reads it back
+                _App.Database.Parameter.SetParameter(eParameter.Bundesland, CInt(value).ToString)
                 _App.OnBundeslandChanged()
             End Set
         End Property

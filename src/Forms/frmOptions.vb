@@ -14,6 +14,8 @@ Namespace Global.NORNERIO.MultiBaseCS.Forms.DevEx
         Private _Geaendert As Boolean = False
         ''' <summary>The users of the database (User.GetUsers), edited on the page "Benutzerverwaltung".</summary>
         Private _Benutzer As DataTable
+        ''' <summary>The user groups by their names, as the grid's column "Gruppe" shows them.</summary>
+        Private ReadOnly _Gruppen As New Dictionary(Of String, Long)
 
         Public Property Application As clsApplication
         ''' <summary>Shows the server name of the connection in the title.</summary>
@@ -56,14 +58,21 @@ Namespace Global.NORNERIO.MultiBaseCS.Forms.DevEx
                 For Each Spalte In {"Login", "UserName", "WindowsLogin"}
                     Grid.Columns.Add(New DataGridViewTextBoxColumn With {.DataPropertyName = Spalte, .HeaderText = Spalte, .Name = Spalte})
                 Next
-                Dim Gruppen As New DataTable
-                Gruppen.Columns.Add("Name", GetType(String))
-                Gruppen.Columns.Add("Wert", _Benutzer.Columns("ID_UserGroup").DataType)
+                ' The group is shown and chosen by its name, a text column of the rows (Mono's combo cell maps no
+                ' value to a display text); OK writes its number back to ID_UserGroup.
                 For Each g As clsEnums.eUserGroup In [Enum].GetValues(GetType(clsEnums.eUserGroup))
-                    Gruppen.Rows.Add(clsEnums.GetEnumDescription(g), CInt(g))
+                    _Gruppen(clsEnums.GetEnumDescription(g)) = g
                 Next
-                Grid.Columns.Add(New DataGridViewComboBoxColumn With {.DataPropertyName = "ID_UserGroup", .HeaderText = "Gruppe", .Name = "ID_UserGroup",
-                    .DataSource = Gruppen, .DisplayMember = "Name", .ValueMember = "Wert", .Width = 180})
+                _Benutzer.Columns.Add("Gruppe", GetType(String))
+                For Each r As DataRow In _Benutzer.Rows
+                    r("Gruppe") = _Gruppen.FirstOrDefault(Function(k) k.Value = CLng(r("ID_UserGroup"))).Key
+                Next
+                _Benutzer.AcceptChanges()
+                Dim Gruppe As New DataGridViewComboBoxColumn With {.DataPropertyName = "Gruppe", .HeaderText = "Gruppe", .Name = "Gruppe", .Width = 180}
+                Gruppe.Items.AddRange(_Gruppen.Keys.ToArray)
+                Grid.Columns.Add(Gruppe)
+                ' each edited cell goes into its row at once: under Mono adding a new row cancels the pending edit of another
+                AddHandler Grid.CellEndEdit, Sub() BindingContext(_Benutzer).EndCurrentEdit()
                 tabs.TabPages(tabs.TabPages.Count - 1).Controls.Add(Grid)
             End If
         End Sub
@@ -88,7 +97,14 @@ Namespace Global.NORNERIO.MultiBaseCS.Forms.DevEx
                 Dim Einstellungen As Object = Seite.Tag
                 Einstellungen.Store()
             Next
-            If _Benutzer IsNot Nothing AndAlso _Benutzer.GetChanges() IsNot Nothing Then Application.User.StoreUsers(_Benutzer)
+            If _Benutzer IsNot Nothing Then
+                ' the row being edited in the grid (a new one is no row of the table before) goes into the table
+                BindingContext(_Benutzer).EndCurrentEdit()
+                For Each r As DataRow In _Benutzer.Select("Gruppe IS NOT NULL")
+                    If Not _Gruppen(r("Gruppe")).Equals(r("ID_UserGroup")) Then r("ID_UserGroup") = _Gruppen(r("Gruppe"))
+                Next
+                If _Benutzer.GetChanges() IsNot Nothing Then Application.User.StoreUsers(_Benutzer)
+            End If
             DialogResult = DialogResult.OK
         End Sub
 

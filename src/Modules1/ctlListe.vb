@@ -190,12 +190,11 @@ Public Class ctlListe
             Dim dt = Query(List.SelectSQL(UserWhere, MaxListCount), List.Args.ToArray)
             _NumAll = CInt(GetValue(Application, List.CountSQL(UserWhere), List.Args.ToArray))
             ShowData(dt)
-            For Each c In {"GUID_Daten", "ID_Art", "GUID_Ort", "GUID_Group", "ID_AddIn"}
-                If Grid.Columns.Contains(c) Then Grid.Columns(c).Visible = False
-            Next
             SQLFilterLabel.Text = WhereClause
             MustReload = False
-            RaiseEvent ListLoaded("Beobachtungen", "")
+            ' the recycle bin is left by the header's back button
+            RaiseEvent ListLoaded("Beobachtungen", If(List.Papierkorb, "closepapierkorb", ""))
+            RaiseEvent SetDescription(TrefferText)
             RaiseEvent SelectionChanged()
             Return True
         Catch ex As Exception
@@ -361,6 +360,11 @@ Public Class ctlListe
 
     Public Sub DeleteSchema()
         If IO.File.Exists(SchemaFile) Then IO.File.Delete(SchemaFile)
+    End Sub
+
+    ''' <summary>The key columns stay hidden, also when the grid makes its columns only once it is shown (the first load).</summary>
+    Private Sub Grid_ColumnAdded(sender As Object, e As DataGridViewColumnEventArgs) Handles Grid.ColumnAdded
+        If {"GUID_Daten", "ID_Art", "GUID_Ort", "GUID_Group", "ID_AddIn"}.Contains(e.Column.Name) Then e.Column.Visible = False
     End Sub
 
     Protected Overrides Sub OnGridSelectionChanged()

@@ -186,7 +186,8 @@ Public Class ctlMasterData
                 Throw
             End Try
         End If
-        RaiseEvent DataSetChanged("")
+        ' the species of a special species group lead back to those groups
+        RaiseEvent DataSetChanged(If(_TypeWhere.Contains("tblSpezielleArtengruppenArten"), "masterdata:spezielleartengruppen", ""))
         RaiseEvent SelectionChanged()
     End Sub
 

@@ -299,7 +299,8 @@ Namespace DevExpress.XtraBars
 
         Friend Overridable Sub ApplyView(t As ToolStripItem, link As BarItemLink)
             Dim text = If(link IsNot Nothing AndAlso link.UserCaption <> "", link.UserCaption, _caption)
-            If Not TypeOf t Is ToolStripControlHost Then t.Text = text.Replace("&", "&&")
+            ' "&&" of a caption is one shown "&", as in WinForms; a single "&" is shown too, not taken as a mnemonic
+            If Not TypeOf t Is ToolStripControlHost Then t.Text = text.Replace("&&", "&").Replace("&", "&&")
             t.Enabled = _enabled
             t.Available = IsShown AndAlso (link Is Nothing OrElse link.Visible)
             Dim tip = If(_superTip IsNot Nothing, _superTip.ToPlainText(), "")
@@ -875,7 +876,11 @@ Namespace DevExpress.XtraBars
             Else
                 Dim btn As New ToolStripButton
                 btn.DoubleClickEnabled = True
-                AddHandler btn.Click, Sub() it.PerformClick(l)
+                AddHandler btn.Click, Sub()
+                                          ' a click in the strip's overflow menu closes it first (it stayed open, blank, when the click rebuilt the strip)
+                                          If btn.IsOnOverflow Then btn.Owner.OverflowButton.HideDropDown()
+                                          it.PerformClick(l)
+                                      End Sub
                 AddHandler btn.DoubleClick, Sub() it.PerformDoubleClick(l)
                 t = btn
             End If

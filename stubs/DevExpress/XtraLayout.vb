@@ -623,8 +623,11 @@ Namespace DevExpress.XtraLayout
                 If gb Is Nothing Then Continue For
                 Dim b As New Button With {.AutoSize = True, .Height = 20, .Margin = New Windows.Forms.Padding(2, 1, 2, 0), .FlatStyle = FlatStyle.Flat, .Visible = gb.Visible, .Enabled = gb.Enabled}
                 b.FlatAppearance.BorderSize = 0
-                If gb.UseCaption OrElse gb.ImageOptions.Image Is Nothing Then b.Text = gb.Caption
-                If gb.ImageOptions.Image IsNot Nothing Then
+                ' A blank picture (the placeholders of the resources) shows nothing: a button with a tooltip then shows its
+                ' caption (or tooltip) as text; one without (the search field's place holder) keeps the picture's size.
+                Dim leer = gb.ToolTip <> "" AndAlso IstLeer(gb.ImageOptions.Image)
+                If gb.UseCaption OrElse gb.ImageOptions.Image Is Nothing OrElse leer Then b.Text = If(gb.Caption <> "", gb.Caption, gb.ToolTip)
+                If gb.ImageOptions.Image IsNot Nothing AndAlso Not leer Then
                     b.Image = gb.ImageOptions.Image
                     b.TextImageRelation = TextImageRelation.ImageBeforeText
                 End If
@@ -636,6 +639,17 @@ Namespace DevExpress.XtraLayout
             Next
             _header?.Invalidate()
         End Sub
+
+        Private Shared Function IstLeer(Bild As Image) As Boolean
+            Dim bmp = TryCast(Bild, Bitmap)
+            If bmp Is Nothing Then Return False
+            For x = 0 To bmp.Width - 1
+                For y = 0 To bmp.Height - 1
+                    If bmp.GetPixel(x, y).A <> 0 Then Return False
+                Next
+            Next
+            Return True
+        End Function
 
         ''' <summary>Lets the owner draw a header button (CustomDrawHeaderButton); a handled button is not shown, its place stays.</summary>
         Private Sub RaiseHeaderDraw(lc As LayoutControl)

@@ -78,12 +78,22 @@ Public Class DatenbankTests
     Public Sub ZweiterBenutzer_MeldetSichNachDemWechselAnUndAendertSeinKennwort()
         Dim App = P.Hauptfenster.Application
         Try
-            ' the administrator adds a user on the options page «Benutzerverwaltung»; the Windows account no longer signs in the administrator
+            ' the administrator types into the grid of the options page «Benutzerverwaltung»: his Windows account no longer
+            ' signs him in, and a new user with the group chosen by its name
             MitDialogen(Sub() P.Klicke(505),
                         Sub(f)
-                            Dim Benutzer = CType(CType(f.Controls.Find("gridBenutzer", True)(0), DataGridView).DataSource, DataTable)
-                            Benutzer.Rows(0)("WindowsLogin") = DBNull.Value
-                            Benutzer.Rows.Add("", "Erika", "Erika Muster", CLng(eUserGroup.User), DBNull.Value)
+                            Dim Grid = CType(f.Controls.Find("gridBenutzer", True)(0), DataGridView)
+                            Dim Tippe = Sub(Zeile As Integer, Spalte As String, Text As String)
+                                            Grid.CurrentCell = Grid.Rows(Zeile).Cells(Spalte)
+                                            Grid.BeginEdit(True)
+                                            Grid.EditingControl.Text = Text
+                                            Grid.EndEdit()
+                                        End Sub
+                            Assert.Equal("Datenbank-Administrator", Grid.Rows(0).Cells("Gruppe").FormattedValue)
+                            Tippe(0, "WindowsLogin", "")
+                            Tippe(Grid.NewRowIndex, "Login", "Erika")
+                            ' (Mono's grid may put an empty row before the one typed in)
+                            Grid.Rows.Cast(Of DataGridViewRow).First(Function(z) "Erika".Equals(z.Cells("Login").Value)).Cells("Gruppe").Value = "Zentrale Hauptbearbeitung"
                             Alle(Of PropertyGrid)(f).Select(Function(g) g.SelectedObject).OfType(Of clsOptionenUserManagementSettings).First.UseLogin = True
                             DirectCast(f.AcceptButton, Button).PerformClick()
                         End Sub)
@@ -92,7 +102,7 @@ Public Class DatenbankTests
                         Fuelle("txtUser", "Erika", "txtPassword", ""),
                         Fuelle("txtAlt", "", "txtNeu", "geheim", "txtNeu2", "geheim"))
             Assert.Equal("Erika", App.User.Login)
-            Assert.Equal(eUserGroup.User, App.User.UserGroup)
+            Assert.Equal(eUserGroup.ZH, App.User.UserGroup)
             Assert.False(App.User.ChangePWD)
             Assert.False(App.User.LoginUser("Erika", ""))
             Assert.True(App.User.LoginUser("Erika", "geheim"))

@@ -342,6 +342,29 @@ Public Class ListeTests
     End Sub
 
     <Fact>
+    Public Sub Papierkorb_WirdMitDemZurueckknopfDesKopfesVerlassen()
+        OeffneListe()
+        P.Klicke(5161) ' Papierkorb
+        Dim Zurueck = P.Feld("_BackButton")
+        Assert.True(Zurueck.Visible)
+        P.Rufe("layoutControlGroupModule_CustomButtonClick", Nothing, New DevExpress.XtraBars.Docking2010.BaseButtonEventArgs(Zurueck))
+        Assert.Equal(clsBeobachtungenList.eFilterModus.None, Liste.FilterModus)
+        Assert.False(Zurueck.Visible)
+    End Sub
+
+    <Fact>
+    Public Sub Kopf_ZeigtDieGefilterteAnzahl_SchluesselspaltenSchonBeimErstenLadenVerborgen()
+        OeffneListe()
+        P.Klicke(5116) ' Nach Lesezeichen
+        Assert.StartsWith("3 von ", CStr(P.Rufe("get_HeaderDescription")))
+        Using Neu As New GestartetesProgramm()
+            Neu.Klicke(clsEnums.eMenus.Liste)
+            Dim Spalten = DirectCast(GetType(NORNERIO.MultiBaseCS.Forms.DevEx.ctlGridBase).GetProperty("Grid", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(Neu.Rufe("get__Liste")), DataGridView).Columns
+            Assert.False(Spalten("GUID_Daten").Visible OrElse Spalten("ID_Art").Visible)
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub Filterregeln_Datumsbereich_GUIDListen_UndFehlerhafteBedingung()
         OeffneListe()
         ' a date range includes its last day

@@ -66,6 +66,13 @@ Public Class StartTests
     End Sub
 
     <Fact>
+    Public Sub Bundesland_BleibtNachDemWiederoeffnenDerDatenbank()
+        P.Klicke(clsEnums.eMenus.Hessen)
+        P.Hauptfenster.ChangeDataBasePath(P.Datei)
+        Assert.Equal(eBundeslaender.Hessen, P.Hauptfenster.Application.System.Bundesland)
+    End Sub
+
+    <Fact>
     Public Sub Zielmodul_DerListeBleibtAlsEinstellungGespeichert()
         Dim Navigation As New Global.MultiBaseCS.NavBarListe With {.Application = P.Hauptfenster.Application}
         Navigation.ZielModul = eModule.Karte
