@@ -88,9 +88,10 @@ Friend Class clsTestKlasse
         If cTestCRUD_Beobachtung Then bOk = BeobachtungSchreibenLesenLoeschen(App) And bOk
         If cTestListeSuche Then RaiseEvent SetFilter("Testlauf", True)
 
+        If cImportReferenzData Then bOk = ReferenzlistenVomServer(App) And bOk
+        If cTestFunctions_Projektion Then bOk = ProjektionenPruefen() And bOk
+
         Dim oNichtHier As New List(Of String)
-        If cImportReferenzData Then oNichtHier.Add("Referenzlistenimport vom Server")
-        If cTestFunctions_Projektion Then oNichtHier.Add("Projektionen")
         If cImportNaturgucker Then oNichtHier.Add("Import naturgucker")
         If cImportOrnitho Then oNichtHier.Add("Import ornitho")
         If cImportDataFromRestArtenfinder Then oNichtHier.Add("Import Artenfinder")
@@ -135,6 +136,41 @@ Friend Class clsTestKlasse
         Dim sDatei As String = IO.Path.Combine(App.System.LogFolder, "Error.log")
         If Not IO.File.Exists(sDatei) Then Return 0
         Return IO.File.ReadLines(sDatei).Count(Function(z) System.Text.RegularExpressions.Regex.IsMatch(z, "^\d{4}-\d{2}-\d{2} "))
+    End Function
+
+    ''' <summary>
+    ''' Imports the reference lists of the reference-list server (ReferenzServerURL of MultiBaseCS.ini or
+    ''' MULTIBASECS_REFSERVER; the stand-in of stubs/Server) when it has a newer version, and checks them.
+    ''' </summary>
+    Private Function ReferenzlistenVomServer(App As NORNERIO.MultiBaseCS.BaseClasses.clsApplication) As Boolean
+        Dim oReferenz = App.NetObjects.Referenz
+        Dim nNeu As Integer = oReferenz.HasUpdates(oReferenz.UpdateData)
+        If nNeu < 0 Then
+            Protokoll("FEHLER beim Referenzlistenimport: der Referenzlisten-Server ist nicht erreichbar (ReferenzServerURL / MULTIBASECS_REFSERVER).", eProgressLogType.Error)
+            Return False
+        End If
+        If (nNeu > 0 AndAlso Not oReferenz.DoUpdateData("", True)) OrElse Not oReferenz.DoCheckData() Then
+            Protokoll("FEHLER beim Referenzlistenimport vom Server (siehe Error.log).", eProgressLogType.Error)
+            Return False
+        End If
+        Protokoll("Referenzlisten vom Server übernommen: Version " & oReferenz.UpdateData.ServerVersion & ".")
+        Return True
+    End Function
+
+    ''' <summary>Converts a point to each known coordinate system and back (ProjNET); it must come back within about a metre.</summary>
+    Private Function ProjektionenPruefen() As Boolean
+        Try
+            For Each nEPSG As Integer In [Enum].GetValues(GetType(NORNERIO.Standard.GIS.clsCoordinateSystems.eKnownEPSGSystems))
+                Dim p = NORNERIO.Standard.GIS.clsCoordinateSystems.Transform(10.5, 52.5, 4326, nEPSG)
+                Dim z = NORNERIO.Standard.GIS.clsCoordinateSystems.Transform(p(0), p(1), nEPSG, 4326)
+                If Math.Abs(z(0) - 10.5) > 0.00001 OrElse Math.Abs(z(1) - 52.5) > 0.00001 Then Throw New Exception("EPSG:" & nEPSG & " ergibt " & z(0) & " / " & z(1))
+            Next
+            Protokoll("Projektionen umgerechnet.")
+            Return True
+        Catch ex As Exception
+            Protokoll("FEHLER bei den Projektionen: " & ex.Message, eProgressLogType.Error)
+            Return False
+        End Try
     End Function
 
     ''' <summary>Writes an observation, reads it back, changes it and deletes it again.</summary>

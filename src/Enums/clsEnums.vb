@@ -597,10 +597,11 @@ Namespace Global.NORNERIO.MultiBaseCS.BaseClasses
             LRTFläche = 2
         End Enum
 
-        ' Status of a correction item; values >= 0 (-1 in a filter = all).
+        ' Status of a correction item (-1 in a filter = all), as the ribbon's filters 9251-9253 name them: «Offen» (0, the
+        ' status a new item gets), «Bearbeitet», «Abgeschlossen».
         Public Enum eKorrekturElementStatus As Integer
-            AbgelehntVomBearbeiter = 0
-            AbgelehntVomHauptbearbeiter = 1
+            AbgelehntVomHauptbearbeiter = 0
+            AbgelehntVomBearbeiter = 1
             Ueberarbeitet = 2
         End Enum
 

@@ -146,8 +146,11 @@ Public Class DateienTests
         Dim Alle As Integer = CInt(Korrekturen.NumRows)
         Assert.True(Alle >= 2)
 
+        Dim Gezeigt = Function() Grid(Korrekturen).Rows.Cast(Of DataGridViewRow).Select(Function(r) CStr(r.Cells("GUID_Parent").Value)).ToArray()
         P.Klicke(9253) ' nur überarbeitete
-        Assert.Equal({d2}, Grid(Korrekturen).Rows.Cast(Of DataGridViewRow).Select(Function(r) CStr(r.Cells("GUID_Parent").Value)).ToArray())
+        Assert.Equal({d2}, Gezeigt())
+        P.Klicke(9251) ' «Status: Offen»: status 0, as the data check enters them
+        Assert.Equal({d1}, Gezeigt())
         P.Klicke(9250) ' Filter entfernen
         Assert.Equal(Alle, CInt(Korrekturen.NumRows))
 

@@ -124,9 +124,19 @@ Public Class TestlaufTests
 
     <Fact>
     Public Sub Testlauf_EndetUndPrueftDasSchreibenEinerBeobachtung()
-        ' Every module is shown once; none may log an error.
-        Dim r = Starte(_Datenbank, "-testlauf")
+        ' Every module is shown once; none may log an error. The reference lists come from the stand-in server.
+        Dim r As (Code As Integer, Ausgabe As String)
+        Using Server As New LaufenderServer()
+            Environment.SetEnvironmentVariable("MULTIBASECS_REFSERVER", Server.Adresse)
+            Try
+                r = Starte(_Datenbank, "-testlauf")
+            Finally
+                Environment.SetEnvironmentVariable("MULTIBASECS_REFSERVER", Nothing)
+            End Try
+        End Using
         Assert.Contains("Beobachtung geschrieben, gelesen, geändert und gelöscht.", r.Ausgabe)
+        Assert.Contains("Referenzlisten vom Server übernommen: Version 2.", r.Ausgabe)
+        Assert.Contains("Projektionen umgerechnet.", r.Ausgabe)
         Assert.Contains("Module angezeigt.", r.Ausgabe)
         Assert.True(r.Code = 0, r.Ausgabe)
         Assert.Contains("ERFOLG: Testlauf", r.Ausgabe)
