@@ -357,11 +357,10 @@ Public Class ListeTests
         OeffneListe()
         P.Klicke(5116) ' Nach Lesezeichen
         Assert.StartsWith("3 von ", CStr(P.Rufe("get_HeaderDescription")))
-        Using Neu As New GestartetesProgramm()
-            Neu.Klicke(clsEnums.eMenus.Liste)
-            Dim Spalten = DirectCast(GetType(NORNERIO.MultiBaseCS.Forms.DevEx.ctlGridBase).GetProperty("Grid", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(Neu.Rufe("get__Liste")), DataGridView).Columns
-            Assert.False(Spalten("GUID_Daten").Visible OrElse Spalten("ID_Art").Visible)
-        End Using
+        ' closed with the header's button and opened again: a new list, loaded for the first time
+        P.Rufe("layoutControlGroupModule_CustomButtonClick", Nothing, New DevExpress.XtraBars.Docking2010.BaseButtonEventArgs(P.Feld("_CloseButton")))
+        P.Klicke(clsEnums.eMenus.Liste)
+        Assert.False(Grid().Columns("GUID_Daten").Visible OrElse Grid().Columns("ID_Art").Visible)
     End Sub
 
     <Fact>
