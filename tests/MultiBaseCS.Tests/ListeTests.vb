@@ -342,6 +342,28 @@ Public Class ListeTests
     End Sub
 
     <Fact>
+    Public Sub Papierkorb_WirdMitDemZurueckknopfDesKopfesVerlassen()
+        OeffneListe()
+        P.Klicke(5161) ' Papierkorb
+        Dim Zurueck = P.Feld("_BackButton")
+        Assert.True(Zurueck.Visible)
+        P.Rufe("layoutControlGroupModule_CustomButtonClick", Nothing, New DevExpress.XtraBars.Docking2010.BaseButtonEventArgs(Zurueck))
+        Assert.Equal(clsBeobachtungenList.eFilterModus.None, Liste.FilterModus)
+        Assert.False(Zurueck.Visible)
+    End Sub
+
+    <Fact>
+    Public Sub Kopf_ZeigtDieGefilterteAnzahl_SchluesselspaltenSchonBeimErstenLadenVerborgen()
+        OeffneListe()
+        P.Klicke(5116) ' Nach Lesezeichen
+        Assert.StartsWith("3 von ", CStr(P.Rufe("get_HeaderDescription")))
+        ' closed with the header's button and opened again: a new list, loaded for the first time
+        P.Rufe("layoutControlGroupModule_CustomButtonClick", Nothing, New DevExpress.XtraBars.Docking2010.BaseButtonEventArgs(P.Feld("_CloseButton")))
+        P.Klicke(clsEnums.eMenus.Liste)
+        Assert.False(Grid().Columns("GUID_Daten").Visible OrElse Grid().Columns("ID_Art").Visible)
+    End Sub
+
+    <Fact>
     Public Sub Filterregeln_Datumsbereich_GUIDListen_UndFehlerhafteBedingung()
         OeffneListe()
         ' a date range includes its last day
