@@ -112,7 +112,6 @@ Friend Class clsTestKlasse
     Private Function AlleModuleZeigen(App As NORNERIO.MultiBaseCS.BaseClasses.clsApplication) As Boolean
         Dim bOk As Boolean = True
         For Each eModul As ShortcutBar.eModule In [Enum].GetValues(GetType(ShortcutBar.eModule))
-            If eModul = ShortcutBar.eModule.None Then Continue For
             Dim nFehler As Integer = Fehlereintraege(App)
             Try
                 RaiseEvent Select_Modul(eModul)

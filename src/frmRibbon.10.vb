@@ -102,9 +102,9 @@ Partial Public Class frmRibbon
         _Ribbon.ButtonIsChecked(550) = NavBarControlEx.IstAufgeklappt
 
         ' The page buttons behave like a radio group: at most one is checked. Pages without a
-        ' button in this list, such as Browser, Regionen, WebTile, KorrekturElemente,
-        ' ImportBirdBase and Startportal, leave all of them unchecked.
-        _Ribbon.ButtonIsChecked(551) = NavBarControlEx.SelectedPage = eModule.Startportal
+        ' button in this list, such as Regionen, WebTile, KorrekturElemente and
+        ' ImportBirdBase, leave all of them unchecked.
+        _Ribbon.ButtonIsChecked(551) = NavBarControlEx.SelectedPage = eModule.Browser
         _Ribbon.ButtonIsChecked(552) = NavBarControlEx.SelectedPage = eModule.Explorer
         _Ribbon.ButtonIsChecked(553) = NavBarControlEx.SelectedPage = eModule.EingabeRapidfeuer
         _Ribbon.ButtonIsChecked(554) = NavBarControlEx.SelectedPage = eModule.OrteUndGebiete
@@ -2166,10 +2166,6 @@ Partial Public Class frmRibbon
                     _Ribbon.ButtonIsEnabled(9546) = False ' MarkierteAufnehmen
                     _Ribbon.ButtonIsEnabled(9545) = False ' FolderOperation
                 End If
-
-            Case eModule.Startportal
-                ' Startportal
-                ' Nur mit den Basisbuttons zu steuern
 
         End Select
 

@@ -105,7 +105,7 @@ Partial Public Class frmRibbon
             ' -------------------------------------------------------------------
             Select Case NavBarControlEx.SelectedPage
 
-                Case ShortcutBar.eModule.Startportal
+                Case ShortcutBar.eModule.Browser
                     HeaderText = $"{NavBarControlEx.Get_ModulName(Modul)}{HeadingTextAdditional}"
 
                 Case ShortcutBar.eModule.Stammdaten
@@ -130,7 +130,7 @@ Partial Public Class frmRibbon
             End Select
             ' Every module except Start shows a loading text. The Finally block always overwrites
             ' it afterwards.
-            If Not NavBarControlEx.SelectedPage = ShortcutBar.eModule.Startportal Then
+            If Not NavBarControlEx.SelectedPage = ShortcutBar.eModule.Browser Then
                 HeaderDescription = "Modul wird geladen... Bitte warten..."
             End If
 
@@ -182,7 +182,7 @@ Partial Public Class frmRibbon
                 Case ShortcutBar.eModule.EingabeRapidfeuer
                     _HelpContext = eHelpContext.Eingabe_Modul
 
-                Case ShortcutBar.eModule.Startportal
+                Case ShortcutBar.eModule.Browser
                     _HelpContext = eHelpContext.Start_Modul
 
                 Case ShortcutBar.eModule.Erweiterungen
@@ -240,7 +240,7 @@ Partial Public Class frmRibbon
             ' -------------------------------------------------------------------
             Select Case Modul
 
-                Case ShortcutBar.eModule.Startportal
+                Case ShortcutBar.eModule.Browser
                     ' -------------------------------------------------------------------
                     '               WEB BROWSER, Startseite 
                     ' -------------------------------------------------------------------
@@ -838,7 +838,7 @@ Partial Public Class frmRibbon
             ' `SelectedPage` may then still be the previous module, and the header description
             ' follows whatever page is actually selected.
             Select Case NavBarControlEx.SelectedPage
-                Case ShortcutBar.eModule.Startportal
+                Case ShortcutBar.eModule.Browser
 
                     Select Case cAppType
                         Case eAppType.MultiBaseCS

@@ -588,7 +588,7 @@ Partial Public Class frmRibbon
          End If
 
          ' Test runs do not switch to the welcome module.
-         If Not _App.TestLauf Then Select_Modul(NORNERIO.MultiBaseCS.UserControls.ShortcutBar.eModule.Startportal, Nothing, "")
+         If Not _App.TestLauf Then Select_Modul(NORNERIO.MultiBaseCS.UserControls.ShortcutBar.eModule.Browser, Nothing, "")
 
          '-----------------------------------------------------------------------------------------------------------------------------------------
          '           Aktualisieren der Anwendungs-GUIDs

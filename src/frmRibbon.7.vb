@@ -293,9 +293,9 @@ Partial Public Class frmRibbon
             End If
         End If
 
-        ' This runs on every path before any login, so no module is selected while the user may
-        ' change.
-        Select_Modul(NORNERIO.MultiBaseCS.UserControls.ShortcutBar.eModule.None, Nothing, "")
+        ' This runs on every path before any login, so the start page (no data module) is shown while
+        ' the user may change.
+        Select_Modul(NORNERIO.MultiBaseCS.UserControls.ShortcutBar.eModule.Browser, Nothing, "")
 
 
         If Not IsValid Then

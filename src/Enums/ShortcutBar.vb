@@ -8,11 +8,11 @@ Namespace Global.NORNERIO.MultiBaseCS.UserControls
 
         ' One member per module page; the navigation bar builds one group per member (Name = the number), so
         ' there are no alias members. Values are stored (NavBarListe keeps the target module in the registry) and
-        ' must stay as they are: None = 0 is the start value; a module menu tag is 16000 + value (frmRibbon.32
-        ' Menu_Get_Modul), so every value lies between 1 and 999; -1 (no member) means "no group active".
+        ' must stay as they are: Browser = 0 is the start page (the browser, also Select_Modul(0) and the 0 of
+        ' frmRibbon.32 Menu_Get_Modul); a module menu tag is 16000 + value, so the others lie between 1 and 999;
+        ' -1 (no member) means "no group active".
         Public Enum eModule As Integer
-            [None] = 0
-            Browser = 1
+            Browser = 0
             Explorer = 2
             EingabeRapidfeuer = 3
             Gruppenansicht = 4
@@ -39,7 +39,6 @@ Namespace Global.NORNERIO.MultiBaseCS.UserControls
             Korrekturliste = 25
             Fortschritt = 26
             Abfragegenerator = 27
-            Startportal = 28
             Regionen = 29
             Verteiler = 30
             Leerbeginn = 31

@@ -165,6 +165,14 @@ Public Class DateienTests
         ' the page shown instead when the administrator blocks web addresses is shipped beside the program
         Assert.True(File.Exists(Path.Combine(Path.GetDirectoryName(GetType(Global.MultiBaseCS.frmRibbon).Assembly.Location), "NoWebConnection.html")))
 
+        ' a ribbon favourite from another module shows the same page: its control, its tab, the favourite's address
+        P.Hauptfenster.Select_Modul(eModule.Stammdaten, Nothing, "")
+        P.Klicke(1007) ' «MultiBaseCS Cloud»
+        Assert.Equal(eModule.Browser, Seite())
+        Assert.True(CType(Browser, Control).Parent.Visible)
+        Assert.Equal("Browser", P.Hauptfenster.RibbonControl.SelectedPage.Text)
+        Assert.Equal(Global.MultiBaseCS.DevEx.NavBar.cBrowserLink_Cloud & "/", CStr(Browser.Source.AbsoluteUri))
+
         ' the «MultiBaseCS» favourite of NavBarBrowser
         Dim NavBar As Object = P.Rufe("get_NavBarControlEx")
         Dim Favoriten As Object = NavBar.GetType().GetProperty("_NavBarBrowser", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(NavBar)
