@@ -55,9 +55,9 @@ Partial Public Class frmRibbon
             ' "_07" and part 12 becomes "_12".
             If FileNumber > 9 Then
                 ' Example: export.db in a folder becomes export_01.db in the same folder.
-                FileName = Path.GetDirectoryName(_Export.FileName) & "\" & Path.GetFileNameWithoutExtension(_Export.FileName) & "_" & FileNumber & Path.GetExtension(_Export.FileName)
+                FileName = Path.Combine(Path.GetDirectoryName(_Export.FileName), Path.GetFileNameWithoutExtension(_Export.FileName) & "_" & FileNumber & Path.GetExtension(_Export.FileName))
             Else
-                FileName = Path.GetDirectoryName(_Export.FileName) & "\" & Path.GetFileNameWithoutExtension(_Export.FileName) & "_0" & FileNumber & Path.GetExtension(_Export.FileName)
+                FileName = Path.Combine(Path.GetDirectoryName(_Export.FileName), Path.GetFileNameWithoutExtension(_Export.FileName) & "_0" & FileNumber & Path.GetExtension(_Export.FileName))
             End If
             oWorkerItem = New clsWorkerItem(Application)
             oWorkerItem.FileName = FileName
@@ -85,9 +85,9 @@ Partial Public Class frmRibbon
             ObservationsIDs = _Export.Observations_IDs.GetRange(i, ii)
             FileNumber += 1
             If FileNumber > 9 Then
-                FileName = Path.GetDirectoryName(_Export.FileName) & "\" & Path.GetFileNameWithoutExtension(_Export.FileName) & "_" & FileNumber & Path.GetExtension(_Export.FileName)
+                FileName = Path.Combine(Path.GetDirectoryName(_Export.FileName), Path.GetFileNameWithoutExtension(_Export.FileName) & "_" & FileNumber & Path.GetExtension(_Export.FileName))
             Else
-                FileName = Path.GetDirectoryName(_Export.FileName) & "\" & Path.GetFileNameWithoutExtension(_Export.FileName) & "_0" & FileNumber & Path.GetExtension(_Export.FileName)
+                FileName = Path.Combine(Path.GetDirectoryName(_Export.FileName), Path.GetFileNameWithoutExtension(_Export.FileName) & "_0" & FileNumber & Path.GetExtension(_Export.FileName))
             End If
             oWorkerItem = New clsWorkerItem(Application)
             oWorkerItem.FileName = FileName

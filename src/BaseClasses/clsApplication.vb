@@ -229,6 +229,7 @@ Namespace Global.NORNERIO.MultiBaseCS.BaseClasses
 #Region "Event raisers for the parts"
 
         Friend Sub OnDataBaseChanged()
+            Parameter.ReadParameters()
             RaiseEvent DataBaseChanged()
         End Sub
 

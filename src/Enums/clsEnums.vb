@@ -494,13 +494,19 @@ Namespace Global.NORNERIO.MultiBaseCS.BaseClasses
             eImportTypeARTeFACT_ARTeFACT_2018 = 2
             eImportTypeARTeFACTBW = 3
             eImportTypeARTeFACTNI = 4
+            <Description("Artenfinder")>
             eImportTypeArtenfinder = 33
             eImportTypeArtenlisteSB = 5
+            <Description("Bilder")>
             eImportTypeBilder = 34
+            <Description("Bilder und Dokumente")>
             eImportTypeBilderUndDokumente = 35
+            <Description("Biofliege")>
             eImportTypeBiofliege = 36
+            <Description("Darwin Core-Archiv")>
             eImportTypeDarwinCore = 37
             eImportTypeDatei_MultiBaseCS = 6
+            <Description("Excel-Import BatBase")>
             eImportTypeExcelBatBase = 38
             eImportTypeFadaTNL = 7
             eImportTypeFauna_BBodo = 8
@@ -515,30 +521,51 @@ Namespace Global.NORNERIO.MultiBaseCS.BaseClasses
             eImportTypeFFHMonitoringBY = 17
             eImportTypeFFHMonitoringNI = 18
             eImportTypeFFHMonitoringST = 19
+            <Description("Fischarten-Kataster")>
             eImportTypeFischartenkataster = 39
+            <Description("XML-FloraMV")>
             eImportTypeFloraMV = 20
+            <Description("XML-FlorWin")>
             eImportTypeFlorWin = 21
             eImportTypeGeoDB = 22
+            <Description("InsectIS-Datenbank (Austauschformat)")>
             eImportTypeInsectis = 23
+            <Description("Insekten-Portale")>
             eImportTypeInsektenPortale = 40
+            <Description("Korrekturliste")>
             eImportTypeKorrekturliste = 41
+            <Description("MultiBaseCS Datenbank")>
             eImportTypeMBCS = 24
             eImportTypeMessdaten = 25
+            <Description("MultiBaseCS Datenbank")>
             eImportTypeMultiBaseCS = 26
+            <Description("Batch Import")>
             eImportTypeMultiBaseCS_list = 27
+            <Description("MultiBaseCS Online-Speicher")>
             eImportTypeMultiBaseCS_Online = 42
+            <Description("MultiBaseCS Cloud")>
             eImportTypeMultiBaseCSCloud = 43
+            <Description("MykIS-Datenbank (Austauschformat)")>
             eImportTypeMykis = 44
+            <Description("naturgucker.de")>
             eImportTypeNaturgucker = 45
+            <Description("ornitho.de")>
             eImportTypeOrnitho = 46
             eImportTypePAST = 28
+            <Description("Referenzlisten-Update")>
             eImportTypeReferenceListUpdate = 29
+            <Description("WerBeo")>
             eImportTypeWerBeo = 47
+            <Description("WinArt-Datenbank")>
             eImportTypeWinArt = 48
+            <Description("Universal Import")>
             eImportTypeXLData = 30
+            <Description("XML-FFH-Monitoring")>
             eImportTypeXMLFFHMonitoring = 49
+            <Description("XML-Ornitho.de")>
             eImportTypeXMLOrnitho = 50
             eTest = 31
+            <Description("Referenzlisten aktualisieren")>
             Referenzlisten = 32
         End Enum
 

@@ -93,7 +93,7 @@ Namespace Global.NORNERIO.MultiBaseCS.Forms.DevEx
         Inherits Form
 
         Private ReadOnly _Datei As String
-        Private ReadOnly txtInhalt As New TextBox With {.Multiline = True, .ScrollBars = ScrollBars.Both, .WordWrap = False,
+        Private ReadOnly txtInhalt As New TextBox With {.Multiline = True, .AcceptsReturn = True, .ScrollBars = ScrollBars.Both, .WordWrap = False,
                                                          .Dock = DockStyle.Fill, .Font = New Font(FontFamily.GenericMonospace, 9)}
 
         Public Sub New(oApp As clsApplication)

@@ -185,4 +185,29 @@ Public Class DateienTests
         Assert.Equal("https://example.org/karte", CStr(Browser.Source.AbsoluteUri))
     End Sub
 
+    <Fact>
+    Public Sub Bilderordner_AusTblParameterGehtAnDenOeffner()
+        Dim Ordner = Directory.CreateDirectory(Path.Combine(Path.GetTempPath(), "MultiBaseCS_Bilder_" & Guid.NewGuid.ToString("N"))).FullName
+        ' a stand-in for the desktop's opener notes the folder it is handed
+        File.WriteAllText(Path.Combine(Ordner, "xdg-open"), "#!/bin/sh" & vbLf & "printf %s ""$1"" > ""$0.txt""" & vbLf)
+        Process.Start("chmod", "+x " & Path.Combine(Ordner, "xdg-open")).WaitForExit()
+        Dim Pfad = Environment.GetEnvironmentVariable("PATH"), Notiz = Path.Combine(Ordner, "xdg-open.txt"), Gesehen = ""
+        Sql("INSERT INTO tblParameter (Parameter, Wert) VALUES ('PicturePath', @p0)", Ordner)
+        Try
+            P.Rufe("ChangeDataBasePath", P.Datei) ' the parameters are read when the database connects
+            Environment.SetEnvironmentVariable("PATH", Ordner & ":" & Pfad)
+            P.Klicke(910)
+            For i = 1 To 50
+                If File.Exists(Notiz) Then Gesehen = File.ReadAllText(Notiz)
+                If Gesehen <> "" Then Exit For
+                Threading.Thread.Sleep(100)
+            Next
+            Assert.Equal(Ordner, Gesehen)
+        Finally
+            Environment.SetEnvironmentVariable("PATH", Pfad)
+            Sql("DELETE FROM tblParameter WHERE Parameter = 'PicturePath'")
+            Directory.Delete(Ordner, True)
+        End Try
+    End Sub
+
 End Class

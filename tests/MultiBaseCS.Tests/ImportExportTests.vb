@@ -195,6 +195,8 @@ Public Class ImportExportTests
         Importe.RefreshData(True)
         Assert.Contains(ImporteZeilen(), Function(r) CStr(r("FileName")) = Marke & ".xlsx")
         Assert.Contains(ImporteZeilen(), Function(r) CStr(r("FileName")) = "alt.mbs")
+        ' the type column reads as the import's ribbon item
+        Assert.Equal("Universal Import", CStr(ImporteZeilen().First(Function(r) CStr(r("FileName")) = Marke & ".xlsx")("Importtyp")))
         Dim Ribbon = P.Feld("_Ribbon")
         Dim Haupt = CType(P.Rufe("get__MainRibbon"), Global.MultiBaseCS.clsMainRibbon)
         CallByName(Ribbon, "ComboBoxValue", CallType.Let, Haupt.Importe_JahrCombo, Now.Year - 2)
@@ -267,8 +269,8 @@ Public Class ImportExportTests
         ' three observations in parts of two: two jobs, numbered
         Dim Auftraege = Tabelle("SELECT ID_WorkerTyp, FileName, Properties, Keys, ID_Status FROM tblWorkerItems WHERE FileName LIKE @p0 ORDER BY FileName", "%dienst%")
         Assert.Equal(2, Auftraege.Rows.Count)
-        Assert.EndsWith("dienst_01.xlsx", CStr(Auftraege.Rows(0)("FileName")))
-        Assert.EndsWith("dienst_02.xlsx", CStr(Auftraege.Rows(1)("FileName")))
+        Assert.Equal(Path.Combine(_Ordner, "dienst_01.xlsx"), CStr(Auftraege.Rows(0)("FileName")))
+        Assert.Equal(Path.Combine(_Ordner, "dienst_02.xlsx"), CStr(Auftraege.Rows(1)("FileName")))
         Assert.All(Auftraege.Rows.Cast(Of DataRow), Sub(r) Assert.Equal(CInt(eWorkerItemType.Excel), CInt(r("ID_WorkerTyp"))))
         Assert.Contains("ExcelFieldList", CStr(Auftraege.Rows(0)("Properties")))
         Dim Schluessel = String.Concat(Auftraege.Rows.Cast(Of DataRow).Select(Function(r) CStr(r("Keys"))))
