@@ -168,6 +168,14 @@ Public Class DateienTests
         ' the page shown instead when the administrator blocks web addresses is shipped beside the program
         Assert.True(File.Exists(Path.Combine(Path.GetDirectoryName(GetType(Global.MultiBaseCS.frmRibbon).Assembly.Location), "NoWebConnection.html")))
 
+        ' a ribbon favourite from another module shows the same page: its control, its tab, the favourite's address
+        P.Hauptfenster.Select_Modul(eModule.Stammdaten, Nothing, "")
+        P.Klicke(1007) ' «MultiBaseCS Cloud»
+        Assert.Equal(eModule.Browser, Seite())
+        Assert.True(CType(Browser, Control).Parent.Visible)
+        Assert.Equal("Browser", P.Hauptfenster.RibbonControl.SelectedPage.Text)
+        Assert.Equal(Global.MultiBaseCS.DevEx.NavBar.cBrowserLink_Cloud & "/", CStr(Browser.Source.AbsoluteUri))
+
         ' the «MultiBaseCS» favourite of NavBarBrowser
         Dim NavBar As Object = P.Rufe("get_NavBarControlEx")
         Dim Favoriten As Object = NavBar.GetType().GetProperty("_NavBarBrowser", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(NavBar)
@@ -178,6 +186,31 @@ Public Class DateienTests
         ' an address typed into the ribbon's address box gets https://
         CType(P.Rufe("get__MainRibbon"), Global.MultiBaseCS.clsMainRibbon).Browser_URLCombo.EditValue = "example.org/karte"
         Assert.Equal("https://example.org/karte", CStr(Browser.Source.AbsoluteUri))
+    End Sub
+
+    <Fact>
+    Public Sub Bilderordner_AusTblParameterGehtAnDenOeffner()
+        Dim Ordner = Directory.CreateDirectory(Path.Combine(Path.GetTempPath(), "MultiBaseCS_Bilder_" & Guid.NewGuid.ToString("N"))).FullName
+        ' a stand-in for the desktop's opener notes the folder it is handed
+        File.WriteAllText(Path.Combine(Ordner, "xdg-open"), "#!/bin/sh" & vbLf & "printf %s ""$1"" > ""$0.txt""" & vbLf)
+        Process.Start("chmod", "+x " & Path.Combine(Ordner, "xdg-open")).WaitForExit()
+        Dim Pfad = Environment.GetEnvironmentVariable("PATH"), Notiz = Path.Combine(Ordner, "xdg-open.txt"), Gesehen = ""
+        Sql("INSERT INTO tblParameter (Parameter, Wert) VALUES ('PicturePath', @p0)", Ordner)
+        Try
+            P.Rufe("ChangeDataBasePath", P.Datei) ' the parameters are read when the database connects
+            Environment.SetEnvironmentVariable("PATH", Ordner & ":" & Pfad)
+            P.Klicke(910)
+            For i = 1 To 50
+                If File.Exists(Notiz) Then Gesehen = File.ReadAllText(Notiz)
+                If Gesehen <> "" Then Exit For
+                Threading.Thread.Sleep(100)
+            Next
+            Assert.Equal(Ordner, Gesehen)
+        Finally
+            Environment.SetEnvironmentVariable("PATH", Pfad)
+            Sql("DELETE FROM tblParameter WHERE Parameter = 'PicturePath'")
+            Directory.Delete(Ordner, True)
+        End Try
     End Sub
 
 End Class
