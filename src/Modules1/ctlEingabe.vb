@@ -4,7 +4,7 @@ Imports NORNERIO.MultiBaseCS.BaseClasses.clsEnums
 
 Namespace Global.NORNERIO.MultiBaseCS.Forms.DevEx
 
-Public Class ctlEingabe
+Partial Public Class ctlEingabe
     Inherits UserControl
 
     Public Event BeobachtungChanged()
@@ -61,15 +61,7 @@ Public Class ctlEingabe
         End Get
     End Property
 
-    ' Switches of the detail panes: the form itself shows no detail pane, the flags are kept for the ribbon.
-    Public Property IsShowAdditionalFields As Boolean
-    Public Property IsShowDetails As Boolean
-    Public Property IsShowGeographischeElemente As Boolean
-    Public Property IsShowMap As Boolean
-    Public Property IsShowFiles As Boolean
-    Public Property IsShowKorrekturElemente As Boolean
-    Public Property IsShowInfoArt As Boolean
-    Public Property IsShowInfoBeobachtung As Boolean
+    ' The other pane switches are in ctlEingabe.Zusatz.vb; weather data (development edition only) has no pane.
     Public Property IsShowInfoWetter As Boolean
     Private _IsShowZusatzfelder As Boolean
 
@@ -424,7 +416,7 @@ Public Class ctlEingabe
     End Sub
 
     Public Sub Daten_Details_RefreshDesign()
-        RefreshDesign()
+        RefreshDesign() : Bereiche_Aktualisieren()
     End Sub
 
     Public Sub Daten_Details_RefreshButtons()

@@ -177,4 +177,28 @@ Public Class DateienTests
         Assert.Equal("https://example.org/karte", CStr(Browser.Source.AbsoluteUri))
     End Sub
 
+    <Fact>
+    Public Sub Eingabe_DateiAusIhremBereichStehtBeiBildernUndDokumentenUndZeigtDieBeobachtung()
+        Dim d = Beobachtung()
+        P.Klicke(clsEnums.eMenus.Eingabe)
+        Dim Eingabe As Object = P.Rufe("get__Eingabe")
+        Eingabe.GUID_Daten = d
+        P.Klicke(2226) ' a loaded observation is locked: unlock it
+        P.Klicke(30403) ' Ansicht Zusatzfelder: Bilder und Dokumente
+        Dim Bereich = Alle(Of GroupBox)(CType(Eingabe, Control)).Single(Function(g) g.Text = "Bilder und Dokumente")
+        Dim Felder = Alle(Of TextBox)(Bereich).ToArray()
+        Felder(0).Text = "Rotmilan.jpg" : Felder(1).Text = "Horst"
+        Alle(Of Button)(Bereich).First(Function(b) b.Text = "Hinzufügen").PerformClick()
+        P.Klicke(30403)
+        P.Rufe("Eingabe_New", CInt(clsEnums.eKategorie.Voegel), 0, 0)
+
+        P.Klicke(clsEnums.eMenus.BilderUndDokumente)
+        Dim Dateien As Object = P.Rufe("get__FileManager")
+        P.Klicke(CInt(Global.MultiBaseCS.clsMainRibbon.eMainFormMenues.FileManagerAktualisieren))
+        Dim Zeile = Grid(Dateien).Rows.Cast(Of DataGridViewRow).Single(Function(r) CStr(r.Cells("GUID_Parent").Value) = d)
+        Assert.Equal({"Rotmilan.jpg", "Horst"}, {CStr(Zeile.Cells("Dateiname").Value), CStr(Zeile.Cells("Bemerkung").Value)})
+        Kontextmenue(Dateien, "GUID_Parent", {d}, "Beobachtungen anzeigen")
+        Assert.Equal(d, CStr(Eingabe.GUID_Daten))
+    End Sub
+
 End Class

@@ -305,4 +305,33 @@ Public Class EingabeTests
         P.Klicke(2204) ' Rückgängig
     End Sub
 
+    ''' <summary>A pane of «Ansicht Zusatzfelder» on the input form, by its title.</summary>
+    Private Shared Function Bereich(Eingabe As Object, Titel As String) As GroupBox
+        Return Alle(Of GroupBox)(CType(Eingabe, Control)).Single(Function(g) g.Text = Titel)
+    End Function
+
+    <Fact>
+    Public Sub Zusatzfelder_JederBereichWirdUeberDasMenuebandEinUndAusgeblendet()
+        Dim Eingabe = GespeicherteBeobachtung()
+        For Each b In {(30401, "Zusatzfelder"), (30402, "Weitere Eingabefelder"), (30403, "Bilder und Dokumente"), (30404, "Korrekturliste"),
+                       (30405, "Karte"), (30406, "Geographische Elemente"), (30407, "Informationen zur Art"), (30408, "Informationen zur Beobachtung")}
+            P.Klicke(b.Item1)
+            Assert.True(Bereich(Eingabe, b.Item2).Visible, b.Item2)
+            P.Klicke(b.Item1)
+            Assert.False(Bereich(Eingabe, b.Item2).Visible, b.Item2)
+        Next
+    End Sub
+
+    <Fact>
+    Public Sub Zusatzfelder_KorrekturlisteZeigtDieKorrekturenDerBeobachtung()
+        Dim Eingabe = GespeicherteBeobachtung()
+        Dim App = P.Hauptfenster.Application
+        App.NetObjects.Access.ExecuteNonQuery(App.Database.OLEDBConnection, "INSERT INTO tblKorrekturElemente (GUID_KorrekturElement, GUID_Parent, Bemerkung, Datum) VALUES (@p0, @p1, 'Art prüfen', @p2)",
+                                              clsAccess.Parameter(NeueGUID(), CStr(Eingabe.GUID_Daten), Date.Now))
+        P.Klicke(30404) ' Ansicht Zusatzfelder: Korrekturliste
+        Dim Liste = Alle(Of ListView)(Bereich(Eingabe, "Korrekturliste")).Single()
+        Assert.Equal({"Art prüfen"}, Liste.Items.Cast(Of ListViewItem).Select(Function(i) i.SubItems(2).Text).ToArray())
+        P.Klicke(30404)
+    End Sub
+
 End Class
