@@ -43,7 +43,7 @@ Namespace Global.NORNERIO.MultiBaseCS.Forms.DevEx
 
         Private Shared ReadOnly cSpalten() As String = {"ID_Art", "ID_LRT", "GUID_Ort", "Jahr", "Bewertung", "Bemerkung"}
         Private WithEvents _Seiten As New ctlFFHMonitoringArten With {.Dock = DockStyle.Fill}
-        Private _Bewertungen As New DataGridView With {.Dock = DockStyle.Fill, .AllowUserToDeleteRows = True}
+        Private ReadOnly _Bewertungen As New DataGridView With {.Dock = DockStyle.Fill, .AllowUserToDeleteRows = True, .AllowUserToAddRows = False}
         Private ReadOnly _Uebersicht As New DataGridView With {.Dock = DockStyle.Fill, .ReadOnly = True, .AllowUserToAddRows = False}
         Private ReadOnly _Beobachtungen As New DataGridView With {.Dock = DockStyle.Fill, .ReadOnly = True, .AllowUserToAddRows = False,
                                                                     .SelectionMode = DataGridViewSelectionMode.FullRowSelect, .ContextMenuStrip = New ContextMenuStrip}
@@ -63,6 +63,7 @@ Namespace Global.NORNERIO.MultiBaseCS.Forms.DevEx
             _Seiten.TabPages(1).Controls.Add(_Beobachtungen)
             _Seiten.TabPages(2).Controls.Add(_Uebersicht)
             Controls.Add(_Seiten)
+            AddHandler _Bewertungen.CellValueChanged, Sub() LeereZeile()
             _Beobachtungen.ContextMenuStrip.Items.Add("In der Eingabe öffnen", Nothing, Sub() If Beobachtung() IsNot Nothing Then RaiseEvent ShowEingabe(CStr(Beobachtung()("GUID_Daten"))))
             _Beobachtungen.ContextMenuStrip.Items.Add("Gruppe öffnen", Nothing, Sub() If Beobachtung() IsNot Nothing Then RaiseEvent ShowGroup(Convert.ToString(Beobachtung()("GUID_Group"))))
         End Sub
@@ -85,7 +86,7 @@ Namespace Global.NORNERIO.MultiBaseCS.Forms.DevEx
             Set(value As Boolean)
                 _IsWriteProtected = value
                 _Bewertungen.ReadOnly = value
-                _Bewertungen.AllowUserToAddRows = Not value AndAlso Kontext() > 0
+                LeereZeile()
             End Set
         End Property
 
@@ -181,10 +182,6 @@ Namespace Global.NORNERIO.MultiBaseCS.Forms.DevEx
                         Dt.Columns(Feld).DefaultValue = Kontext()
                         Dt.Columns(If(IsLRT, "ID_Art", "ID_LRT")).DefaultValue = 0
                     End If
-                    ' a new grid for each load: Mono's grid keeps a stale new-row state once rows were added to its table, and then hides stored rows
-                    _Bewertungen.Dispose()
-                    _Bewertungen = New DataGridView With {.Dock = DockStyle.Fill, .AllowUserToDeleteRows = True}
-                    _Seiten.TabPages(0).Controls.Add(_Bewertungen)
                     _Bewertungen.DataSource = Dt
                     IsWriteProtected = _IsWriteProtected
                     RaiseEvent BewertungenLoaded()
@@ -205,7 +202,6 @@ Namespace Global.NORNERIO.MultiBaseCS.Forms.DevEx
             If Dt Is Nothing Then Return True
             _Bewertungen.EndEdit()
             ' The grid's blank rows for a new rating, left untouched, are dropped, not stored.
-            Dim Leer = Function(r As DataRow) {"GUID_Ort", "Jahr", "Bewertung", "Bemerkung"}.All(Function(f) r.IsNull(f))
             Dim Cm = CType(BindingContext(Dt), CurrencyManager)
             Dim Neu = If(Cm.Position >= 0 AndAlso Cm.Position < Cm.Count, TryCast(Cm.Current, DataRowView), Nothing)
             If Neu IsNot Nothing AndAlso Neu.IsNew AndAlso Leer(Neu.Row) Then Cm.CancelCurrentEdit() Else Cm.EndCurrentEdit()
@@ -221,6 +217,16 @@ Namespace Global.NORNERIO.MultiBaseCS.Forms.DevEx
                 Return False
             End Try
         End Function
+
+        Private Shared Function Leer(r As DataRow) As Boolean
+            Return {"GUID_Ort", "Jahr", "Bewertung", "Bemerkung"}.All(Function(f) r.IsNull(f))
+        End Function
+
+        ' Mono's grid loses or doubles the values typed into its own new row: a blank row of the table stands in for it, and another follows once it is filled.
+        Private Sub LeereZeile()
+            Dim Dt = Bewertungen()
+            If Dt IsNot Nothing AndAlso Not _IsWriteProtected AndAlso Kontext() > 0 AndAlso Not Dt.Rows.Cast(Of DataRow).Any(Function(r) r.RowState = DataRowState.Added AndAlso Leer(r)) Then Dt.Rows.Add(Dt.NewRow())
+        End Sub
 
         ''' <summary>Shows the rating of a site and year.</summary>
         Public Sub LoadFFHData(ID_Art As Integer, ID_LRT As Integer, GUID_Ort As String, Jahr As Integer)
@@ -387,18 +393,20 @@ Namespace Global.NORNERIO.MultiBaseCS.Forms.DevEx
         ''' <summary>Drops the rating changes not yet stored.</summary>
         Public Sub ResetAll()
             Bewertungen()?.RejectChanges()
+            LeereZeile()
         End Sub
 
         Public Sub StoreAll()
             FFH_Bewertungen_Store()
+            LeereZeile()
         End Sub
 
         ''' <summary>Copies the ratings of the year of the rating shown to the following year (stored with the next save).</summary>
         Public Sub CopyBewertungen()
             Dim R = AktuelleBewertung(), Dt = Bewertungen()
-            If R Is Nothing OrElse _IsWriteProtected Then Return
+            If R Is Nothing OrElse R.IsNull("Jahr") OrElse _IsWriteProtected Then Return
             Dim Jahr = Convert.ToInt32(R("Jahr"))
-            For Each Q In Dt.Rows.Cast(Of DataRow).Where(Function(x) x.RowState <> DataRowState.Deleted AndAlso Convert.ToInt32(x("Jahr")) = Jahr).ToList()
+            For Each Q In Dt.Rows.Cast(Of DataRow).Where(Function(x) x.RowState <> DataRowState.Deleted AndAlso Not x.IsNull("Jahr") AndAlso Convert.ToInt32(x("Jahr")) = Jahr).ToList()
                 Dim Kopie = Dt.NewRow()
                 For Each S In cSpalten
                     Kopie(S) = Q(S)
@@ -425,7 +433,7 @@ Namespace Global.NORNERIO.MultiBaseCS.Forms.DevEx
             Dim Dt = Bewertungen()
             If Dt Is Nothing OrElse Kontext() = 0 Then Return
             Dim Namen = Orte().ToDictionary(Function(o) o.Item1, Function(o) o.Item2)
-            Dim Bloecke = Dt.Rows.Cast(Of DataRow).Where(Function(r) r.RowState <> DataRowState.Deleted AndAlso (Jahr() = 0 OrElse Convert.ToInt32(r("Jahr")) = Jahr())).
+            Dim Bloecke = Dt.Rows.Cast(Of DataRow).Where(Function(r) r.RowState <> DataRowState.Deleted AndAlso Not Leer(r) AndAlso (Jahr() = 0 OrElse Convert.ToInt32(r("Jahr")) = Jahr())).
                 GroupBy(Function(r) Convert.ToString(r("GUID_Ort"))).Select(Function(g) {"Ort: " & If(Namen.ContainsKey(g.Key), Namen(g.Key), g.Key)}.Concat(
                     g.OrderBy(Function(r) r("Jahr")).Select(Function(r) String.Format("Jahr {0}   Bewertung {1} (1 = A, 2 = B, 3 = C)   {2}", r("Jahr"), r("Bewertung"), r("Bemerkung")))).ToArray())
             Dim Datei = IO.Path.Combine(IO.Path.GetTempPath(), "Erfassungsbogen " & If(IsLRT, "LRT ", "Art ") & Kontext() & If(Jahr() > 0, " " & Jahr(), "") & ".pdf")

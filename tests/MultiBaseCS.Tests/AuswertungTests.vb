@@ -261,16 +261,22 @@ Public Class AuswertungTests
         Dim Arten = Feld(Of Object)(FFH, "_Arten")
         Arten.WaehleID(304) ' Fischotter, not yet rated
         Dim UG = Ort("Otterbach")
+        Dim Grid = Feld(Of DataGridView)(FFH, "_Bewertungen")
         For Each Jahr In {2022, 2023}
-            Dim Dt = CType(Feld(Of DataGridView)(FFH, "_Bewertungen").DataSource, DataTable)
-            Dim R = Dt.NewRow()
-            R("GUID_Ort") = UG : R("Jahr") = Jahr : R("Bewertung") = Jahr - 2021
-            Dt.Rows.Add(R)
+            ' typed cell by cell into the grid's last row, the one for a new rating
+            Dim Zeile = Grid.Rows(Grid.Rows.Count - 1)
+            For Each Zelle In {Tuple.Create("GUID_Ort", UG), Tuple.Create("Jahr", CStr(Jahr)), Tuple.Create("Bewertung", CStr(Jahr - 2021))}
+                Grid.CurrentCell = Zeile.Cells(Zelle.Item1)
+                Grid.BeginEdit(True)
+                Grid.EditingControl.Text = Zelle.Item2
+                Grid.EndEdit()
+            Next
         Next
         P.Klicke(9604) ' speichern
+        Assert.Equal("2022:1 2023:2", CStr(Wert("SELECT group_concat(Jahr || ':' || Bewertung, ' ') FROM (SELECT * FROM tblFFHBewertungen WHERE ID_Art = 304 ORDER BY Jahr)")))
         ' another species and back: both stored ratings are shown
         Arten.WaehleID(302) : Arten.WaehleID(304)
-        Assert.Equal(2, Feld(Of DataGridView)(FFH, "_Bewertungen").Rows.Cast(Of DataGridViewRow).Count(Function(z) Not z.IsNewRow AndAlso CStr(z.Cells("GUID_Ort").Value) = UG))
+        Assert.Equal(2, Feld(Of DataGridView)(FFH, "_Bewertungen").Rows.Cast(Of DataGridViewRow).Count(Function(z) UG.Equals(z.Cells("GUID_Ort").Value)))
     End Sub
 
     <Fact>
