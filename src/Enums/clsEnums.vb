@@ -101,6 +101,7 @@ Namespace Global.NORNERIO.MultiBaseCS.BaseClasses
             TK25 = 52
             <Description("Monitoring Wolf: Todesfallmeldung")>
             Todesfallmeldung = 53
+            <Description("Monitoring Wolf: Todesfallmeldung zurücknehmen")>
             Todesfallmeldung_zuruecknehmen = 54
             VLL_Uebertragen = 55
             WFS = 56

@@ -22,8 +22,9 @@ Namespace Global.NORNERIO.MultiBaseCS.Forms
         ''' <summary>Detail page shown (Monitoring.eDetailModus value).</summary>
         Public Property DetailModusInt As Integer
 
-        ' every kind chosen for new records so far: a record of another kind leaves the earlier ones in the list
-        Private ReadOnly _Arten As New List(Of Integer)
+        ' every kind of wolf monitoring (its description starts with "Monitoring Wolf"): a record of one kind leaves those of the others in the list
+        Private Shared ReadOnly _Arten As Integer() = [Enum].GetValues(GetType(clsEnums.eAddInType)).Cast(Of clsEnums.eAddInType).
+            Where(Function(a) clsEnums.GetEnumDescription(a).StartsWith("Monitoring Wolf")).Select(Function(a) CInt(a)).ToArray()
 
         Protected Overrides Function AddIns() As Integer()
             Return {CInt(AddInType), CInt(_ID_AddIn)}.Concat(_Arten).Distinct().ToArray()
@@ -51,7 +52,6 @@ Namespace Global.NORNERIO.MultiBaseCS.Forms
             End Get
             Set(value As clsEnums.eAddInType)
                 _AddInType = value
-                _Arten.Add(value)
                 Lade("")
             End Set
         End Property

@@ -351,12 +351,10 @@ Public Class AuswertungTests
 
     <Fact>
     Public Sub Wolf_BeobachtungEinerZweitenArt_LaesstDieErsteInDerListe()
+        Dim Erste = Beobachtung(0, Date.Today, 1, eAddInType.Fund_Riss) ' a "Fund Riss" stored in an earlier session
         P.Klicke(eMenus.MonitoringWolf)
-        P.Klicke(eMenuConstants.Beobachtung_Wolf_Eingabe)
-        Dim Wolf As Object = P.Rufe("get__MonitoringWolf")
-        Dim Erste = CStr(Aktuell(Wolf)("GUID_Daten"))
-        P.Klicke(9041) ' speichern
         P.Klicke(eMenuConstants.Beobachtung_Lynx_Eingabe)
+        Dim Wolf As Object = P.Rufe("get__MonitoringWolf")
         Assert.Contains(Erste, Tabelle(Wolf).Rows.Cast(Of DataRow).Select(Function(r) CStr(r("GUID_Daten"))))
     End Sub
 
