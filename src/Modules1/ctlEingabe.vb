@@ -42,6 +42,16 @@ Public Class ctlEingabe
     Private WithEvents btnSteckbrief As New Button With {.Text = "Artensteckbrief", .AutoSize = True}
     Private WithEvents btnGruppe As New Button With {.Text = "Gruppe anzeigen", .AutoSize = True}
     Private ReadOnly _Panel As New TableLayoutPanel With {.Dock = DockStyle.Fill, .ColumnCount = 2, .AutoScroll = True, .Padding = New Padding(8)}
+    ' The further fields, each named by its tblDaten column; their selection list (table: key and text are its first
+    ' two columns; "#" = number; "" = free text).
+    Private ReadOnly _Listen As New Dictionary(Of Control, String)
+    ' Fields shown by an option Is… of Optionen.ViewControlSettings (group view: ViewControlSettingsGroup; none there = shown)
+    Private ReadOnly _Sicht As New Dictionary(Of Control, String) From {{txtX, "Koordinaten"}, {txtY, "Koordinaten"}, {numAnzahl, "Anzahl"}}
+    ' Fields kept for the next new observation by an option IsPreserve… of Optionen.NewDataPreserveFields
+    Private ReadOnly _Erhalt As New Dictionary(Of Control, String) From {{cboArt, "Art"}, {dtpDatum, "Datum"}, {cboOrt, "Ortsdaten"}, {txtX, "Ortsdaten"},
+        {txtY, "Ortsdaten"}, {numAnzahl, "Anzahl"}, {cboBeobachter, "Beobachter"}, {txtBemerkung, "Bemerkung"}}
+    ' Values of these fields when the last observation was stored
+    Private _Erhalten As New Dictionary(Of Control, Object)
 
     Private _Application As clsApplication
     Private _ID_Daten As Integer
@@ -80,6 +90,27 @@ Public Class ctlEingabe
         AddRow("Art *", cboArt) : AddRow("Datum *", dtpDatum) : AddRow("Ort", cboOrt)
         AddRow("X (WGS84) *", txtX) : AddRow("Y (WGS84) *", txtY) : AddRow("Anzahl", numAnzahl)
         AddRow("Beobachter *", cboBeobachter) : AddRow("Bemerkung", txtBemerkung)
+        ' caption, column, list, visibility option, keep option
+        For Each f In {("Bestimmer", "GUID_Bestimmer", "tblBeobachter", "Bestimmer", "Bestimmer"), ("Weitere Beobachter", "WeitereBeobachter", "", "WeitereBeobachter", "WeitereBeobachter"),
+                       ("Sammlung", "ID_Sammlung", "tblSammlungen", "Sammlung", "Sammlung"), ("Quelle", "ID_Quelle", "tblQuellen", "Quelle", "Quelle"),
+                       ("Herkunft", "GUID_Herkunft", "tblHerkunft", "Herkunft", "Herkunft"), ("Literatur", "GUID_Literatur", "tblQuellen", "Literatur", ""),
+                       ("Ortsbezeichnung", "Ortsbezeichnung", "", "", "Ortsbezeichnung"), ("Region", "GUID_Region", "tblRegionen", "Region", "Region"),
+                       ("Höhe (m)", "Hoehe", "#", "Hoehe", ""), ("Biotop", "Biotop", "", "Biotop", "Biotop"),
+                       ("Nachweistyp", "ID_Nachweis", "tblNachweistypen", "Nachweistyp", "Nachweistyp"), ("Verhalten", "ID_Verhalten", "tblVerhalten", "Verhalten", "Verhalten"),
+                       ("Reproduktion", "ID_Reproduktion", "tblReproduktion", "Reproduktion", "Reproduktion"), ("Nachweissicherheit", "Nachweissicherheit", "", "Nachweissicherheit", ""),
+                       ("Qualität", "Qualitaet", "", "Qualitaet", ""), ("Allochthonie", "Allochthonie", "", "Allochthonie", ""),
+                       ("Quartiertyp", "ID_Quartiertyp", "tblQuartiertypen", "Allochthonie", "Quartiertyp"), ("Einheit", "Einheit", "", "Einheit", "Einheit"),
+                       ("Anzahl männlich", "Anzahl_Maennlich", "#", "AnzahlMaennlichWeiblich", ""), ("Anzahl weiblich", "Anzahl_Weiblich", "#", "AnzahlMaennlichWeiblich", ""),
+                       ("Anzahl blühend", "Anzahl_Bluehend", "#", "AnzahlBluehend", ""), ("Anzahl nicht blühend", "Anzahl_NichtBluehend", "#", "AnzahlBluehend", ""),
+                       ("Geschlecht", "ID_Geschlecht", "tblGeschlechter", "AnzahlDetails", ""), ("Alter (Stadium)", "ID_Stadium", "tblStadien", "Alter", ""),
+                       ("Substrat", "ID_Substrat", "tblSubstrate", "", "Substrat"), ("Substratzustand", "ID_Substratzustand", "tblSubstratZustaende", "", "Substratzustand"),
+                       ("Trägerbaum", "Traegerbaum", "", "", "Traegerbaum"), ("Deckungsgrad", "Deckungsgrad", "", "", "Deckungsgrad")}
+            Dim c As Control = If(f.Item3 = "" OrElse f.Item3 = "#", New TextBox With {.Width = 320}, New ComboBox With {.DropDownStyle = ComboBoxStyle.DropDownList, .Width = 320})
+            c.Name = f.Item2 : AddRow(f.Item1, c) : _Listen(c) = f.Item3
+            If f.Item4 <> "" Then _Sicht(c) = f.Item4
+            If f.Item5 <> "" Then _Erhalt(c) = f.Item5
+            AddHandler c.TextChanged, AddressOf Field_Changed
+        Next
         Dim fl As New FlowLayoutPanel With {.AutoSize = True}
         fl.Controls.AddRange({btnKarte, btnArtFilter, btnSteckbrief, btnGruppe})
         AddRow("", fl)
@@ -106,6 +137,7 @@ Public Class ctlEingabe
         Set(value As clsApplication)
             _Application = value
             ReLoadCombos()
+            RefreshDesign()
         End Set
     End Property
 
@@ -153,6 +185,9 @@ Public Class ctlEingabe
             RefreshCombo_Arten()
             Bind(cboOrt, GetTable(Application, "SELECT GUID_Ort, Ortsbezeichnung FROM tblGeometrie WHERE COALESCE(Flag_Deleted, 0) = 0 ORDER BY Ortsbezeichnung"), True)
             Bind(cboBeobachter, GetTable(Application, "SELECT GUID_Beobachter, Beobachter FROM tblBeobachter ORDER BY Beobachter"), True)
+            For Each kv In _Listen.Where(Function(l) l.Value.StartsWith("tbl"))
+                Bind(CType(kv.Key, ComboBox), GetTable(Application, "SELECT * FROM " & kv.Value & " ORDER BY 2"), True)
+            Next
         Finally
             _Loading = False
         End Try
@@ -168,7 +203,7 @@ Public Class ctlEingabe
     End Sub
 
     Public Sub CloseCombos()
-        For Each c In {cboArt, cboOrt, cboBeobachter}
+        For Each c In _Panel.Controls.OfType(Of ComboBox)
             c.DroppedDown = False
         Next
     End Sub
@@ -195,7 +230,7 @@ Public Class ctlEingabe
 
     Public ReadOnly Property CanEditBeobachtung As Boolean
         Get
-            Return Not Beobachtung_IsNew AndAlso IsWriteProtected
+            Return Not Beobachtung_IsNew AndAlso Not IsWriteProtected
         End Get
     End Property
 
@@ -270,6 +305,9 @@ Public Class ctlEingabe
             numAnzahl.Value = If(r("Anzahl") Is DBNull.Value, 0, CDec(r("Anzahl")))
             SelectValue(cboBeobachter, r("GUID_Beobachter"))
             txtBemerkung.Text = r("Bemerkung").ToString
+            For Each c In _Listen.Keys
+                SetzeWert(c, r(c.Name))
+            Next
             _Dirty = False
         Finally
             _Loading = False
@@ -280,8 +318,10 @@ Public Class ctlEingabe
         Return True
     End Function
 
-    ''' <summary>Empties the form for a new observation of a species category (species group, species and place preset).</summary>
-    Public Sub Beobachtung_AddNew(ID_Kategorie As Integer, ID_Gruppe As Integer, ID_SpezielleGruppe As Integer, Optional ID_Art As Integer = 0, Optional GUID_Ort As String = "")
+    ''' <summary>Empties the form for a new observation of a species category (species group, species, place and date preset;
+    ''' the kept fields take the values of the observation stored last). Input not yet stored is stored first, as before navigating.</summary>
+    Public Sub Beobachtung_AddNew(ID_Kategorie As Integer, ID_Gruppe As Integer, ID_SpezielleGruppe As Integer, Optional ID_Art As Integer = 0, Optional GUID_Ort As String = "", Optional Datum As Date = Nothing)
+        If Not StorePending() Then Return
         _Loading = True
         Try
             _ID_Daten = 0 : _GUID_Daten = "" : _ID_Kategorie = ID_Kategorie
@@ -291,10 +331,19 @@ Public Class ctlEingabe
                     "SELECT ID_Art, COALESCE(Art_Deutsch, Art_Wissenschaftlich) AS Art FROM tblArten WHERE ID_Art IN (SELECT ID_Art FROM tblSpezielleArtengruppenArten WHERE ID_SpezielleGruppe = @p0) ORDER BY 2")
                 Bind(cboArt, GetTable(Application, sql, If(ID_Gruppe > 0, ID_Gruppe, ID_SpezielleGruppe)), True)
             End If
-            SelectValue(cboArt, If(ID_Art > 0, CObj(ID_Art), Nothing))
+            SelectValue(cboArt, Nothing)
             dtpDatum.Value = Date.Today
-            SelectValue(cboOrt, GUID_Ort)
+            SelectValue(cboOrt, "")
             txtX.Text = "" : txtY.Text = "" : numAnzahl.Value = 1 : txtBemerkung.Text = ""
+            For Each c In _Listen.Keys
+                SetzeWert(c, Nothing)
+            Next
+            For Each kv In _Erhalten.Where(Function(e) Opt(Application.Optionen.NewDataPreserveFields, "IsPreserve" & _Erhalt(e.Key), False))
+                SetzeWert(kv.Key, kv.Value)
+            Next
+            If ID_Art > 0 Then SelectValue(cboArt, ID_Art)
+            If Datum <> Nothing Then dtpDatum.Value = Datum
+            If GUID_Ort <> "" Then SelectValue(cboOrt, GUID_Ort)
             _Dirty = False
         Finally
             _Loading = False
@@ -312,6 +361,39 @@ Public Class ctlEingabe
         IsWriteProtected = False
         RaiseEvent BeobachtungChanged()
     End Sub
+
+    ''' <summary>The value a field shows (list: its key).</summary>
+    Private Shared Function Wert(c As Control) As Object
+        If TypeOf c Is ComboBox Then Return CType(c, ComboBox).SelectedValue
+        If TypeOf c Is DateTimePicker Then Return CType(c, DateTimePicker).Value
+        If TypeOf c Is NumericUpDown Then Return CType(c, NumericUpDown).Value
+        Return c.Text
+    End Function
+
+    Private Shared Sub SetzeWert(c As Control, v As Object)
+        If TypeOf c Is ComboBox Then
+            SelectValue(CType(c, ComboBox), v)
+        ElseIf TypeOf c Is DateTimePicker Then
+            CType(c, DateTimePicker).Value = CDate(v)
+        ElseIf TypeOf c Is NumericUpDown Then
+            CType(c, NumericUpDown).Value = CDec(v)
+        Else
+            c.Text = If(v Is DBNull.Value, "", CStr(v))
+        End If
+    End Sub
+
+    ''' <summary>An option of a settings section by name (Standard when the section has none).</summary>
+    Private Shared Function Opt(Abschnitt As Object, Name As String, Standard As Boolean) As Boolean
+        Dim p = Abschnitt.GetType.GetProperty(Name)
+        Return If(p Is Nothing, Standard, CBool(p.GetValue(Abschnitt)))
+    End Function
+
+    ''' <summary>The count shown: under Mono Value can miss a typed change (after Value was set to the number it had, the next typed text counts as set by the program).</summary>
+    Private Function AnzahlWert() As Integer
+        Dim a As Decimal
+        If Decimal.TryParse(numAnzahl.Text, a) Then numAnzahl.Value = Math.Max(numAnzahl.Minimum, Math.Min(numAnzahl.Maximum, a))
+        Return CInt(numAnzahl.Value)
+    End Function
 
     Private Shared Function ParseD(s As String, ByRef d As Double) As Boolean
         Return Double.TryParse(s.Replace(","c, "."c), Globalization.NumberStyles.Float, Globalization.CultureInfo.InvariantCulture, d)
@@ -338,28 +420,29 @@ Public Class ctlEingabe
             Meldung = missing
             Return False
         End If
-        Dim x, y As Double
+        Dim x, y, z As Double
         ParseD(txtX.Text, x) : ParseD(txtY.Text, y)
         Dim ort = If(cboOrt.SelectedValue Is Nothing OrElse cboOrt.SelectedValue.ToString = "", Nothing, cboOrt.SelectedValue)
         Dim grp = If(GUID_Group = "", Nothing, GUID_Group)
+        Dim Spalten = {"ID_Art", "Datum", "Jahr", "Anzahl", "GUID_Ort", "GUID_Beobachter", "GUID_Group", "xWGS84", "yWGS84", "Bemerkung"}.Concat(_Listen.Keys.Select(Function(c) c.Name)).ToList
+        Dim Werte = {ID_Art, dtpDatum.Value.Date, dtpDatum.Value.Year, AnzahlWert(), ort, cboBeobachter.SelectedValue, grp, x, y, txtBemerkung.Text}.Concat(
+            _Listen.Select(Function(kv) If(kv.Value = "#", If(ParseD(kv.Key.Text, z), CObj(z), Nothing), If(If(Wert(kv.Key), "").ToString = "", Nothing, Wert(kv.Key))))).ToList
         Try
             If Beobachtung_IsNew Then
                 Dim g = NewGUID()
-                ExecSQL(Application, "INSERT INTO tblDaten (GUID_Daten, ID_Art, Datum, Jahr, Anzahl, GUID_Ort, GUID_Beobachter, GUID_Group, xWGS84, yWGS84, Bemerkung, Flag_Deleted, Erstellt_Am) " &
-                        "VALUES (@p0, @p1, @p2, @p3, @p4, @p5, @p6, @p7, @p8, @p9, @p10, 0, @p11)",
-                        g, ID_Art, dtpDatum.Value.Date, dtpDatum.Value.Year, CInt(numAnzahl.Value), ort, cboBeobachter.SelectedValue, grp, x, y, txtBemerkung.Text, Date.Now)
+                ExecSQL(Application, "INSERT INTO tblDaten (" & String.Join(", ", Spalten) & ", GUID_Daten, Flag_Deleted, Erstellt_Am) VALUES (" &
+                        String.Join(", ", Spalten.Select(Function(sp, i) "@p" & i)) & ", @p" & Spalten.Count & ", 0, @p" & (Spalten.Count + 1) & ")", Werte.Concat({g, Date.Now}).ToArray)
                 _GUID_Daten = g
                 _ID_Daten = CInt(GetValue(Application, "SELECT ID_Daten FROM tblDaten WHERE GUID_Daten = @p0", g))
             Else
-                ExecSQL(Application, "UPDATE tblDaten SET ID_Art = @p0, Datum = @p1, Jahr = @p2, Anzahl = @p3, GUID_Ort = @p4, GUID_Beobachter = @p5, GUID_Group = @p6, " &
-                        "xWGS84 = @p7, yWGS84 = @p8, Bemerkung = @p9 WHERE ID_Daten = @p10",
-                        ID_Art, dtpDatum.Value.Date, dtpDatum.Value.Year, CInt(numAnzahl.Value), ort, cboBeobachter.SelectedValue, grp, x, y, txtBemerkung.Text, _ID_Daten)
+                ExecSQL(Application, "UPDATE tblDaten SET " & String.Join(", ", Spalten.Select(Function(sp, i) sp & " = @p" & i)) & " WHERE ID_Daten = @p" & Spalten.Count, Werte.Concat({_ID_Daten}).ToArray)
             End If
         Catch ex As Exception
             Meldung = ex.Message
             Return False
         End Try
         _Dirty = False
+        _Erhalten = _Erhalt.Keys.ToDictionary(Function(c) c, Function(c) Wert(c))
         lblHeader.Text = HeaderText
         RaiseEvent BeobachtungStored()
         Return True
@@ -409,13 +492,15 @@ Public Class ctlEingabe
         RefreshData(Force)
     End Sub
 
-    ''' <summary>Shows or hides the input fields as chosen on the ribbon (group view: Anzahl, 30128).</summary>
+    ''' <summary>Shows or hides the input fields as chosen on the ribbon ("Sichtbarkeit von Eingabefeldern"; group view: its own options).</summary>
     Public Sub RefreshDesign()
-        If InGruppenansicht AndAlso Application IsNot Nothing Then
-            Dim Zeigen = Application.Optionen.ViewControlSettingsGroup.IsAnzahl
-            numAnzahl.Visible = Zeigen
-            _Panel.GetControlFromPosition(0, _Panel.GetRow(numAnzahl)).Visible = Zeigen
-        End If
+        If Application Is Nothing Then Return
+        Dim Optionen As Object = If(InGruppenansicht, CObj(Application.Optionen.ViewControlSettingsGroup), Application.Optionen.ViewControlSettings)
+        For Each kv In _Sicht
+            Dim Zeigen = Opt(Optionen, "Is" & kv.Value, True)
+            kv.Key.Visible = Zeigen
+            _Panel.GetControlFromPosition(0, _Panel.GetRow(kv.Key)).Visible = Zeigen
+        Next
         _Panel.PerformLayout()
     End Sub
 
@@ -458,6 +543,7 @@ Public Class ctlEingabe
 
     ''' <summary>Drops the changes: a stored observation is reloaded, a new one emptied.</summary>
     Public Sub Beobachtung_Cancel()
+        _Dirty = False
         If Beobachtung_IsNew Then Beobachtung_AddNew(_ID_Kategorie, 0, 0) Else ID_Daten = _ID_Daten
         RaiseEvent UndoChanged()
     End Sub

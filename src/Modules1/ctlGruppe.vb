@@ -131,9 +131,15 @@ Public Class ctlGruppe
         RaiseEvent GroupChanged()
     End Sub
 
-    ''' <summary>New observation of the group in the embedded input form.</summary>
+    ''' <summary>New observation of the group (its place and date) in the embedded input form; the observation
+    ''' entered before is stored first, with the group.</summary>
     Public Sub Beobachtung_AddNew(ID_Kategorie As Integer, ID_Gruppe As Integer, ID_SpezielleGruppe As Integer, Optional ID_Art As Integer = 0)
-        _Eingabe.Beobachtung_AddNew(ID_Kategorie, ID_Gruppe, ID_SpezielleGruppe, ID_Art, _GUID_Ort)
+        Dim Meldung As String = ""
+        If _Eingabe.IsDirty AndAlso Not Group_Store(False, Meldung) Then
+            If Meldung <> "" Then Application.ShowTaskDialog(Me, "Gruppenansicht", "Die Beobachtung konnte nicht gespeichert werden", Microsoft.Samples.TaskDialogIcon.Warning, Meldung)
+            Return
+        End If
+        _Eingabe.Beobachtung_AddNew(ID_Kategorie, ID_Gruppe, ID_SpezielleGruppe, ID_Art, _GUID_Ort, dtpDatum.Value.Date)
         _Eingabe.GUID_Group = _GUID_Group
     End Sub
 

@@ -16,7 +16,7 @@ Namespace Global.NORNERIO.MultiBaseCS.Tables
         ''' it creates or updates). It is above 318, the version that triggers the one-time MTB grid cleanup in
         ''' frmRibbon.6, and at least MinTableVersion 205.
         ''' </summary>
-        Public Const cTableVersion As Integer = 320
+        Public Const cTableVersion As Integer = 321
 
         Public ReadOnly Property TableVersion As Integer
             Get

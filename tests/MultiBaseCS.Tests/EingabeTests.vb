@@ -25,7 +25,20 @@ Public Class EingabeTests
     Private Shared Function Teil(Modul As Object, Name As String) As Control
         Dim f = Modul.GetType().GetField(Name, BindingFlags.NonPublic Or BindingFlags.Instance)
         If f IsNot Nothing Then Return CType(f.GetValue(Modul), Control)
-        Return CType(Modul.GetType().GetProperty(Name, BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(Modul), Control)
+        Dim p = Modul.GetType().GetProperty(Name, BindingFlags.NonPublic Or BindingFlags.Instance)
+        If p IsNot Nothing Then Return CType(p.GetValue(Modul), Control)
+        Return Alle(Of Control)(CType(Modul, Control)).First(Function(c) c.Name = Name) ' a further field, by its column
+    End Function
+
+    ''' <summary>A new group stored under this name, on the page Gruppenansicht.</summary>
+    Private Function NeueGruppe(Name As String) As Object
+        P.Klicke(clsEnums.eMenus.Gruppen)
+        P.Rufe("NavBarControlEx_GruppeAddNew")
+        Dim Gruppe As Object = P.Rufe("get__Gruppe")
+        Teil(Gruppe, "txtBezeichnung").Text = Name
+        CType(Teil(Gruppe, "dtpDatum"), DateTimePicker).Value = New Date(2025, 6, 1)
+        P.Klicke(4503)
+        Return Gruppe
     End Function
 
     Private Function Seite() As Integer
@@ -59,7 +72,7 @@ Public Class EingabeTests
 
     ''' <summary>Fills a field of the input form as the user does.</summary>
     Private Sub Eingeben(Eingabe As Object, Feld As String, Wert As Object)
-        Dim f = Eingabe.GetType().GetField(Feld, BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(Eingabe)
+        Dim f = Teil(Eingabe, Feld)
         If TypeOf f Is ComboBox Then
             CType(f, ComboBox).SelectedIndex = CType(f, ComboBox).Items.Count - 1
         Else
@@ -117,7 +130,7 @@ Public Class EingabeTests
         Dim nVorher As Integer = Anzahl()
         P.Klicke(clsEnums.eMenus.Eingabe)
         P.Rufe("Eingabe_New", CInt(clsEnums.eKategorie.Voegel), 0, 0)
-        Eingeben(P.Rufe("get__Eingabe"), "txtX", "9.73")
+        Eingeben(P.Rufe("get__Eingabe"), "txtX", "9.7") ' other than the kept coordinates
         Dim Meldung As String = ""
         Assert.False(CType(P.Rufe("get__Eingabe"), Object).Beobachtung_Store(True, Meldung))
         Assert.Contains("Art", Meldung)
@@ -167,7 +180,7 @@ Public Class EingabeTests
         P.Rufe("NavBarControlEx_GruppeAddNew")
         P.Rufe("Eingabe_New", CInt(clsEnums.eKategorie.Voegel), 0, 0)
         Dim Gruppe As Object = P.Rufe("get__Gruppe")
-        Eingeben(Teil(Gruppe, "_Eingabe"), "txtX", "9.73") ' begun in a group without a name: refused, then started over
+        Eingeben(Teil(Gruppe, "_Eingabe"), "txtX", "9.7") ' begun in a group without a name: refused, then started over
         Assert.False(CBool(Gruppe.Group_Store(False, "")))
         P.Rufe("NavBarControlEx_GruppeAddNew") ' a new, empty group
         Dim nGruppen As Integer = Zahl("SELECT COUNT(*) FROM tblGruppen"), nDaten As Integer = Anzahl()
@@ -303,6 +316,101 @@ Public Class EingabeTests
         Assert.Equal(Zweite, CInt(Eingabe.ID_Daten))
         Assert.Equal("", Teil(Eingabe, "txtX").Text)
         P.Klicke(2204) ' Rückgängig
+    End Sub
+
+    <Fact>
+    Public Sub Gruppe_JedeBeobachtungWirdBeimNaechstenKategorieknopfGespeichert()
+        Dim Gruppe = NeueGruppe("Exkursion Teich")
+        P.Rufe("Eingabe_New", CInt(clsEnums.eKategorie.Voegel), 0, 0)
+        Ausfuellen(Teil(Gruppe, "_Eingabe"))
+        P.Rufe("Eingabe_New", CInt(clsEnums.eKategorie.Amphibien_Reptilien), 0, 0) ' the next category button stores the first
+        Ausfuellen(Teil(Gruppe, "_Eingabe"))
+        P.Rufe("Eingabe_New", CInt(clsEnums.eKategorie.Voegel), 0, 0)
+        Assert.Equal(2, Zahl("SELECT COUNT(*) FROM tblDaten WHERE GUID_Group = @p0", CStr(Gruppe.GUID_Group)))
+    End Sub
+
+    <Fact>
+    Public Sub Gruppe_BeobachtungTraegtDasDatumDerGruppe()
+        Dim Gruppe = NeueGruppe("Exkursion Wiese")
+        P.Rufe("Eingabe_New", CInt(clsEnums.eKategorie.Voegel), 0, 0)
+        Ausfuellen(Teil(Gruppe, "_Eingabe"))
+        P.Klicke(clsEnums.eMenus.Liste) ' leaving the group view stores it
+        Assert.Equal(1, Zahl("SELECT COUNT(*) FROM tblDaten WHERE GUID_Group = @p0 AND Jahr = 2025", CStr(Gruppe.GUID_Group)))
+    End Sub
+
+    <Fact>
+    Public Sub Kategorieknopf_SpeichertDieEingegebeneBeobachtung()
+        P.Klicke(clsEnums.eMenus.Eingabe)
+        P.Rufe("Eingabe_New", CInt(clsEnums.eKategorie.Voegel), 0, 0)
+        Ausfuellen(P.Rufe("get__Eingabe"))
+        Dim nVorher As Integer = Anzahl()
+        P.Rufe("Eingabe_New", CInt(clsEnums.eKategorie.Amphibien_Reptilien), 0, 0)
+        Assert.Equal(nVorher + 1, Anzahl())
+    End Sub
+
+    <Fact>
+    Public Sub Duplikat_SpeichertDieNeuEingetippteAnzahl()
+        P.Klicke(clsEnums.eMenus.Eingabe)
+        P.Rufe("Eingabe_New", CInt(clsEnums.eKategorie.Voegel), 0, 0)
+        Dim Eingabe As Object = P.Rufe("get__Eingabe")
+        Ausfuellen(Eingabe)
+        Eingeben(Eingabe, "numAnzahl", "12")
+        P.Klicke(2201)
+        P.Klicke(2203) ' duplicate, then retype the count
+        Eingeben(Eingabe, "numAnzahl", "7")
+        P.Klicke(2201)
+        Assert.Equal(7, Zahl("SELECT Anzahl FROM tblDaten WHERE ID_Daten = @p0", CInt(Eingabe.ID_Daten)))
+    End Sub
+
+    <Fact>
+    Public Sub KategorieAendern_NurOhneSchreibschutz()
+        GespeicherteBeobachtung()
+        Dim Knopf = P.Hauptfenster.RibbonControl.Items.First(Function(i) i.Id = 2227)
+        Assert.True(Knopf.Enabled)
+        P.Klicke(2226) ' Schreibschutz an
+        Assert.False(Knopf.Enabled)
+        P.Klicke(2226)
+    End Sub
+
+    <Fact>
+    Public Sub WeitereFelder_WerdenGespeichertUndGeladen()
+        P.Klicke(clsEnums.eMenus.Eingabe)
+        P.Rufe("Eingabe_New", CInt(clsEnums.eKategorie.Voegel), 0, 0)
+        Dim Eingabe As Object = P.Rufe("get__Eingabe")
+        Ausfuellen(Eingabe)
+        Eingeben(Eingabe, "ID_Nachweis", Nothing)
+        Eingeben(Eingabe, "WeitereBeobachter", "Erika")
+        Eingeben(Eingabe, "Hoehe", "120")
+        P.Klicke(2201)
+        Assert.Equal(1, Zahl("SELECT COUNT(*) FROM tblDaten WHERE ID_Daten = @p0 AND ID_Nachweis > 0 AND WeitereBeobachter = 'Erika' AND Hoehe = 120", CInt(Eingabe.ID_Daten)))
+        P.Rufe("Eingabe_New", CInt(clsEnums.eKategorie.Voegel), 0, 0)
+        P.Klicke(2253) ' back to it, the last one
+        Assert.Equal("Erika", Teil(Eingabe, "WeitereBeobachter").Text)
+    End Sub
+
+    <Fact>
+    Public Sub Sichtbarkeit_BlendetKoordinatenUndEinheitAus()
+        P.Klicke(clsEnums.eMenus.Eingabe)
+        Dim Eingabe As Object = P.Rufe("get__Eingabe")
+        P.Klicke(30048) : P.Klicke(30027) ' Koordinaten, Einheit
+        Assert.False(Teil(Eingabe, "txtY").Visible)
+        Assert.False(Teil(Eingabe, "Einheit").Visible)
+        P.Klicke(30048) : P.Klicke(30027)
+        Assert.True(Teil(Eingabe, "txtY").Visible)
+    End Sub
+
+    <Fact>
+    Public Sub Erhalten_BemerkungGehtInDieNaechsteBeobachtung()
+        P.Klicke(30814) ' Bemerkung erhalten
+        P.Klicke(clsEnums.eMenus.Eingabe)
+        P.Rufe("Eingabe_New", CInt(clsEnums.eKategorie.Voegel), 0, 0)
+        Dim Eingabe As Object = P.Rufe("get__Eingabe")
+        Ausfuellen(Eingabe)
+        Eingeben(Eingabe, "txtBemerkung", "am Teich")
+        P.Klicke(2201)
+        P.Rufe("Eingabe_New", CInt(clsEnums.eKategorie.Voegel), 0, 0)
+        P.Klicke(30814)
+        Assert.Equal("am Teich", Teil(Eingabe, "txtBemerkung").Text)
     End Sub
 
 End Class
