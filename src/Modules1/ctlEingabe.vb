@@ -422,12 +422,14 @@ Partial Public Class ctlEingabe
         Try
             If Beobachtung_IsNew Then
                 Dim g = NewGUID()
-                ExecSQL(Application, "INSERT INTO tblDaten (" & String.Join(", ", Spalten) & ", GUID_Daten, Flag_Deleted, Erstellt_Am) VALUES (" &
-                        String.Join(", ", Spalten.Select(Function(sp, i) "@p" & i)) & ", @p" & Spalten.Count & ", 0, @p" & (Spalten.Count + 1) & ")", Werte.Concat({g, Date.Now}).ToArray)
+                ' the signed-in user creates and owns it (the list's owner and creator filters)
+                ExecSQL(Application, "INSERT INTO tblDaten (" & String.Join(", ", Spalten) & ", GUID_Daten, Flag_Deleted, Erstellt_Am, GUID_Besitzer, GUID_Ersteller) VALUES (" &
+                        String.Join(", ", Spalten.Select(Function(sp, i) "@p" & i)) & ", @p" & Spalten.Count & ", 0, @p" & (Spalten.Count + 1) & ", @p" & (Spalten.Count + 2) & ", @p" & (Spalten.Count + 2) & ")",
+                        Werte.Concat({g, Date.Now, Application.User.GUID_User}).ToArray)
                 _GUID_Daten = g
                 _ID_Daten = CInt(GetValue(Application, "SELECT ID_Daten FROM tblDaten WHERE GUID_Daten = @p0", g))
             Else
-                ExecSQL(Application, "UPDATE tblDaten SET " & String.Join(", ", Spalten.Select(Function(sp, i) sp & " = @p" & i)) & " WHERE ID_Daten = @p" & Spalten.Count, Werte.Concat({_ID_Daten}).ToArray)
+                ExecSQL(Application, "UPDATE tblDaten SET " & String.Join(", ", Spalten.Select(Function(sp, i) sp & " = @p" & i)) & ", Geaendert_Am = @p" & (Spalten.Count + 1) & " WHERE ID_Daten = @p" & Spalten.Count, Werte.Concat({_ID_Daten, Date.Now}).ToArray)
             End If
         Catch ex As Exception
             Meldung = ex.Message

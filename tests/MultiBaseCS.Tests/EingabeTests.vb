@@ -412,6 +412,8 @@ Public Class EingabeTests
         Eingeben(Eingabe, "Hoehe", "120")
         P.Klicke(2201)
         Assert.Equal(1, Zahl("SELECT COUNT(*) FROM tblDaten WHERE ID_Daten = @p0 AND ID_Nachweis > 0 AND WeitereBeobachter = 'Erika' AND Hoehe = 120", CInt(Eingabe.ID_Daten)))
+        ' the signed-in user creates and owns it (the list's owner and creator filters)
+        Assert.Equal(1, Zahl("SELECT COUNT(*) FROM tblDaten WHERE ID_Daten = @p0 AND GUID_Besitzer = @p1 AND GUID_Ersteller = @p1", CInt(Eingabe.ID_Daten), P.Hauptfenster.Application.User.GUID_User))
         P.Rufe("Eingabe_New", CInt(clsEnums.eKategorie.Voegel), 0, 0)
         P.Klicke(2253) ' back to it, the last one
         Assert.Equal("Erika", Teil(Eingabe, "WeitereBeobachter").Text)
