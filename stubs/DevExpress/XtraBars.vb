@@ -531,6 +531,7 @@ Namespace DevExpress.XtraBars
             pnl.Size = pnl.PreferredSize
             Dim host As New ToolStripControlHost(pnl) With {.AutoSize = False, .Size = pnl.PreferredSize}
             AddHandler host.Disposed, Sub() _editors.Remove(ed)
+            GC.SuppressFinalize(host) ' Mono's finalizer at exit disposes the shown editor, which measures text with fonts already freed and ends the process
             Return host
         End Function
     End Class
@@ -876,11 +877,7 @@ Namespace DevExpress.XtraBars
             Else
                 Dim btn As New ToolStripButton
                 btn.DoubleClickEnabled = True
-                AddHandler btn.Click, Sub()
-                                          ' a click in the strip's overflow menu closes it first (it stayed open, blank, when the click rebuilt the strip)
-                                          If btn.IsOnOverflow Then btn.Owner.OverflowButton.HideDropDown()
-                                          it.PerformClick(l)
-                                      End Sub
+                AddHandler btn.Click, Sub() it.PerformClick(l)
                 AddHandler btn.DoubleClick, Sub() it.PerformDoubleClick(l)
                 t = btn
             End If

@@ -65,7 +65,7 @@ Namespace DevExpress.XtraBars.Ribbon
         Public Event ItemClick As ItemClickEventHandler
 
         Private ReadOnly _header As New ToolStrip With {.GripStyle = ToolStripGripStyle.Hidden, .Dock = DockStyle.Top, .Stretch = True}
-        Private ReadOnly _pageStrip As New ToolStrip With {.GripStyle = ToolStripGripStyle.Hidden, .Dock = DockStyle.Top, .Stretch = True, .ImageScalingSize = New Size(16, 16)}
+        Private ReadOnly _pageStrip As New ToolStrip With {.GripStyle = ToolStripGripStyle.Hidden, .Dock = DockStyle.Top, .Stretch = True, .ImageScalingSize = New Size(16, 16), .LayoutStyle = ToolStripLayoutStyle.Flow, .AutoSize = False}
         Private ReadOnly _message As New Panel With {.Dock = DockStyle.Top, .Height = 26, .Visible = False, .BackColor = SystemColors.Info}
         Private ReadOnly _messageLabel As New Label With {.Dock = DockStyle.Fill, .TextAlign = ContentAlignment.MiddleLeft, .AutoEllipsis = True}
         Private ReadOnly _messageButtons As New FlowLayoutPanel With {.Dock = DockStyle.Right, .AutoSize = True, .WrapContents = False}
@@ -91,6 +91,7 @@ Namespace DevExpress.XtraBars.Ribbon
             _header.Items.Add(_appButton)
             AddHandler _appButton.Click, AddressOf ShowApplicationMenu
             AddHandler _pageStrip.SizeChanged, Sub() UpdateHeight()
+            AddHandler _pageStrip.LayoutCompleted, Sub() UpdateHeight()
             AddHandler _header.SizeChanged, Sub() UpdateHeight()
             UpdateHeight()
         End Sub
@@ -247,17 +248,14 @@ Namespace DevExpress.XtraBars.Ribbon
                 Next
             End If
             _pageStrip.ResumeLayout()
-            ' The strip grows to its tallest item (large buttons with two text lines).
-            Dim tallest = 0
-            For Each t As ToolStripItem In _pageStrip.Items
-                tallest = Math.Max(tallest, t.GetPreferredSize(Size.Empty).Height + t.Margin.Vertical)
-            Next
-            _pageStrip.AutoSize = False
-            _pageStrip.Height = Math.Max(25, tallest + _pageStrip.Padding.Vertical + 2)
-            UpdateHeight()
+            _pageStrip.PerformLayout() ' Mono's first pass leaves the images of small buttons out of their width
         End Sub
 
+        ' The page's items flow into as many rows as the width needs (Mono's overflow menu is one column, taller than
+        ' the screen); the strip grows to the bottom of its last row.
         Private Sub UpdateHeight()
+            Dim bottom = _pageStrip.Items.Cast(Of ToolStripItem).Where(Function(t) t.Available).Select(Function(t) t.Bounds.Bottom + t.Margin.Bottom).DefaultIfEmpty(0).Max()
+            _pageStrip.Height = Math.Max(25, bottom + _pageStrip.Padding.Bottom + 2)
             Height = _header.Height + _pageStrip.Height + If(_message.Visible, _message.Height, 0)
         End Sub
 

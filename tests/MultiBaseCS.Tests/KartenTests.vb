@@ -86,9 +86,10 @@ Public Class KartenTests
             For y = 0 To b.Height - 1
                 For x = 0 To b.Width - 1
                     If b.GetPixel(x, y).ToArgb <> Farbe.ToArgb Then Continue For
-                    Dim p As New Point(x, y)
-                    Dim f = Flecken.FirstOrDefault(Function(l) l.Any(Function(q) Math.Abs(q.X - x) <= 1 AndAlso Math.Abs(q.Y - y) <= 1))
-                    If f Is Nothing Then Flecken.Add(New List(Of Point) From {p}) Else f.Add(p)
+                    ' a pixel joins the dots it touches into one (at some map sizes a dot's first rows lie apart)
+                    Dim Nah = Flecken.Where(Function(l) l.Any(Function(q) Math.Abs(q.X - x) <= 1 AndAlso Math.Abs(q.Y - y) <= 1)).ToList
+                    Flecken.RemoveAll(AddressOf Nah.Contains)
+                    Flecken.Add(Nah.SelectMany(Function(l) l).Append(New Point(x, y)).ToList)
                 Next
             Next
         End Using
