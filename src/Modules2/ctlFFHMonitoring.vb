@@ -422,8 +422,10 @@ Namespace Global.NORNERIO.MultiBaseCS.Forms.DevEx
             If Dt Is Nothing Then Return
             Using D As New SaveFileDialog With {.Filter = "XML-Dateien|*.xml", .FileName = "FFH-Bewertungen.xml"}
                 If D.ShowDialog(Me) <> DialogResult.OK Then Return
-                If Dt.TableName = "" Then Dt.TableName = "tblFFHBewertungen"
-                Dt.WriteXml(D.FileName, XmlWriteMode.WriteSchema)
+                Dim Kopie = Dt.Copy() ' without the blank row that stands in for the grid's new row
+                For Each R In Kopie.Rows.Cast(Of DataRow).Where(Function(x) x.RowState = DataRowState.Added AndAlso Leer(x)).ToList() : Kopie.Rows.Remove(R) : Next
+                If Kopie.TableName = "" Then Kopie.TableName = "tblFFHBewertungen"
+                Kopie.WriteXml(D.FileName, XmlWriteMode.WriteSchema)
             End Using
         End Sub
 

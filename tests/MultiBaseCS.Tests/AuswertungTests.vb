@@ -277,6 +277,11 @@ Public Class AuswertungTests
         ' another species and back: both stored ratings are shown
         Arten.WaehleID(302) : Arten.WaehleID(304)
         Assert.Equal(2, Feld(Of DataGridView)(FFH, "_Bewertungen").Rows.Cast(Of DataGridViewRow).Count(Function(z) UG.Equals(z.Cells("GUID_Ort").Value)))
+        ' the XML export holds the stored ratings, not the blank row for a new one
+        Dim Xml = IO.Path.Combine(IO.Path.GetTempPath(), NeueGUID() & ".xml")
+        MitDialogen(Sub() P.Klicke(9613), Dateidialog(Xml))
+        Dim Gelesen As New DataSet : Gelesen.ReadXml(Xml) : IO.File.Delete(Xml)
+        Assert.Equal(2, Gelesen.Tables(0).Rows.Count)
     End Sub
 
     <Fact>

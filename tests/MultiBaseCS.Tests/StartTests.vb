@@ -75,10 +75,11 @@ Public Class StartTests
     <Fact>
     Public Sub Zielmodul_DerListeBleibtAlsEinstellungGespeichert()
         Dim Navigation As New Global.MultiBaseCS.NavBarListe With {.Application = P.Hauptfenster.Application}
-        Navigation.ZielModul = eModule.Karte
-        Assert.Equal(eModule.Karte, New Global.MultiBaseCS.NavBarListe With {.Application = P.Hauptfenster.Application}.ZielModul)
+        ' the overview map last: the setting stays for the later tests
         Navigation.ZielModul = eModule.Kartenexport
         Assert.Equal(eModule.Kartenexport, New Global.MultiBaseCS.NavBarListe With {.Application = P.Hauptfenster.Application}.ZielModul)
+        Navigation.ZielModul = eModule.Karte
+        Assert.Equal(eModule.Karte, New Global.MultiBaseCS.NavBarListe With {.Application = P.Hauptfenster.Application}.ZielModul)
     End Sub
 
 End Class
