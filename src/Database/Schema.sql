@@ -71,6 +71,7 @@ CREATE TABLE IF NOT EXISTS tblDaten (
     Anzahl_NichtBluehend INTEGER,
     Traegerbaum TEXT,
     Deckungsgrad TEXT,
+    ShapeInformationen TEXT,
     Flag_Deleted INTEGER NOT NULL DEFAULT 0,
     Flag_Falsch INTEGER NOT NULL DEFAULT 0,
     Flag_Intern INTEGER NOT NULL DEFAULT 0,

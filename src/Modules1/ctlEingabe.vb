@@ -96,7 +96,8 @@ Partial Public Class ctlEingabe
                        ("Anzahl blühend", "Anzahl_Bluehend", "#", "AnzahlBluehend", ""), ("Anzahl nicht blühend", "Anzahl_NichtBluehend", "#", "AnzahlBluehend", ""),
                        ("Geschlecht", "ID_Geschlecht", "tblGeschlechter", "AnzahlDetails", ""), ("Alter (Stadium)", "ID_Stadium", "tblStadien", "Alter", ""),
                        ("Substrat", "ID_Substrat", "tblSubstrate", "", "Substrat"), ("Substratzustand", "ID_Substratzustand", "tblSubstratZustaende", "", "Substratzustand"),
-                       ("Trägerbaum", "Traegerbaum", "", "", "Traegerbaum"), ("Deckungsgrad", "Deckungsgrad", "", "", "Deckungsgrad")}
+                       ("Trägerbaum", "Traegerbaum", "", "", "Traegerbaum"), ("Deckungsgrad", "Deckungsgrad", "", "", "Deckungsgrad"),
+                       ("Shape-Informationen", "ShapeInformationen", "", "ShapeInformationen", "")}
             Dim c As Control = If(f.Item3 = "" OrElse f.Item3 = "#", New TextBox With {.Width = 320}, New ComboBox With {.DropDownStyle = ComboBoxStyle.DropDownList, .Width = 320})
             c.Name = f.Item2 : AddRow(f.Item1, c) : _Listen(c) = f.Item3
             If f.Item4 <> "" Then _Sicht(c) = f.Item4
