@@ -486,7 +486,7 @@ Public Class NavBarStammdaten
             ' master-data kind.
             Case clsEnums.eMenuConstants.MANAGE_AnnotationsReferences, clsEnums.eMenuConstants.MANAGE_ReferenceValues : Return clsEnums.eMasterData.Annotation_Referenz
             Case clsEnums.eMenuConstants.MANAGE_CustomSql : Return clsEnums.eMasterData.CustomSql
-            Case clsEnums.eMenuConstants.MANAGE_User : Return clsEnums.eMasterData.User
+            Case clsEnums.eMenuConstants.MANAGE_User : Return clsEnums.eMasterData.Benutzer
             Case clsEnums.eMenuConstants.MANAGE_WorkTask : Return clsEnums.eMasterData.WorkTask
             Case clsEnums.eMenuConstants.MANAGE_BiotopType_KV : Return clsEnums.eMasterData.BiotopTypenRingserien
             Case clsEnums.eMenuConstants.MANAGE_Beringungszentrale_KV : Return clsEnums.eMasterData.BeringungszentralenBatBase

@@ -768,7 +768,6 @@ Namespace Global.NORNERIO.MultiBaseCS.BaseClasses
             Toleranz = 103
             Typ_Mitarbeiter = 104
             Units = 105
-            User = 106
             Verifikation = 107
             VerweisType_RingTo = 108
             Vorkommen_A_R = 109

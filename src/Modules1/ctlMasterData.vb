@@ -167,7 +167,7 @@ Public Class ctlMasterData
         {eMasterData.BehaviourState, "Verhalten/Zustand|tblVerhalten|ID_Verhalten, Verhalten, ID_Kategorie|ID_Verhalten"},
         {eMasterData.Annotations, "Zusatzfelder|tblZusatzfelder|ID_UF, Zusatzfeld|"},
         {eMasterData.Annotation_Referenz, "Zusatzfeld-Referenzen|tblUserRefList|ID_URef, ItemValue|"},
-        {eMasterData.User, cBenutzer}, {eMasterData.Benutzer, cBenutzer},
+        {eMasterData.Benutzer, cBenutzer},
         {eMasterData.WorkTask, "Arbeitsaufträge|tblWorkerItems|GUID_WorkerItem, ID_WorkerTyp, FileName, DateCreated, ID_Status|"},
         {eMasterData.BeringungszentralenBatBase, "Beringungszentralen|tblBeringungszentralen|ID_Beringungszentrale, Beringungszentrale|"},
         {eMasterData.RingfarbenBatBase, "Ringfarben|tblRingfarben|ID_Ringfarbe, Ringfarbe|"}}

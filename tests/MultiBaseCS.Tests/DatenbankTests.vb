@@ -106,6 +106,11 @@ Public Class DatenbankTests
             Assert.False(App.User.ChangePWD)
             Assert.False(App.User.LoginUser("Erika", ""))
             Assert.True(App.User.LoginUser("Erika", "geheim"))
+            ' the navigation bar's «Benutzerverwaltung» refuses her, as the ribbon's does
+            Dim Privat = Function(o As Object, Name As String) o.GetType().GetField(Name, BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(o)
+            Dim Panel = CType(Privat(P.Rufe("get_NavBarControlEx"), "_ModuleControls"), IDictionary)(NORNERIO.MultiBaseCS.UserControls.ShortcutBar.eModule.Stammdaten)
+            Dim Eintrag = CType(Privat(Panel, "_mnuWeitereStammdaten"), DevExpress.Utils.Menu.DXPopupMenu).Items.Cast(Of DevExpress.Utils.Menu.DXMenuItem).First(Function(i) i.Caption = "Benutzerverwaltung")
+            Assert.Contains("Keine Berechtigung", Meldungen(Sub() Eintrag.GenerateClickEvent()))
         Finally
             App.Optionen.UserManagementSettings.UseLogin = False
             App.Optionen.Store()
