@@ -133,7 +133,7 @@ Namespace Global.NORNERIO.MultiBaseCS.Forms
             LastErrorMsg = ""
             _HasFFH = False
             Try
-                Dim Quelle = clsModulDaten.Tabelle(_App, 0, "SELECT d.GUID_Daten, a.Art_Deutsch AS Art, d.Datum, d.Anzahl, d.GUID_Ort, d.MTB, d.MTBQ, d.Raster, g.Ortsbezeichnung FROM tblDaten d " &
+                Dim Quelle = clsModulDaten.Tabelle(_App, 0, "SELECT d.GUID_Daten, COALESCE(a.Art_Deutsch, a.Art_Wissenschaftlich) AS Art, d.Datum, d.Anzahl, d.GUID_Ort, d.MTB, d.MTBQ, d.Raster, g.Ortsbezeichnung FROM tblDaten d " &
                                                    "LEFT JOIN tblGeometrie g ON g.GUID_Ort = d.GUID_Ort LEFT JOIN tblArten a ON a.ID_Art = d.ID_Art WHERE d.Flag_Deleted = 0" & If(IsBatBase, " AND d.ID_AddIn = @p0", ""),
                                                    If(IsBatBase, New Object() {CInt(eAddInType.BatBase)}, New Object() {}))
                 Dim Menge As HashSet(Of String) = If(GUIDs Is Nothing OrElse GUIDs.GUIDs Is Nothing OrElse GUIDs.GUIDs.Count = 0, Nothing,

@@ -295,22 +295,22 @@ Namespace Global.NORNERIO.MultiBaseCS.Forms.DevEx
 
         ''' <summary>One entry per site: shows the observations there.</summary>
         Public Function KartenMenue() As DXPopupMenu
-            Return OrtsMenue("Beobachtungen an ", ctlFFHMonitoringArten.ePages_FFHMonitoring.Uebersicht, Function() _Beobachtungen)
+            Return OrtsMenue("Beobachtungen an ", ctlFFHMonitoringArten.ePages_FFHMonitoring.Uebersicht, _Beobachtungen)
         End Function
 
         ''' <summary>One entry per site: shows its ratings for editing.</summary>
         Public Function BearbeitenMenue() As DXPopupMenu
-            Return OrtsMenue("Bewertungen von ", ctlFFHMonitoringArten.ePages_FFHMonitoring.Eingabe, Function() _Bewertungen)
+            Return OrtsMenue("Bewertungen von ", ctlFFHMonitoringArten.ePages_FFHMonitoring.Eingabe, _Bewertungen)
         End Function
 
-        Private Function OrtsMenue(Text As String, Seite As ctlFFHMonitoringArten.ePages_FFHMonitoring, Ziel As Func(Of DataGridView)) As DXPopupMenu
+        Private Function OrtsMenue(Text As String, Seite As ctlFFHMonitoringArten.ePages_FFHMonitoring, Ziel As DataGridView) As DXPopupMenu
             Dim Menue As New DXPopupMenu
             If Kontext() = 0 Then Return Menue
             For Each Ort In Orte()
                 Dim GUID_Ort = Ort.Item1
                 Menue.Items.Add(New DXMenuItem(Text & Ort.Item2, Sub()
                                                                      SelectedPage = Seite
-                                                                     Dim Dt = TryCast(Ziel().DataSource, DataTable)
+                                                                     Dim Dt = TryCast(Ziel.DataSource, DataTable)
                                                                      If Dt IsNot Nothing Then Dt.DefaultView.RowFilter = "GUID_Ort = '" & GUID_Ort.Replace("'", "''") & "'"
                                                                  End Sub))
             Next
