@@ -25,7 +25,8 @@ Public Class MapView
         Inherits clsMapLayerData
         Public Property Caption As String = ""
         Public Property IconFundpunkt As eFundpunkte = eFundpunkte.Rot_hell
-        Public Property IconSize As Integer = 10
+        ''' <summary>Point size as the navigation bar chooses it (eFundpunkteSize: 1 = 10 pixels).</summary>
+        Public Property IconSize As Integer = 1
         Public Property IconVerlauf As Boolean
         ''' <summary>Colour of the points; Color.Empty = the colour of IconFundpunkt.</summary>
         Public Property Farbe As Color
@@ -37,7 +38,7 @@ Public Class MapView
             End Get
         End Property
         Public Overrides Function PointStyle(Jahr As Integer) As (Farbe As Color, Groesse As Integer)
-            Return (If(Farbe.IsEmpty, ToColor(IconFundpunkt), Farbe), IconSize)
+            Return (If(Farbe.IsEmpty, ToColor(IconFundpunkt), Farbe), ToPixel(CType(IconSize, eFundpunkteSize)))
         End Function
     End Class
 

@@ -149,13 +149,13 @@ Public Class MapViewer
         Return (p.X, p.Y)
     End Function
 
-    ''' <summary>Bounds of all visible points and lines and of the background picture (degrees), with a margin.</summary>
+    ''' <summary>Bounds of all visible points (where they are drawn) and lines and of the background picture (degrees), with a margin.</summary>
     Private Function Extent() As RectangleF
         Dim xs As New List(Of Double), ys As New List(Of Double)
         Dim hg = Hintergrund()
         If hg.HasValue Then xs.AddRange({hg.Value.Lage.Left, hg.Value.Lage.Right}) : ys.AddRange({hg.Value.Lage.Top, hg.Value.Lage.Bottom})
         For Each l In Layers.Where(Function(x) x.Visible)
-            xs.AddRange(l.Points.Select(Function(p) p.X)) : ys.AddRange(l.Points.Select(Function(p) p.Y))
+            xs.AddRange(l.Points.Select(Function(p) Zeichenlage(p).X)) : ys.AddRange(l.Points.Select(Function(p) Zeichenlage(p).Y))
             For Each ln In l.Lines
                 xs.AddRange(ln.Select(Function(p) CDbl(p.X))) : ys.AddRange(ln.Select(Function(p) CDbl(p.Y)))
             Next

@@ -116,8 +116,8 @@ Partial Public Class ctlEingabe
         Bereich("Geographische Elemente", Function() IsShowGeographischeElemente, "SELECT d.MTB, d.MTBQ, d.Raster, r.Region, g.Ortsbezeichnung AS Ort FROM tblDaten d " &
                 "LEFT JOIN tblGeometrie g ON g.GUID_Ort = d.GUID_Ort LEFT JOIN tblRegionen r ON r.GUID_Region = g.GUID_Region WHERE d.GUID_Daten = @p0", True)
         Bereich("Weitere Eingabefelder", Function() IsShowAdditionalFields, "SELECT DatumWiedervorlage AS Wiedervorlage FROM tblDatenZusatz WHERE GUID_Daten = @p0", True)
-        Bereich("Zusatzfelder", Function() IsShowDetails, "SELECT ID_UF AS Feld, Wert FROM tblDetails WHERE GUID_Daten = @p0 ORDER BY ID_UF", False)
-        Bereich("Korrekturliste", Function() IsShowKorrekturElemente, "SELECT Datum, ID_Status AS Status, Bemerkung FROM tblKorrekturElemente WHERE GUID_Parent = @p0 ORDER BY Datum DESC", False)
+        Bereich("Zusatzfelder", Function() IsShowDetails, "SELECT COALESCE(z.Zusatzfeld, d.ID_UF) AS Feld, d.Wert FROM tblDetails d LEFT JOIN tblZusatzfelder z ON z.ID_UF = d.ID_UF WHERE d.GUID_Daten = @p0 ORDER BY d.ID_UF", False)
+        Bereich("Korrekturliste", Function() IsShowKorrekturElemente, "SELECT Datum, CASE ID_Status WHEN 0 THEN 'Offen' WHEN 1 THEN 'Bearbeitet' WHEN 2 THEN 'Abgeschlossen' END AS Status, Bemerkung FROM tblKorrekturElemente WHERE GUID_Parent = @p0 ORDER BY Datum DESC", False)
         _Dateien = Bereich("Bilder und Dokumente", Function() IsShowFiles, "SELECT GUID_File, Dateiname, Bemerkung FROM tblFilesMapping WHERE GUID_Parent = @p0 ORDER BY Dateiname", False)
         Dim Neu As New FlowLayoutPanel With {.Dock = DockStyle.Bottom, .AutoSize = True}
         Neu.Controls.AddRange({New Label With {.Text = "Datei", .Width = 70}, txtDateiname, btnDateiWaehlen, New Label With {.Text = "Bemerkung", .Width = 70}, txtDateiBemerkung, btnDateiHinzufuegen, btnDateiEntfernen})

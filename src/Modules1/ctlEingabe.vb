@@ -141,9 +141,9 @@ Partial Public Class ctlEingabe
         RaiseEvent BeobachtungChanged()
     End Sub
 
-    ''' <summary>Takes the coordinates of the chosen place when none are entered yet.</summary>
+    ''' <summary>Takes the coordinates of the chosen place (kept or loaded ones stay until the place is changed).</summary>
     Private Sub Ort_Changed(sender As Object, e As EventArgs)
-        If _Loading OrElse txtX.Text.Trim <> "" OrElse cboOrt.SelectedValue Is Nothing OrElse Application Is Nothing Then Return
+        If _Loading OrElse cboOrt.SelectedValue Is Nothing OrElse Application Is Nothing Then Return
         Dim dt = GetTable(Application, "SELECT xWGS84, yWGS84 FROM tblGeometrie WHERE GUID_Ort = @p0", cboOrt.SelectedValue)
         If dt.Rows.Count > 0 AndAlso dt.Rows(0)(0) IsNot DBNull.Value Then
             txtX.Text = CDbl(dt.Rows(0)(0)).ToString(Globalization.CultureInfo.InvariantCulture)
@@ -308,6 +308,7 @@ Partial Public Class ctlEingabe
         lblHeader.Text = HeaderText
         IsWriteProtected = True
         RaiseEvent BeobachtungChanged()
+        RaiseEvent RefreshStatusBar()
         Return True
     End Function
 
@@ -345,6 +346,7 @@ Partial Public Class ctlEingabe
         lblHeader.Text = HeaderText
         IsWriteProtected = False
         RaiseEvent BeobachtungChanged()
+        RaiseEvent RefreshStatusBar()
     End Sub
 
     ''' <summary>Keeps the entered values as a new, not yet stored observation.</summary>
@@ -353,6 +355,7 @@ Partial Public Class ctlEingabe
         lblHeader.Text = HeaderText
         IsWriteProtected = False
         RaiseEvent BeobachtungChanged()
+        RaiseEvent RefreshStatusBar()
     End Sub
 
     ''' <summary>The value a field shows (list: its key).</summary>
@@ -440,6 +443,7 @@ Partial Public Class ctlEingabe
         _Erhalten = _Erhalt.Keys.ToDictionary(Function(c) c, Function(c) Wert(c))
         lblHeader.Text = HeaderText
         RaiseEvent BeobachtungStored()
+        RaiseEvent RefreshStatusBar()
         Return True
     End Function
 

@@ -311,14 +311,15 @@ Namespace Global.NORNERIO.MultiBaseCS.Forms
 
         ''' <summary>Rating course: one row per site and species/habitat type, one column per year (A/B/C).</summary>
         Public Sub FFHAusfuehren()
-            Dim Quelle = clsModulDaten.Tabelle(_App, 0, "SELECT b.ID_Art, b.ID_LRT, b.GUID_Ort, g.Ortsbezeichnung, b.Jahr, b.Bewertung FROM tblFFHBewertungen b " &
-                                               "LEFT JOIN tblGeometrie g ON g.GUID_Ort = b.GUID_Ort WHERE " & If(_FFH_IsLRT, "b.ID_LRT", "b.ID_Art") & " > 0 AND (@p0 = 0 OR " &
+            Dim Quelle = clsModulDaten.Tabelle(_App, 0, "SELECT b.ID_Art, b.ID_LRT, COALESCE(a.Art_Deutsch, a.Art_Wissenschaftlich, l.Bezeichnung) AS Name, b.GUID_Ort, g.Ortsbezeichnung, b.Jahr, b.Bewertung FROM tblFFHBewertungen b " &
+                                               "LEFT JOIN tblArten a ON a.ID_Art = b.ID_Art LEFT JOIN tblFFHLRT l ON l.ID_LRT = b.ID_LRT LEFT JOIN tblGeometrie g ON g.GUID_Ort = b.GUID_Ort WHERE " & If(_FFH_IsLRT, "b.ID_LRT", "b.ID_Art") & " > 0 AND (@p0 = 0 OR " &
                                                If(_FFH_IsLRT, "b.ID_LRT", "b.ID_Art") & " = @p0) AND b.Jahr BETWEEN @p1 AND @p2", _FFH_ID, _FFH_VonJahr, _FFH_BisJahr)
             Dim Zeilen = Quelle.Rows.Cast(Of DataRow).ToList()
             Dim Jahre = Zeilen.Select(Function(r) Convert.ToInt32(r("Jahr"))).Distinct().OrderBy(Function(j) j).ToList()
             Dim Dt As New DataTable
-            Dt.Columns.Add("ID_Art", GetType(Integer))
-            Dt.Columns.Add("ID_LRT", GetType(Integer))
+            Dt.Columns.Add("_ID_Art", GetType(Integer))
+            Dt.Columns.Add("_ID_LRT", GetType(Integer))
+            Dt.Columns.Add(If(_FFH_IsLRT, "Lebensraumtyp", "Art"))
             Dt.Columns.Add("Ort")
             For Each J In Jahre
                 Dt.Columns.Add(J.ToString())
@@ -326,8 +327,9 @@ Namespace Global.NORNERIO.MultiBaseCS.Forms
             Dt.Columns.Add("_Orte")
             For Each Gruppe In Zeilen.GroupBy(Function(r) Tuple.Create(Convert.ToInt32(r("ID_Art")), Convert.ToInt32(r("ID_LRT")), Convert.ToString(r("GUID_Ort"))))
                 Dim R = Dt.NewRow()
-                R("ID_Art") = Gruppe.Key.Item1
-                R("ID_LRT") = Gruppe.Key.Item2
+                R("_ID_Art") = Gruppe.Key.Item1
+                R("_ID_LRT") = Gruppe.Key.Item2
+                R(2) = Convert.ToString(Gruppe.First()("Name"))
                 R("Ort") = Convert.ToString(Gruppe.First()("Ortsbezeichnung"))
                 R("_Orte") = Gruppe.Key.Item3
                 For Each Z In Gruppe
@@ -512,7 +514,7 @@ Namespace Global.NORNERIO.MultiBaseCS.Forms
             Dim Jahr As Integer
             If Not _HasFFH OrElse e.RowIndex < 0 OrElse e.ColumnIndex < 0 OrElse Not Integer.TryParse(Grid.Columns(e.ColumnIndex).Name, Jahr) Then Return
             Dim R = CType(Grid.Rows(e.RowIndex).DataBoundItem, DataRowView).Row
-            RaiseEvent LoadFFHData(CInt(R("ID_Art")), CInt(R("ID_LRT")), CStr(R("_Orte")), Jahr)
+            RaiseEvent LoadFFHData(CInt(R("_ID_Art")), CInt(R("_ID_LRT")), CStr(R("_Orte")), Jahr)
         End Sub
 
         ''' <summary>Small choice dialog: data source and, if given, a second list. Returns the chosen indices (-1 = cancelled).</summary>

@@ -320,12 +320,13 @@ Namespace DevExpress.XtraTreeList
             If _loading = 0 Then RaiseEvent SelectionChanged(Me, EventArgs.Empty)
         End Sub
 
-        ''' <summary>Marks the selected nodes.</summary>
+        ''' <summary>Marks the selected nodes. The TreeView draws its own selected node itself (out of focus on
+        ''' the control colour), so that one keeps the list's text colour.</summary>
         Friend Sub ShowSelection()
             For Each n As Nodes.TreeListNode In AllNodes(MyBase.Nodes)
                 Dim sel = Selection.Contains(n)
                 n.BackColor = If(sel, SystemColors.Highlight, Color.Empty)
-                n.ForeColor = If(sel, SystemColors.HighlightText, Color.Empty)
+                n.ForeColor = If(sel AndAlso n IsNot SelectedNode, SystemColors.HighlightText, Color.Empty)
             Next
         End Sub
 
@@ -367,6 +368,7 @@ Namespace DevExpress.XtraTreeList
                 Selection.ClearSilently()
                 Selection.Add(n)
             End If
+            ShowSelection()
         End Sub
 
         Protected Overrides Sub OnAfterCheck(e As TreeViewEventArgs)

@@ -248,7 +248,7 @@ Public Class AuswertungTests
         ' grades 1..3 are A..C; anything else is left blank
         P.Klicke(6100)
         Dim Verlauf = Tabelle(P.Rufe("get__Auswertungen")).Select("_Orte = '" & UG & "'").Single()
-        Assert.Equal(103, CInt(Verlauf("ID_Art")))
+        Assert.Equal("Kammmolch", CStr(Verlauf("Art")))
         Assert.Equal({"A", "C", ""}, {"2015", "2016", "2017"}.Select(Function(j) CStr(Verlauf(j))).ToArray())
     End Sub
 

@@ -308,6 +308,7 @@ Public Class EingabeTests
         Assert.Equal(Erste, CInt(Eingabe.ID_Daten))
         P.Klicke(2252) ' vor
         Assert.Equal(Zweite, CInt(Eingabe.ID_Daten))
+        Assert.StartsWith("ID " & Zweite & ",", CType(P.Rufe("get__MainRibbon"), Global.MultiBaseCS.clsMainRibbon).StatusBar_FilterMode.Caption) ' the status bar follows
 
         ' pending input with a missing mandatory field: ShowMessageSaveError asks, without Yes the observation stays
         P.Klicke(2226) ' a loaded observation is locked: unlock it
@@ -343,7 +344,7 @@ Public Class EingabeTests
                                               clsAccess.Parameter(NeueGUID(), CStr(Eingabe.GUID_Daten), Date.Now))
         P.Klicke(30404) ' Ansicht Zusatzfelder: Korrekturliste
         Dim Liste = Alle(Of ListView)(Bereich(Eingabe, "Korrekturliste")).Single()
-        Assert.Equal({"Art prüfen"}, Liste.Items.Cast(Of ListViewItem).Select(Function(i) i.SubItems(2).Text).ToArray())
+        Assert.Equal({"Offen Art prüfen"}, Liste.Items.Cast(Of ListViewItem).Select(Function(i) i.SubItems(1).Text & " " & i.SubItems(2).Text).ToArray())
         P.Klicke(30404)
     End Sub
 
@@ -428,6 +429,23 @@ Public Class EingabeTests
         Assert.False(Teil(Eingabe, "Einheit").Visible)
         P.Klicke(30048) : P.Klicke(30027)
         Assert.True(Teil(Eingabe, "txtY").Visible)
+    End Sub
+
+    <Fact>
+    Public Sub Erhalten_EinGewaehlterOrtBringtSeinenFundpunkt()
+        GespeicherteBeobachtung() ' 9.73 / 52.37, kept as Ortsdaten
+        Dim Teich = NeueGUID()
+        P.Hauptfenster.Application.NetObjects.Access.ExecuteNonQuery(P.Hauptfenster.Application.Database.OLEDBConnection,
+            "INSERT INTO tblGeometrie (GUID_Ort, Ortsbezeichnung, xWGS84, yWGS84) VALUES (@p0, 'Teich am Waldrand', 9.7312, 52.3745)", clsAccess.Parameter(Teich), Nothing)
+        P.Rufe("Eingabe_New", CInt(clsEnums.eKategorie.Pflanzen), 0, 0)
+        Dim Eingabe As Object = P.Rufe("get__Eingabe")
+        Eingabe.ReLoadCombos()
+        Eingeben(Eingabe, "cboArt", Nothing)
+        Eingeben(Eingabe, "cboBeobachter", Nothing)
+        Assert.Equal("9.73", Teil(Eingabe, "txtX").Text)
+        CType(Teil(Eingabe, "cboOrt"), ComboBox).SelectedValue = Teich
+        P.Klicke(2201)
+        Assert.Equal(1, Zahl("SELECT COUNT(*) FROM tblDaten WHERE ID_Daten = @p0 AND GUID_Ort = @p1 AND xWGS84 = 9.7312 AND yWGS84 = 52.3745", CInt(Eingabe.ID_Daten), Teich))
     End Sub
 
     <Fact>

@@ -194,11 +194,11 @@ Public Class KartenTests
         CType(P.Rufe("get__Karte"), Global.NORNERIO.MultiBaseCS.Forms.DevEx.OverViewMap)?.Clear_Layer("Beobachtungen")
         Dim Liste = CType(P.Rufe("get__Liste"), Control), Grid = CType(Feld(Liste, "_Grid"), DataGridView)
         Grid.ClearSelection()
-        Grid.Rows(0).Selected = True
         Grid.Rows(1).Selected = True
         Menuepunkt(Liste, 5) ' In Übersichtskarte zeigen
         Dim Karte = CType(P.Rufe("get__Karte"), Global.NORNERIO.MultiBaseCS.Forms.DevEx.OverViewMap)
-        Assert.Equal(2, Punkte(Karte, Karte.LayerProperties("Beobachtungen").PointStyle(2026).Farbe).Count)
+        ' a single point, drawn in the middle of its grid cell away from where it lies, is still in the map's view
+        Assert.Equal(1, Punkte(Karte, Karte.LayerProperties("Beobachtungen").PointStyle(2026).Farbe).Count)
     End Sub
 
     <Fact>
@@ -478,15 +478,12 @@ Public Class KartenTests
     Public Sub Karte_MTBRasterZeichnetDiePunkteInDieMitteIhresBlatts()
         ListeInKarte(eModule.Karte)
         Dim Karte = CType(P.Rufe("get__Karte"), Global.NORNERIO.MultiBaseCS.Forms.DevEx.OverViewMap)
+        Darstellung(5513) ' MTB: Alpha (9°E, 52°N) is drawn in the middle of its sheet of 10' x 6', at 9°05' E, 52°03' N
         ' Alpha: the southern one of the two western points
-        Dim Alpha = Function() Punkte(Karte, Karte.LayerProperties("Beobachtungen").PointStyle(2026).Farbe).OrderBy(Function(q) Math.Round(q.X / 5)).ThenByDescending(Function(q) q.Y).First
-        Darstellung(5507) ' Punktgenau
-        Dim Genau = Alpha(), Gamma = Punkte(Karte, Karte.LayerProperties("Beobachtungen").PointStyle(2026).Farbe).OrderBy(Function(q) q.Y).First
-        Dim Grad = Genau.Y - Gamma.Y
-        Darstellung(5513) ' MTB: Alpha (9°E, 52°N) lies in the south-west corner of its sheet of 10' x 6'
-        Dim Mtb = Alpha()
-        Assert.InRange(Mtb.X - Genau.X - Grad / 12, -1.5, 1.5)
-        Assert.InRange(Genau.Y - Mtb.Y - Grad / 20, -1.5, 1.5)
+        Dim Alpha = Punkte(Karte, Karte.LayerProperties("Beobachtungen").PointStyle(2026).Farbe).OrderBy(Function(q) Math.Round(q.X / 5)).ThenByDescending(Function(q) q.Y).First
+        Dim Lage = CType(GetType(Global.NORNERIO.MultiBaseCS.Forms.DevEx.MapViewer).GetMethod("ToWGS84", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(Karte, {New Point(CInt(Alpha.X), CInt(Alpha.Y))}), PointF)
+        Assert.InRange(Lage.X, 9.07F, 9.1F)
+        Assert.InRange(Lage.Y, 52.04F, 52.06F)
     End Sub
 
     ''' <summary>A display item of the Karte tab for the layer chosen in the navigation pane.</summary>
