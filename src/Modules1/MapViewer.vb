@@ -155,7 +155,10 @@ Public Class MapViewer
         Dim hg = Hintergrund()
         If hg.HasValue Then xs.AddRange({hg.Value.Lage.Left, hg.Value.Lage.Right}) : ys.AddRange({hg.Value.Lage.Top, hg.Value.Lage.Bottom})
         For Each l In Layers.Where(Function(x) x.Visible)
-            xs.AddRange(l.Points.Select(Function(p) Zeichenlage(p).X)) : ys.AddRange(l.Points.Select(Function(p) Zeichenlage(p).Y))
+            For Each p In l.Points
+                Dim z = Zeichenlage(p)
+                xs.Add(z.X) : ys.Add(z.Y)
+            Next
             For Each ln In l.Lines
                 xs.AddRange(ln.Select(Function(p) CDbl(p.X))) : ys.AddRange(ln.Select(Function(p) CDbl(p.Y)))
             Next
@@ -205,7 +208,7 @@ Public Class MapViewer
                 Next
             End Using
             For Each p In l.Points
-                Dim st = l.PointStyle(p.Jahr), c = t(Zeichenlage(p).X, Zeichenlage(p).Y)
+                Dim st = l.PointStyle(p.Jahr), z = Zeichenlage(p), c = t(z.X, z.Y)
                 Using b As New SolidBrush(st.Farbe)
                     g.FillEllipse(b, c.X - st.Groesse / 2.0F, c.Y - st.Groesse / 2.0F, st.Groesse, st.Groesse)
                 End Using
@@ -258,7 +261,7 @@ Public Class MapViewer
             Dim t = Transform(ClientSize.Width, ClientSize.Height)
             For Each l In Enumerable.Reverse(Layers).Where(Function(x) x.Visible)
                 For Each p In l.Points
-                    Dim c = t(Zeichenlage(p).X, Zeichenlage(p).Y)
+                    Dim z = Zeichenlage(p), c = t(z.X, z.Y)
                     If Math.Abs(c.X - e.X) <= 6 AndAlso Math.Abs(c.Y - e.Y) <= 6 Then RaiseEvent PointClicked(p.Key) : _DragStart = Nothing : Return
                 Next
             Next

@@ -319,7 +319,7 @@ Namespace Global.NORNERIO.MultiBaseCS.Forms
             Dim Dt As New DataTable
             Dt.Columns.Add("_ID_Art", GetType(Integer))
             Dt.Columns.Add("_ID_LRT", GetType(Integer))
-            Dt.Columns.Add(If(_FFH_IsLRT, "Lebensraumtyp", "Art"))
+            Dim Name = Dt.Columns.Add(If(_FFH_IsLRT, "Lebensraumtyp", "Art"))
             Dt.Columns.Add("Ort")
             For Each J In Jahre
                 Dt.Columns.Add(J.ToString())
@@ -329,7 +329,7 @@ Namespace Global.NORNERIO.MultiBaseCS.Forms
                 Dim R = Dt.NewRow()
                 R("_ID_Art") = Gruppe.Key.Item1
                 R("_ID_LRT") = Gruppe.Key.Item2
-                R(2) = Convert.ToString(Gruppe.First()("Name"))
+                R(Name) = Convert.ToString(Gruppe.First()("Name"))
                 R("Ort") = Convert.ToString(Gruppe.First()("Ortsbezeichnung"))
                 R("_Orte") = Gruppe.Key.Item3
                 For Each Z In Gruppe
