@@ -112,6 +112,7 @@ Partial Public Class ctlEingabe
             AddHandler c.TextChanged, AddressOf Field_Changed
         Next
         AddHandler numAnzahl.ValueChanged, AddressOf Field_Changed
+        AddHandler dtpDatum.ValueChanged, AddressOf Field_Changed ' under Mono a new date raises no TextChanged
         AddHandler cboArt.SelectedIndexChanged, AddressOf Field_Changed ' its TextChanged can come before SelectedValue is set (species buttons)
         AddHandler cboOrt.SelectedIndexChanged, AddressOf Ort_Changed
     End Sub

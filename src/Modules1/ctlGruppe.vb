@@ -30,6 +30,7 @@ Public Class ctlGruppe
     Private _GUID_Ort As String = ""
     Private _IsNew As Boolean = True
     Private _Dirty As Boolean
+    Private _Zeile As String ' the row chosen while input was not yet stored
 
     ' Switches of the detail panes: no detail pane is shown, the flags are kept for the ribbon.
     Public Property IsShowAdditionalFields As Boolean
@@ -54,12 +55,14 @@ Public Class ctlGruppe
         Controls.Add(split)
         Controls.Add(head)
         AddHandler split.SplitterMoved, Sub() RaiseEvent SplitterMoved()
+        Dim Geaendert As EventHandler = Sub()
+                                            _Dirty = True
+                                            RaiseEvent GroupChanged()
+                                        End Sub
         For Each c As Control In {txtBezeichnung, txtBemerkung, dtpDatum}
-            AddHandler c.TextChanged, Sub()
-                                          _Dirty = True
-                                          RaiseEvent GroupChanged()
-                                      End Sub
+            AddHandler c.TextChanged, Geaendert
         Next
+        AddHandler dtpDatum.ValueChanged, Geaendert ' under Mono a new date raises no TextChanged
     End Sub
 
     Public Property Application As clsApplication
@@ -104,6 +107,7 @@ Public Class ctlGruppe
         End Get
         Set(value As String)
             If Application Is Nothing Then Return
+            If Not String.Equals(value, _GUID_Group, StringComparison.OrdinalIgnoreCase) AndAlso Not StorePending() Then Return
             Dim dt = GetTable(Application, "SELECT * FROM tblGruppen WHERE GUID_Group = @p0", value)
             If dt.Rows.Count = 0 Then Return
             Dim r = dt.Rows(0)
@@ -134,13 +138,10 @@ Public Class ctlGruppe
     ''' <summary>New observation of the group (its place and date) in the embedded input form; the observation
     ''' entered before is stored first, with the group.</summary>
     Public Sub Beobachtung_AddNew(ID_Kategorie As Integer, ID_Gruppe As Integer, ID_SpezielleGruppe As Integer, Optional ID_Art As Integer = 0)
-        Dim Meldung As String = ""
-        If _Eingabe.IsDirty AndAlso Not Group_Store(False, Meldung) Then
-            If Meldung <> "" Then Application.ShowTaskDialog(Me, "Gruppenansicht", "Die Beobachtung konnte nicht gespeichert werden", Microsoft.Samples.TaskDialogIcon.Warning, Meldung)
-            Return
-        End If
+        If Not StorePending() Then Return
         _Eingabe.Beobachtung_AddNew(ID_Kategorie, ID_Gruppe, ID_SpezielleGruppe, ID_Art, _GUID_Ort, dtpDatum.Value.Date)
         _Eingabe.GUID_Group = _GUID_Group
+        gridDaten.ClearSelection() ' no row shows the new observation
     End Sub
 
     ''' <summary>Stores the group (a new group needs a name) and the observation being edited.</summary>
@@ -179,6 +180,23 @@ Public Class ctlGruppe
         Return _Eingabe.Beobachtung_Store(Silent, Meldung)
     End Function
 
+    ''' <summary>Stores input not yet stored with the group it was entered in, before another group or row is loaded. A missing
+    ''' mandatory field is asked about as in the input form; False = stay, the input is kept.</summary>
+    Private Function StorePending() As Boolean
+        Dim Meldung As String = ""
+        If Not _Eingabe.IsDirty OrElse Group_Store(False, Meldung) Then Return True
+        Const Titel = "Die Beobachtung konnte nicht gespeichert werden."
+        If _IsNew OrElse _Eingabe.Beobachtung_IsNew Then
+            Application.ShowTaskDialog(Me, "Gruppenansicht", Titel, Microsoft.Samples.TaskDialogIcon.Warning, Meldung)
+            Return False
+        End If
+        If Application.ShowTaskDialog(Me, "Gruppenansicht", Titel, Microsoft.Samples.TaskDialogIcon.Warning, Meldung & vbCrLf & vbCrLf & "Möchten Sie trotzdem fortfahren?" & vbCrLf &
+            "Achtung: In diesem Fall gehen Ihre Eingaben verloren.", Microsoft.Samples.TaskDialogCommonButtons.Yes Or Microsoft.Samples.TaskDialogCommonButtons.No) <>
+            NORNERIO.Standard.Components.clsGlobalFunctions.AKTaskDialogCommonButtons.Yes Then Return False
+        _Eingabe.Beobachtung_Cancel()
+        Return True
+    End Function
+
     ''' <summary>Loads the first, last, previous or next group (by date, then GUID).</summary>
     Public Sub Navigate(Richtung As eNavigation, Optional ExcludeAddInData As Boolean = False)
         If Application Is Nothing Then Return
@@ -202,11 +220,33 @@ Public Class ctlGruppe
         If Application Is Nothing OrElse _GUID_Group = "" Then Return
         gridDaten.DataSource = GetTable(Application, "SELECT tblDaten.GUID_Daten, tblDaten.Datum, COALESCE(tblArten.Art_Deutsch, tblArten.Art_Wissenschaftlich) AS Art, tblDaten.Anzahl " &
             "FROM tblDaten LEFT JOIN tblArten ON tblArten.ID_Art = tblDaten.ID_Art WHERE tblDaten.GUID_Group = @p0 AND COALESCE(tblDaten.Flag_Deleted, 0) = 0 ORDER BY tblDaten.Datum", _GUID_Group)
+    End Sub
+
+    ' The key is not shown (the grid makes its columns only once it is shown).
+    Private Sub gridDaten_DataBindingComplete(sender As Object, e As DataGridViewBindingCompleteEventArgs) Handles gridDaten.DataBindingComplete
         If gridDaten.Columns.Contains("GUID_Daten") Then gridDaten.Columns("GUID_Daten").Visible = False
     End Sub
 
     Private Sub gridDaten_SelectionChanged(sender As Object, e As EventArgs) Handles gridDaten.SelectionChanged
-        If gridDaten.SelectedRows.Count = 1 Then _Eingabe.GUID_Daten = CStr(gridDaten.SelectedRows(0).Cells("GUID_Daten").Value)
+        If gridDaten.SelectedRows.Count <> 1 Then Return
+        Dim g = CStr(gridDaten.SelectedRows(0).Cells("GUID_Daten").Value)
+        If g = _Eingabe.GUID_Daten Then Return
+        If Not _Eingabe.IsDirty Then
+            _Eingabe.GUID_Daten = g
+        Else
+            ' input not yet stored is stored first, once the grid has handled the click (with a question in between it selects the row twice)
+            If _Zeile Is Nothing Then BeginInvoke(New Action(AddressOf Zeile_Laden))
+            _Zeile = g
+        End If
+    End Sub
+
+    Private Sub Zeile_Laden()
+        Dim g = _Zeile
+        _Zeile = Nothing
+        If StorePending() Then _Eingabe.GUID_Daten = g
+        ' the row of the observation in the form is the one selected (storing has read the rows again; staying keeps the input)
+        Dim z = gridDaten.Rows.Cast(Of DataGridViewRow).FirstOrDefault(Function(r) CStr(r.Cells("GUID_Daten").Value) = _Eingabe.GUID_Daten)
+        If z Is Nothing Then gridDaten.ClearSelection() Else gridDaten.CurrentCell = z.Cells("Art") : z.Selected = True
     End Sub
 
     Private Sub gridDaten_CellDoubleClick(sender As Object, e As DataGridViewCellEventArgs) Handles gridDaten.CellDoubleClick

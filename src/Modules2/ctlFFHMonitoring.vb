@@ -59,6 +59,9 @@ Namespace Global.NORNERIO.MultiBaseCS.Forms.DevEx
         Public Property IsShowEmptyParameters As Boolean
 
         Public Sub New()
+            ' the keys are not shown (they keep the default values of the species or habitat type); the rating reads as A, B or C (stored as 1, 2, 3)
+            NamenSpalte.Spalten(_Bewertungen, "GUID_Bewertung, " & String.Join(", ", cSpalten), "GUID_Bewertung", "ID_Art", "ID_LRT")
+            NamenSpalte.Setze(_Bewertungen, "Bewertung", "Bewertung", New Dictionary(Of String, String) From {{"1", "A"}, {"2", "B"}, {"3", "C"}})
             _Seiten.TabPages(0).Controls.Add(_Bewertungen)
             _Seiten.TabPages(1).Controls.Add(_Beobachtungen)
             _Seiten.TabPages(2).Controls.Add(_Uebersicht)
@@ -183,6 +186,7 @@ Namespace Global.NORNERIO.MultiBaseCS.Forms.DevEx
                         Dt.Columns(If(IsLRT, "ID_Art", "ID_LRT")).DefaultValue = 0
                     End If
                     _Bewertungen.DataSource = Dt
+                    NamenSpalte.Setze(_Bewertungen, "GUID_Ort", "Ort", _App, NamenSpalte.cOrte) ' the site is chosen by name
                     IsWriteProtected = _IsWriteProtected
                     RaiseEvent BewertungenLoaded()
                 Case ctlFFHMonitoringArten.ePages_FFHMonitoring.Monitoringdaten

@@ -22,6 +22,10 @@ Namespace Global.NORNERIO.MultiBaseCS.Forms
         Public Sub New()
             Grid.ReadOnly = False
             Grid.MultiSelect = False
+            ' the keys are not shown, the kind of record reads as its name
+            NamenSpalte.Spalten(Grid, cSpalten, "GUID_Daten", "GUID_Group")
+            NamenSpalte.Setze(Grid, "ID_AddIn", "Art des Datensatzes", [Enum].GetValues(GetType(clsEnums.eAddInType)).Cast(Of clsEnums.eAddInType).ToDictionary(Function(a) CInt(a).ToString, Function(a) clsEnums.GetEnumDescription(a)))
+            Grid.Columns("ID_AddIn").Width = 240
             Menue("In der Eingabe öffnen", Sub() If Aktuell IsNot Nothing Then RaiseEvent ShowDatensatz(CStr(Aktuell("GUID_Daten"))))
         End Sub
 
@@ -40,7 +44,9 @@ Namespace Global.NORNERIO.MultiBaseCS.Forms
                 String.Join(", ", Enumerable.Range(Werte.Length, Ids.Length).Select(Function(i) "@p" & i)) & ")" &
                 If(Bedingung = "", "", " AND (" & Bedingung & ")") & " ORDER BY Datum, GUID_Daten"
             Zeige(clsModulDaten.Tabelle(_App, 0, Sql, Werte.Concat(Ids.Cast(Of Object)).ToArray()))
-            If Grid.Columns.Contains("GUID_Daten") Then Grid.Columns("GUID_Daten").ReadOnly = True
+            ' species and place are chosen by name (the lists as they are now)
+            NamenSpalte.Setze(Grid, "ID_Art", "Art", _App, "SELECT ID_Art, COALESCE(Art_Deutsch, Art_Wissenschaftlich) FROM tblArten ORDER BY 2")
+            NamenSpalte.Setze(Grid, "GUID_Ort", "Ort", _App, NamenSpalte.cOrte)
             Grid.ReadOnly = _IsWriteProtected
             RaiseEvent BeobachtungChanged()
         End Sub
@@ -210,9 +216,9 @@ Namespace Global.NORNERIO.MultiBaseCS.Forms
             RaiseEvent BeobachtungChanged()
         End Sub
 
-        ' The key is never typed over (under Mono the column's own read-only state does not hold).
+        ' The key and the kind of record are never typed over (under Mono the column's own read-only state does not hold).
         Private Sub Grid_CellBeginEdit(sender As Object, e As DataGridViewCellCancelEventArgs) Handles Grid.CellBeginEdit
-            If Grid.Columns(e.ColumnIndex).Name = "GUID_Daten" Then e.Cancel = True
+            If {"GUID_Daten", "ID_AddIn"}.Contains(Grid.Columns(e.ColumnIndex).Name) Then e.Cancel = True
         End Sub
     End Class
 

@@ -66,6 +66,70 @@ Namespace Global.NORNERIO.MultiBaseCS.Forms
         End Function
     End Class
 
+    ''' <summary>A drop-down column over a key column of the rows: it shows and offers names and writes the key of the name
+    ''' chosen (Mono's combo cell maps no key to a name).</summary>
+    Public Class NamenSpalte
+        Inherits DataGridViewComboBoxColumn
+
+        Public Const cOrte As String = "SELECT GUID_Ort, Ortsbezeichnung FROM tblGeometrie WHERE COALESCE(Flag_Deleted, 0) = 0 ORDER BY 2"
+        Private ReadOnly _Namen As New Dictionary(Of String, String)(StringComparer.OrdinalIgnoreCase)
+
+        ''' <summary>Gives the grid its own column for each of the comma-separated fields, in this order (Mono generates its columns
+        ''' again, as plain text, whenever the grid is shown); Verborgen: the fields not shown.</summary>
+        Public Shared Sub Spalten(Grid As DataGridView, Felder As String, ParamArray Verborgen() As String)
+            Grid.AutoGenerateColumns = False
+            For Each Feld In Felder.Split(","c).Select(Function(f) f.Trim())
+                Grid.Columns.Add(New DataGridViewTextBoxColumn With {.Name = Feld, .DataPropertyName = Feld, .HeaderText = Feld, .Visible = Not Verborgen.Contains(Feld)})
+            Next
+        End Sub
+
+        ''' <summary>Puts the drop-down in place of the grid's column Spalte.</summary>
+        Public Shared Sub Setze(Grid As DataGridView, Spalte As String, Titel As String, Namen As IDictionary(Of String, String))
+            Dim Alt = Grid.Columns(Spalte)
+            If Alt Is Nothing Then Return
+            Dim Neu As New NamenSpalte With {.Name = Spalte, .DataPropertyName = Spalte, .HeaderText = Titel, .CellTemplate = New NamenZelle}
+            For Each N In Namen.Where(Function(kv) kv.Value <> "")
+                Neu._Namen(N.Key) = N.Value
+            Next
+            Neu.Items.AddRange(Neu._Namen.Values.Distinct().ToArray())
+            Dim Index = Alt.Index
+            Grid.Columns.Remove(Alt)
+            Grid.Columns.Insert(Index, Neu)
+        End Sub
+
+        ''' <summary>The same with the keys and names of a SELECT (its first two columns).</summary>
+        Public Shared Sub Setze(Grid As DataGridView, Spalte As String, Titel As String, App As clsApplication, Sql As String)
+            Setze(Grid, Spalte, Titel, clsModulDaten.Tabelle(App, 0, Sql).Rows.Cast(Of DataRow).ToDictionary(Function(r) Convert.ToString(r(0)), Function(r) Convert.ToString(r(1))))
+        End Sub
+
+        Friend Class NamenZelle
+            Inherits DataGridViewComboBoxCell
+
+            Private ReadOnly Property Namen As Dictionary(Of String, String)
+                Get
+                    Return CType(OwningColumn, NamenSpalte)._Namen
+                End Get
+            End Property
+
+            Public Overrides ReadOnly Property ValueType As Type
+                Get
+                    Return GetType(Object)
+                End Get
+            End Property
+
+            Protected Overrides Function GetFormattedValue(value As Object, rowIndex As Integer, ByRef cellStyle As DataGridViewCellStyle, valueTypeConverter As ComponentModel.TypeConverter,
+                                                           formattedValueTypeConverter As ComponentModel.TypeConverter, context As DataGridViewDataErrorContexts) As Object
+                Dim Name As String = ""
+                Return If(Namen.TryGetValue(Convert.ToString(value), Name), Name, "")
+            End Function
+
+            Public Overrides Function ParseFormattedValue(formattedValue As Object, cellStyle As DataGridViewCellStyle, formattedValueTypeConverter As ComponentModel.TypeConverter,
+                                                          valueTypeConverter As ComponentModel.TypeConverter) As Object
+                Return Namen.FirstOrDefault(Function(kv) kv.Value = Convert.ToString(formattedValue)).Key
+            End Function
+        End Class
+    End Class
+
     ''' <summary>Base of the list-like module controls: a grid, row counts, column fitting and a context menu.</summary>
     Public Class ctlModulListe
         Inherits UserControl

@@ -259,13 +259,13 @@ Public Class AuswertungTests
         P.Klicke(9621)
         Dim FFH As Object = P.Rufe("get__FFHMonitoring")
         Dim Arten = Feld(Of Object)(FFH, "_Arten")
-        Arten.WaehleID(304) ' Fischotter, not yet rated
         Dim UG = Ort("Otterbach")
+        Arten.WaehleID(304) ' Fischotter, not yet rated
         Dim Grid = Feld(Of DataGridView)(FFH, "_Bewertungen")
         For Each Jahr In {2022, 2023}
-            ' typed cell by cell into the grid's last row, the one for a new rating
+            ' typed or chosen by name cell by cell into the grid's last row, the one for a new rating
             Dim Zeile = Grid.Rows(Grid.Rows.Count - 1)
-            For Each Zelle In {Tuple.Create("GUID_Ort", UG), Tuple.Create("Jahr", CStr(Jahr)), Tuple.Create("Bewertung", CStr(Jahr - 2021))}
+            For Each Zelle In {Tuple.Create("GUID_Ort", "Otterbach"), Tuple.Create("Jahr", CStr(Jahr)), Tuple.Create("Bewertung", If(Jahr = 2022, "A", "B"))}
                 Grid.CurrentCell = Zeile.Cells(Zelle.Item1)
                 Grid.BeginEdit(True)
                 Grid.EditingControl.Text = Zelle.Item2
@@ -276,7 +276,8 @@ Public Class AuswertungTests
         Assert.Equal("2022:1 2023:2", CStr(Wert("SELECT group_concat(Jahr || ':' || Bewertung, ' ') FROM (SELECT * FROM tblFFHBewertungen WHERE ID_Art = 304 ORDER BY Jahr)")))
         ' another species and back: both stored ratings are shown
         Arten.WaehleID(302) : Arten.WaehleID(304)
-        Assert.Equal(2, Feld(Of DataGridView)(FFH, "_Bewertungen").Rows.Cast(Of DataGridViewRow).Count(Function(z) UG.Equals(z.Cells("GUID_Ort").Value)))
+        Dim Gezeigt = Feld(Of DataGridView)(FFH, "_Bewertungen").Rows.Cast(Of DataGridViewRow).Where(Function(z) UG.Equals(z.Cells("GUID_Ort").Value))
+        Assert.Equal({"Otterbach A", "Otterbach B"}, Gezeigt.Select(Function(z) z.Cells("GUID_Ort").FormattedValue & " " & z.Cells("Bewertung").FormattedValue).ToArray())
         ' the XML export holds the stored ratings, not the blank row for a new one
         Dim Xml = IO.Path.Combine(IO.Path.GetTempPath(), NeueGUID() & ".xml")
         MitDialogen(Sub() P.Klicke(9613), Dateidialog(Xml))
@@ -365,14 +366,25 @@ Public Class AuswertungTests
 
     <Fact>
     Public Sub Fischkataster_NeuesFangprotokoll_WirdGespeichertUndWiederGezeigt()
+        Dim Bach = Ort("Mühlbach")
         P.Klicke(eMenus.FischKataster)
         P.Klicke(9336) ' Neues Fangprotokoll
         Dim Fisch As Object = P.Rufe("get__Fischkataster")
         Dim Neu = Aktuell(Fisch)
-        Neu("ID_Art") = 201 : Neu("Anzahl") = 12 : Neu("Bemerkung") = "Elektrobefischung"
+        Neu("Anzahl") = 12 : Neu("Bemerkung") = "Elektrobefischung"
         Dim G = CStr(Neu("GUID_Daten"))
+        ' species and place are chosen by name in the grid; the kind of record reads as its name
+        Dim Grid = CType(Fisch.GetType().GetProperty("Grid", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(Fisch), DataGridView)
+        For Each Zelle In {Tuple.Create("ID_Art", "Bachforelle"), Tuple.Create("GUID_Ort", "Mühlbach")}
+            Grid.CurrentCell = Grid.CurrentRow.Cells(Zelle.Item1)
+            Grid.BeginEdit(True)
+            CType(Grid.EditingControl, ComboBox).SelectedItem = Zelle.Item2
+            Grid.EndEdit()
+        Next
+        Assert.Equal(GetEnumDescription(eAddInType.Fischkataster_DragonFly), CStr(Grid.CurrentRow.Cells("ID_AddIn").FormattedValue))
         P.Klicke(9323) ' speichern
-        Assert.Equal(12L, CLng(Wert("SELECT Anzahl FROM tblDaten WHERE GUID_Daten = '{0}'", G)))
+        Dim Gespeichert = App.Database.GetDataset(String.Format("SELECT Anzahl, ID_Art, GUID_Ort FROM tblDaten WHERE GUID_Daten = '{0}'", G)).Tables(0).Rows(0)
+        Assert.Equal({"12", "201", Bach}, Gespeichert.ItemArray.Select(Function(v) Convert.ToString(v)).ToArray())
 
         ' opened from elsewhere it comes back in the fish register
         P.Klicke(eMenus.Eingabe)

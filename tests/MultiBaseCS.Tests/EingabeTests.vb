@@ -212,6 +212,54 @@ Public Class EingabeTests
     End Sub
 
     <Fact>
+    Public Sub Gruppe_UngespeicherteBeobachtungBleibtBeimWechselInIhrerGruppe()
+        Dim App = P.Hauptfenster.Application
+        Dim Erste = "{" & Guid.NewGuid.ToString.ToUpperInvariant & "}", Zweite = "{" & Guid.NewGuid.ToString.ToUpperInvariant & "}"
+        For Each g In {({Erste, "Exkursion Teich", "2999-06-01"}), ({Zweite, "Zweite Gruppe", "2999-07-01"})}
+            App.NetObjects.Access.ExecuteNonQuery(App.Database.OLEDBConnection, "INSERT INTO tblGruppen (GUID_Group, Bezeichnung, Datum) VALUES (@p0, @p1, @p2)",
+                                                  New Dictionary(Of String, Object) From {{"@p0", g(0)}, {"@p1", g(1)}, {"@p2", Date.Parse(g(2), Globalization.CultureInfo.InvariantCulture)}})
+        Next
+        P.Klicke(clsEnums.eMenus.Gruppen)
+        Dim Gruppe As Object = P.Rufe("get__Gruppe")
+        P.Rufe("ShowGroup", Erste)
+        P.Rufe("Eingabe_New", CInt(clsEnums.eKategorie.Amphibien_Reptilien), 0, 0) ' a category button
+        Dim Eingabe As Object = Teil(Gruppe, "_Eingabe")
+        Eingeben(Eingabe, "txtBemerkung", "Laich")
+        Eingeben(Eingabe, "txtX", "")
+        P.Klicke(2252) ' nächste, with the coordinates missing: asked, the group and the input stay
+        Assert.Equal(Erste, CStr(Gruppe.GUID_Group))
+        Assert.Equal("Laich", Teil(Eingabe, "txtBemerkung").Text)
+        Ausfuellen(Eingabe)
+        P.Klicke(2252)
+        Assert.Equal(Zweite, CStr(Gruppe.GUID_Group))
+        Assert.Equal(1, Zahl("SELECT COUNT(*) FROM tblDaten WHERE GUID_Group = @p0", Erste))
+        Assert.Equal(0, Zahl("SELECT COUNT(*) FROM tblDaten WHERE GUID_Group = @p0", Zweite))
+        ' another row of the group chosen: the input is stored first, then that row is shown
+        P.Klicke(2251)
+        P.Rufe("Eingabe_New", CInt(clsEnums.eKategorie.Amphibien_Reptilien), 0, 0)
+        Ausfuellen(Eingabe)
+        Dim Zeilen = CType(Teil(Gruppe, "gridDaten"), DataGridView)
+        Dim Gewaehlt = CStr(Zeilen.Rows(0).Cells("GUID_Daten").Value)
+        Zeilen.CurrentCell = Zeilen.Rows(0).Cells("Art")
+        Application.DoEvents()
+        Assert.Equal(2, Zahl("SELECT COUNT(*) FROM tblDaten WHERE GUID_Group = @p0", Erste))
+        Assert.Equal(Gewaehlt, CStr(Eingabe.GUID_Daten))
+        Assert.Equal(Gewaehlt, CStr(Zeilen.SelectedRows.Cast(Of DataGridViewRow).Single().Cells("GUID_Daten").Value))
+    End Sub
+
+    <Fact>
+    Public Sub Datum_EinNeuesDatumWirdGespeichert()
+        Dim Gruppe = NeueGruppe("Datumswechsel")
+        CType(Teil(Gruppe, "dtpDatum"), DateTimePicker).Value = New Date(2024, 5, 4)
+        P.Klicke(4503)
+        Assert.Equal(1, Zahl("SELECT COUNT(*) FROM tblGruppen WHERE GUID_Group = @p0 AND Datum LIKE '2024-05-04%'", CStr(Gruppe.GUID_Group)))
+        Dim Eingabe = GespeicherteBeobachtung()
+        CType(Teil(Eingabe, "dtpDatum"), DateTimePicker).Value = New Date(2024, 5, 5)
+        P.Klicke(2201)
+        Assert.Equal(1, Zahl("SELECT COUNT(*) FROM tblDaten WHERE ID_Daten = @p0 AND Datum LIKE '2024-05-05%'", CInt(Eingabe.ID_Daten)))
+    End Sub
+
+    <Fact>
     Public Sub Gruppe_FeldAnzahlWirdUeberDasMenuebandAusUndEingeblendet()
         P.Klicke(clsEnums.eMenus.Gruppen)
         Dim Feld = Teil(Teil(P.Rufe("get__Gruppe"), "_Eingabe"), "numAnzahl")
