@@ -57,6 +57,16 @@ Public Class AuswertungTests
         Return CType(Modul.GetType().GetProperty("Aktuell", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(Modul), DataRow)
     End Function
 
+    ''' <summary>Enters values cell by cell into a row of a grid, as typed or chosen (a drop-down takes the name).</summary>
+    Private Shared Sub Eintragen(Grid As DataGridView, Zeile As DataGridViewRow, ParamArray Zellen() As Tuple(Of String, String))
+        For Each Zelle In Zellen
+            Grid.CurrentCell = Zeile.Cells(Zelle.Item1)
+            Grid.BeginEdit(True)
+            Grid.EditingControl.Text = Zelle.Item2
+            Grid.EndEdit()
+        Next
+    End Sub
+
     Private Shared Function Feld(Of T)(Objekt As Object, Name As String) As T
         Return CType(Objekt.GetType().GetField(Name, BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(Objekt), T)
     End Function
@@ -263,14 +273,8 @@ Public Class AuswertungTests
         Arten.WaehleID(304) ' Fischotter, not yet rated
         Dim Grid = Feld(Of DataGridView)(FFH, "_Bewertungen")
         For Each Jahr In {2022, 2023}
-            ' typed or chosen by name cell by cell into the grid's last row, the one for a new rating
-            Dim Zeile = Grid.Rows(Grid.Rows.Count - 1)
-            For Each Zelle In {Tuple.Create("GUID_Ort", "Otterbach"), Tuple.Create("Jahr", CStr(Jahr)), Tuple.Create("Bewertung", If(Jahr = 2022, "A", "B"))}
-                Grid.CurrentCell = Zeile.Cells(Zelle.Item1)
-                Grid.BeginEdit(True)
-                Grid.EditingControl.Text = Zelle.Item2
-                Grid.EndEdit()
-            Next
+            ' into the grid's last row, the one for a new rating
+            Eintragen(Grid, Grid.Rows(Grid.Rows.Count - 1), Tuple.Create("GUID_Ort", "Otterbach"), Tuple.Create("Jahr", CStr(Jahr)), Tuple.Create("Bewertung", If(Jahr = 2022, "A", "B")))
         Next
         P.Klicke(9604) ' speichern
         Assert.Equal("2022:1 2023:2", CStr(Wert("SELECT group_concat(Jahr || ':' || Bewertung, ' ') FROM (SELECT * FROM tblFFHBewertungen WHERE ID_Art = 304 ORDER BY Jahr)")))
@@ -375,12 +379,7 @@ Public Class AuswertungTests
         Dim G = CStr(Neu("GUID_Daten"))
         ' species and place are chosen by name in the grid; the kind of record reads as its name
         Dim Grid = CType(Fisch.GetType().GetProperty("Grid", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(Fisch), DataGridView)
-        For Each Zelle In {Tuple.Create("ID_Art", "Bachforelle"), Tuple.Create("GUID_Ort", "Mühlbach")}
-            Grid.CurrentCell = Grid.CurrentRow.Cells(Zelle.Item1)
-            Grid.BeginEdit(True)
-            CType(Grid.EditingControl, ComboBox).SelectedItem = Zelle.Item2
-            Grid.EndEdit()
-        Next
+        Eintragen(Grid, Grid.CurrentRow, Tuple.Create("ID_Art", "Bachforelle"), Tuple.Create("GUID_Ort", "Mühlbach"))
         Assert.Equal(GetEnumDescription(eAddInType.Fischkataster_DragonFly), CStr(Grid.CurrentRow.Cells("ID_AddIn").FormattedValue))
         P.Klicke(9323) ' speichern
         Dim Gespeichert = App.Database.GetDataset(String.Format("SELECT Anzahl, ID_Art, GUID_Ort FROM tblDaten WHERE GUID_Daten = '{0}'", G)).Tables(0).Rows(0)
