@@ -240,6 +240,13 @@ Partial Public Class ctlEingabe
         End Get
     End Property
 
+    ''' <summary>The species category of the form (its species list).</summary>
+    Public ReadOnly Property ID_Kategorie As Integer
+        Get
+            Return _ID_Kategorie
+        End Get
+    End Property
+
     Public ReadOnly Property ID_Art As Integer
         Get
             Dim v = cboArt.SelectedValue

@@ -120,6 +120,8 @@ Public Class ctlGruppe
             _IsNew = False : _Dirty = False
             _Eingabe.GUID_Group = _GUID_Group
             RefreshData(False)
+            ' a group without observations shows a new one of its own in the form, none of another group
+            If DirectCast(gridDaten.DataSource, DataTable).Rows.Count = 0 Then Beobachtung_AddNew(_Eingabe.ID_Kategorie, 0, 0)
             RaiseEvent GroupChanged()
         End Set
     End Property

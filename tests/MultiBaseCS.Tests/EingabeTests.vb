@@ -248,6 +248,29 @@ Public Class EingabeTests
     End Sub
 
     <Fact>
+    Public Sub Gruppe_OhneBeobachtungenZeigtEineNeueBeobachtungIhrerSelbst()
+        Dim Gruppe = NeueGruppe("Mit Beobachtung")
+        Dim Erste = CStr(Gruppe.GUID_Group)
+        P.Rufe("Eingabe_New", CInt(clsEnums.eKategorie.Voegel), 0, 0)
+        Dim Eingabe As Object = Teil(Gruppe, "_Eingabe")
+        Ausfuellen(Eingabe)
+        P.Klicke(4503)
+        Dim Leer = NeueGruppe("Ohne Beobachtung")
+        Dim Zweite = CStr(Leer.GUID_Group)
+        CType(Teil(Gruppe, "dtpDatum"), DateTimePicker).Value = New Date(2025, 7, 1)
+        P.Klicke(4503)
+        P.Rufe("ShowGroup", Erste)
+        Assert.False(CBool(Eingabe.Beobachtung_IsNew))
+        P.Rufe("ShowGroup", Zweite) ' the empty group: a new observation of its own, on its date
+        Assert.True(CBool(Eingabe.Beobachtung_IsNew))
+        Assert.Equal(New Date(2025, 7, 1), CType(Teil(Eingabe, "dtpDatum"), DateTimePicker).Value.Date)
+        Ausfuellen(Eingabe)
+        P.Klicke(4503)
+        Assert.Equal(1, Zahl("SELECT COUNT(*) FROM tblDaten WHERE GUID_Group = @p0", Erste))
+        Assert.Equal(1, Zahl("SELECT COUNT(*) FROM tblDaten WHERE GUID_Group = @p0", Zweite))
+    End Sub
+
+    <Fact>
     Public Sub Datum_EinNeuesDatumWirdGespeichert()
         Dim Gruppe = NeueGruppe("Datumswechsel")
         CType(Teil(Gruppe, "dtpDatum"), DateTimePicker).Value = New Date(2024, 5, 4)
