@@ -17,6 +17,10 @@ Namespace Global.NORNERIO.MultiBaseCS.UserControls.DevEx
         Private _Filter_ID_Status As Integer = -1
 
         Public Sub New()
+            ' the keys are not shown; the kind of object and the status read as their names
+            NamenSpalte.Spalten(Grid, "GUID_KorrekturElement, GUID_Parent, ID_Entity, ID_Status, Datum, Bemerkung", "GUID_KorrekturElement", "GUID_Parent")
+            NamenSpalte.Setze(Grid, "ID_Entity", "Objekt", New Dictionary(Of String, String) From {{CStr(cEntityDaten), "Beobachtung"}, {CStr(cEntityOrt), "Ort"}})
+            NamenSpalte.Setze(Grid, "ID_Status", "Status", New Dictionary(Of String, String) From {{"0", "Offen"}, {"1", "Bearbeitet"}, {"2", "Abgeschlossen"}})
             Menue("Beobachtungen anzeigen", Sub() RaiseEvent SearchBeobachtungen(Auswahl("GUID_Parent", Function(r) CInt(r("ID_Entity")) = cEntityDaten)))
             Menue("Orte anzeigen", Sub() RaiseEvent SearchOrte(Auswahl("GUID_Parent", Function(r) CInt(r("ID_Entity")) = cEntityOrt)))
         End Sub

@@ -42,6 +42,7 @@ Namespace Global.NORNERIO.MultiBaseCS.Forms.DevEx
         Public Event SetBundesland(Bundesland As NORNERIO.Standard.BaseClasses.Enums.eBundeslaender)
 
         Private Shared ReadOnly cSpalten() As String = {"ID_Art", "ID_LRT", "GUID_Ort", "Jahr", "Bewertung", "Bemerkung"}
+        Private Shared ReadOnly cBewertungen As New Dictionary(Of String, String) From {{"1", "A"}, {"2", "B"}, {"3", "C"}}
         Private WithEvents _Seiten As New ctlFFHMonitoringArten With {.Dock = DockStyle.Fill}
         Private ReadOnly _Bewertungen As New DataGridView With {.Dock = DockStyle.Fill, .AllowUserToDeleteRows = True, .AllowUserToAddRows = False}
         Private ReadOnly _Uebersicht As New DataGridView With {.Dock = DockStyle.Fill, .ReadOnly = True, .AllowUserToAddRows = False}
@@ -61,7 +62,10 @@ Namespace Global.NORNERIO.MultiBaseCS.Forms.DevEx
         Public Sub New()
             ' the keys are not shown (they keep the default values of the species or habitat type); the rating reads as A, B or C (stored as 1, 2, 3)
             NamenSpalte.Spalten(_Bewertungen, "GUID_Bewertung, " & String.Join(", ", cSpalten), "GUID_Bewertung", "ID_Art", "ID_LRT")
-            NamenSpalte.Setze(_Bewertungen, "Bewertung", "Bewertung", New Dictionary(Of String, String) From {{"1", "A"}, {"2", "B"}, {"3", "C"}})
+            NamenSpalte.Setze(_Bewertungen, "Bewertung", "Bewertung", cBewertungen)
+            NamenSpalte.Spalten(_Uebersicht, "Jahr, Bewertung, Anzahl")
+            NamenSpalte.Setze(_Uebersicht, "Bewertung", "Bewertung", cBewertungen)
+            NamenSpalte.Spalten(_Beobachtungen, "GUID_Daten, GUID_Group, ID_Art, Datum, Anzahl, GUID_Ort, Bemerkung", "GUID_Daten", "GUID_Group")
             _Seiten.TabPages(0).Controls.Add(_Bewertungen)
             _Seiten.TabPages(1).Controls.Add(_Beobachtungen)
             _Seiten.TabPages(2).Controls.Add(_Uebersicht)
@@ -195,6 +199,8 @@ Namespace Global.NORNERIO.MultiBaseCS.Forms.DevEx
                 Case Else ' Uebersicht: the observations
                     _Beobachtungen.DataSource = clsModulDaten.Tabelle(_App, 0, "SELECT GUID_Daten, GUID_Group, ID_Art, Datum, Anzahl, GUID_Ort, Bemerkung FROM tblDaten WHERE " &
                         If(IsLRT, "GUID_Ort IN (SELECT GUID_Ort FROM tblFFHBewertungen WHERE ID_LRT = @p0)", "ID_Art = @p0") & " ORDER BY Datum DESC", Kontext())
+                    NamenSpalte.Setze(_Beobachtungen, "ID_Art", "Art", _App, NamenSpalte.cArten) ' species and site by name
+                    NamenSpalte.Setze(_Beobachtungen, "GUID_Ort", "Ort", _App, NamenSpalte.cOrte)
                     RaiseEvent OrtsdatenGeladen()
             End Select
             RaiseEvent CloseWaitBar()

@@ -45,7 +45,7 @@ Namespace Global.NORNERIO.MultiBaseCS.Forms
                 If(Bedingung = "", "", " AND (" & Bedingung & ")") & " ORDER BY Datum, GUID_Daten"
             Zeige(clsModulDaten.Tabelle(_App, 0, Sql, Werte.Concat(Ids.Cast(Of Object)).ToArray()))
             ' species and place are chosen by name (the lists as they are now)
-            NamenSpalte.Setze(Grid, "ID_Art", "Art", _App, "SELECT ID_Art, COALESCE(Art_Deutsch, Art_Wissenschaftlich) FROM tblArten ORDER BY 2")
+            NamenSpalte.Setze(Grid, "ID_Art", "Art", _App, NamenSpalte.cArten)
             NamenSpalte.Setze(Grid, "GUID_Ort", "Ort", _App, NamenSpalte.cOrte)
             Grid.ReadOnly = _IsWriteProtected
             RaiseEvent BeobachtungChanged()

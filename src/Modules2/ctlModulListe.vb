@@ -72,6 +72,7 @@ Namespace Global.NORNERIO.MultiBaseCS.Forms
         Inherits DataGridViewComboBoxColumn
 
         Public Const cOrte As String = "SELECT GUID_Ort, Ortsbezeichnung FROM tblGeometrie WHERE COALESCE(Flag_Deleted, 0) = 0 ORDER BY 2"
+        Public Const cArten As String = "SELECT ID_Art, COALESCE(Art_Deutsch, Art_Wissenschaftlich) FROM tblArten ORDER BY 2"
         Private ReadOnly _Namen As New Dictionary(Of String, String)(StringComparer.OrdinalIgnoreCase)
 
         ''' <summary>Gives the grid its own column for each of the comma-separated fields, in this order (Mono generates its columns

@@ -254,6 +254,12 @@ Public Class AuswertungTests
         Dim Menue = CType(P.Rufe("get__MainRibbon"), Global.MultiBaseCS.clsMainRibbon).Monitoring_AddBeobachtung
         Menue.ItemLinks.Cast(Of DevExpress.XtraBars.BarItemLink).Single(Function(l) l.Item.Caption = "Beobachtung an Kammmolch-Teich").Item.PerformClick()
         Assert.Equal(1L, CLng(Wert("SELECT COUNT(*) FROM tblDaten WHERE ID_Art = 103 AND GUID_Ort = '{0}'", UG)))
+        ' the observations read the site by name, the summary the grade as A to C
+        P.Klicke(eMenus.FFH_Monitoring)
+        P.Klicke(9620)
+        Assert.Contains("Kammmolch-Teich", Feld(Of DataGridView)(FFH, "_Beobachtungen").Rows.Cast(Of DataGridViewRow).Select(Function(r) CStr(r.Cells("GUID_Ort").FormattedValue)))
+        P.Klicke(9623)
+        Assert.Contains("A", Feld(Of DataGridView)(FFH, "_Uebersicht").Rows.Cast(Of DataGridViewRow).Select(Function(r) CStr(r.Cells("Bewertung").FormattedValue)))
 
         ' grades 1..3 are A..C; anything else is left blank
         P.Klicke(6100)

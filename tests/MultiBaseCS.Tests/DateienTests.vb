@@ -151,6 +151,9 @@ Public Class DateienTests
         Assert.Equal({d2}, Gezeigt())
         P.Klicke(9251) ' «Status: Offen»: status 0, as the data check enters them
         Assert.Equal({d1}, Gezeigt())
+        Dim Zeile = Grid(Korrekturen).Rows(0) ' the kind and the status read as names, the keys are not shown
+        Assert.Equal({"Beobachtung", "Offen"}, {CStr(Zeile.Cells("ID_Entity").FormattedValue), CStr(Zeile.Cells("ID_Status").FormattedValue)})
+        Assert.False(Zeile.Cells("GUID_Parent").OwningColumn.Visible)
         P.Klicke(9250) ' Filter entfernen
         Assert.Equal(Alle, CInt(Korrekturen.NumRows))
 
