@@ -132,7 +132,8 @@ Public Class ctlGruppe
         _Dirty = False
         ' input left in the observation form is dropped too, or the empty new group could not be left
         If _Eingabe.IsDirty Then _Eingabe.Beobachtung_Cancel()
-        gridDaten.DataSource = Nothing
+        Beobachtung_AddNew(_Eingabe.ID_Kategorie, 0, 0) ' the form shows a new observation of the new group, none of another
+        gridDaten.DataSource = DirectCast(gridDaten.DataSource, DataTable)?.Clone() ' an empty list (Mono's grid fails to paint once its columns are gone)
         IsWriteProtected = False
         RaiseEvent GroupChanged()
     End Sub
@@ -269,8 +270,10 @@ Public Class ctlGruppe
 
     ''' <summary>A new, not yet stored group with the values of the current one.</summary>
     Public Sub Group_Copy()
+        If Not StorePending() Then Return ' input not yet stored stays with the group it was entered in
         _GUID_Group = "" : _IsNew = True : _Dirty = True
-        gridDaten.DataSource = Nothing
+        Beobachtung_AddNew(_Eingabe.ID_Kategorie, 0, 0)
+        gridDaten.DataSource = DirectCast(gridDaten.DataSource, DataTable)?.Clone()
         IsWriteProtected = False
         RaiseEvent GroupChanged()
     End Sub

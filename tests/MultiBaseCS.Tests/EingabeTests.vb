@@ -248,7 +248,7 @@ Public Class EingabeTests
     End Sub
 
     <Fact>
-    Public Sub Gruppe_OhneBeobachtungenZeigtEineNeueBeobachtungIhrerSelbst()
+    Public Sub Gruppe_LeereNeueUndDuplizierteGruppeZeigenEineNeueBeobachtungIhrerSelbst()
         Dim Gruppe = NeueGruppe("Mit Beobachtung")
         Dim Erste = CStr(Gruppe.GUID_Group)
         P.Rufe("Eingabe_New", CInt(clsEnums.eKategorie.Voegel), 0, 0)
@@ -266,8 +266,20 @@ Public Class EingabeTests
         Assert.Equal(New Date(2025, 7, 1), CType(Teil(Eingabe, "dtpDatum"), DateTimePicker).Value.Date)
         Ausfuellen(Eingabe)
         P.Klicke(4503)
-        Assert.Equal(1, Zahl("SELECT COUNT(*) FROM tblDaten WHERE GUID_Group = @p0", Erste))
-        Assert.Equal(1, Zahl("SELECT COUNT(*) FROM tblDaten WHERE GUID_Group = @p0", Zweite))
+        P.Rufe("NavBarControlEx_GruppeAddNew") ' a new group and a copy show no observation of the group before either
+        Assert.True(CBool(Eingabe.Beobachtung_IsNew))
+        Teil(Gruppe, "txtBezeichnung").Text = "Dritte Gruppe"
+        Ausfuellen(Eingabe)
+        P.Klicke(4503)
+        Dim Dritte = CStr(Gruppe.GUID_Group)
+        P.Klicke(Global.MultiBaseCS.clsMainRibbon.eMainFormMenues.GAGruppeDupilizieren)
+        Assert.True(CBool(Eingabe.Beobachtung_IsNew))
+        Teil(Gruppe, "txtBezeichnung").Text = "Vierte Gruppe"
+        Ausfuellen(Eingabe)
+        P.Klicke(4503)
+        For Each g In {Erste, Zweite, Dritte, CStr(Gruppe.GUID_Group)}
+            Assert.Equal(1, Zahl("SELECT COUNT(*) FROM tblDaten WHERE GUID_Group = @p0", g))
+        Next
     End Sub
 
     <Fact>
