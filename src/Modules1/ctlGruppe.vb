@@ -132,8 +132,14 @@ Public Class ctlGruppe
         _Dirty = False
         ' input left in the observation form is dropped too, or the empty new group could not be left
         If _Eingabe.IsDirty Then _Eingabe.Beobachtung_Cancel()
-        Beobachtung_AddNew(_Eingabe.ID_Kategorie, 0, 0) ' the form shows a new observation of the new group, none of another
-        gridDaten.DataSource = DirectCast(gridDaten.DataSource, DataTable)?.Clone() ' an empty list (Mono's grid fails to paint once its columns are gone)
+        Neu_Anzeigen()
+    End Sub
+
+    ''' <summary>Shows the group not yet stored: an empty list and, in the form, a new observation of its own (none of another
+    ''' group), all editable.</summary>
+    Private Sub Neu_Anzeigen()
+        Beobachtung_AddNew(_Eingabe.ID_Kategorie, 0, 0)
+        gridDaten.DataSource = DirectCast(gridDaten.DataSource, DataTable)?.Clone() ' Mono's grid fails to paint once its columns are gone
         IsWriteProtected = False
         RaiseEvent GroupChanged()
     End Sub
@@ -272,10 +278,7 @@ Public Class ctlGruppe
     Public Sub Group_Copy()
         If Not StorePending() Then Return ' input not yet stored stays with the group it was entered in
         _GUID_Group = "" : _IsNew = True : _Dirty = True
-        Beobachtung_AddNew(_Eingabe.ID_Kategorie, 0, 0)
-        gridDaten.DataSource = DirectCast(gridDaten.DataSource, DataTable)?.Clone()
-        IsWriteProtected = False
-        RaiseEvent GroupChanged()
+        Neu_Anzeigen()
     End Sub
 
     ''' <summary>Drops the changes of the group header: a stored group is reloaded, a new one emptied.</summary>
