@@ -673,7 +673,12 @@ Public Class ctlAbfragegenerator : Inherits XtraUserControl
             End With
         End Using
 
-        Me._View.ExportToXlsx(Datei)
+        Try
+            Me._View.ExportToXlsx(Datei)
+        Catch ex As Exception
+            Me.ZeigeHinweis("Export nicht möglich", "Die Datei konnte nicht gespeichert werden." & vbCrLf & vbCrLf & ex.Message)
+            Exit Sub
+        End Try
         Me.MerkeOrdner(Datei)
         clsTaskDialog.ZeigeMeldung(Me.FindForm, "Export abgeschlossen", "Der Export wurde erfolgreich abgeschlossen.",
             Me._App.Version.AppTitle, MessageBoxButtons.OK, MessageBoxIcon.Information, MessageBoxDefaultButton.Button1)
