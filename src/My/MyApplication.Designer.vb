@@ -23,7 +23,7 @@ Namespace My
                 Dim answer As Integer
                 Dim methodName As String = trace.GetFrame(1).GetMethod().Name
                 Dim className As String = trace.GetFrame(1).GetMethod().ReflectedType.FullName
-                stackLines.Append(exc.StackTrace.ToString())
+                stackLines.Append(exc.StackTrace)
                 Do While Not done
                     If current IsNot Nothing Then
                         If current.InnerException IsNot Nothing Then
@@ -73,7 +73,7 @@ Namespace My
                 End If
                 Return False
             Catch ex As Exception
-                Return False
+                Return mdlMain.IstUnbeaufsichtigterStart OrElse MessageBox.Show(exc.Message & vbCrLf & vbCrLf & "Möchten Sie die Programmausführung fortsetzen?", "Fehler", MessageBoxButtons.YesNo, MessageBoxIcon.Warning) <> DialogResult.Yes
             End Try
         End Function
 
