@@ -143,7 +143,7 @@ Partial Public Class clsMainRibbon
         ' This is the only button in the file with a shortcut. Ctrl+F is also written into the
         ' tooltip title, so changing the key means changing that text too.
         _Ribbon.AddBigButton(RibbonGroup, "Ort" & ControlChars.NewLine & "suchen", 4005, , eIcons16.Suchen, eIcons32.Suchen, "Öffnet den Dialog zum Suchen eines Ortes.", "Ort suchen (Strg+F)", Keys.Control Or Keys.F, "S", , True, Menu_Clicked)
-        _Ribbon.AddBigButton(RibbonGroup, "Spalten-" & ControlChars.NewLine & "konfiguration", 4016, , eIcons16.Layoutkonfiguration, eIcons32.Layoutkonfiguration, "Öffnet die Spaltenkonfiguration.", "Spaltenkonfiguration", , "K", , True, Menu_Clicked)
+        _Ribbon.AddBigButton(RibbonGroup, "Spalten-" & ControlChars.NewLine & "konfiguration", 4016, , eIcons16.Layoutkonfiguration, eIcons32.Layoutkonfiguration, "Öffnet die Spaltenkonfiguration.", "Spaltenkonfiguration", , "P", , True, Menu_Clicked)
         ' The tooltip text has its own line break, so it shows on two lines.
         _Ribbon.AddBigButton(RibbonGroup, "Spaltenbreiten" & ControlChars.NewLine & "anpassen", 4017, , , eIcons32.Spaltenbreiten_anpassen, "Passt die Spaltenbreiten automatisch" & ControlChars.NewLine & "an deren Inhalt an.", "Spaltenbreiten anpassen", , "W", , True, Menu_Clicked)
 
