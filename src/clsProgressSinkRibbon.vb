@@ -129,7 +129,7 @@ Public Class clsProgressSinkRibbon
     Public Sub AllTasksEnded() Implements IProgressSink.AllTasksEnded
         _Anzeige.AllTasksEnded()
         LoescheTaskleiste()
-        BeschaeftigtEnde()
+        If _Warten = "" Then BeschaeftigtEnde()
         ' Shows a wait that arrived while tasks were running. Text that is empty or only
         ' whitespace is not shown.
         If _Warten.Trim <> "" Then WartenEinblenden(_Warten)
