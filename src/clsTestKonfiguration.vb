@@ -353,6 +353,7 @@ Friend NotInheritable Class clsTestKonfiguration
                 End If
             Next
         Catch ex As Exception
+            Throw New InvalidOperationException("Die Datei " & sDatei & " kann nicht gelesen werden.", ex)
         End Try
     End Sub
 
