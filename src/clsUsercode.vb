@@ -29,6 +29,7 @@ Public Class clsUsercode
         Dim beo As NORNERIO.MultiBaseCS.BaseClasses.clsBeobachtung
         Dim z As Integer = 0
         Dim pt As IProgressTask = NORNERIO.Standard.BaseClasses.ProgressService.Start(New NORNERIO.Standard.BaseClasses.clsProgressInfo() With {.Title = "Beobachtungen anlegen"})
+        Try
 
         If ds IsNot Nothing Then
 
@@ -83,6 +84,7 @@ Public Class clsUsercode
             Next
 
             pt?.Finish()
+            pt = Nothing
 
             ' The import is marked committed only after the loop has finished. If an exception
             ' stops the loop partway, the import record keeps Flag_Commit False.
@@ -92,6 +94,9 @@ Public Class clsUsercode
             NORNERIO.Standard.Controls.DevEx.clsTaskDialog.ZeigeMeldung(Nothing, "Beobachtungen angelegt", "Es wurden " & z & " Beobachtungen erfolgreich angelegt.", Application.Version.AppTitle, MessageBoxButtons.OK, MessageBoxIcon.Information, MessageBoxDefaultButton.Button1)
 
         End If
+        Finally
+            pt?.Finish()
+        End Try
 
     End Sub
 
@@ -219,11 +224,15 @@ Public Class clsUsercode
 
                                 If constructor IsNot Nothing Then
 
-                                    If WirdMitAppInstanziert = True Then
-                                        form = DirectCast(constructor.Invoke(New Object() {Application}), Control)
-                                    Else
-                                        form = DirectCast(constructor.Invoke(Nothing), Control)
-                                    End If
+                                    Try
+                                        If WirdMitAppInstanziert = True Then
+                                            form = DirectCast(constructor.Invoke(New Object() {Application}), Control)
+                                        Else
+                                            form = DirectCast(constructor.Invoke(Nothing), Control)
+                                        End If
+                                    Catch ex As Exception
+                                        Continue For
+                                    End Try
 
                                     ControlType = GetLastPart(tp.BaseType.ToString())
                                     accessibleName = If(form?.AccessibleName, "")
@@ -359,10 +368,10 @@ Public Class clsUsercode
             Dim p As Control = control.Parent
 
             parent = p.ToString()
-            If parent.Substring(0, 3) <> "NORNERIO." Or parent = "NORNERIO.Standard.Controls.Eingabe" Then p = p?.Parent : If p IsNot Nothing Then parent = p.ToString()
-            If parent.Substring(0, 3) <> "NORNERIO." Or parent = "NORNERIO.Standard.Controls.Eingabe" Then p = p?.Parent : If p IsNot Nothing Then parent = p.ToString()
-            If parent.Substring(0, 3) <> "NORNERIO." Or parent = "NORNERIO.Standard.Controls.Eingabe" Then p = p?.Parent : If p IsNot Nothing Then parent = p.ToString()
-            If parent.Substring(0, 3) <> "NORNERIO." Or parent = "NORNERIO.Standard.Controls.Eingabe" Then p = p?.Parent : If p IsNot Nothing Then parent = p.ToString()
+            If Not parent.StartsWith("NORNERIO.") Or parent = "NORNERIO.Standard.Controls.Eingabe" Then p = p?.Parent : If p IsNot Nothing Then parent = p.ToString()
+            If Not parent.StartsWith("NORNERIO.") Or parent = "NORNERIO.Standard.Controls.Eingabe" Then p = p?.Parent : If p IsNot Nothing Then parent = p.ToString()
+            If Not parent.StartsWith("NORNERIO.") Or parent = "NORNERIO.Standard.Controls.Eingabe" Then p = p?.Parent : If p IsNot Nothing Then parent = p.ToString()
+            If Not parent.StartsWith("NORNERIO.") Or parent = "NORNERIO.Standard.Controls.Eingabe" Then p = p?.Parent : If p IsNot Nothing Then parent = p.ToString()
 
         End If
 
