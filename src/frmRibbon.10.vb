@@ -195,7 +195,7 @@ Partial Public Class frmRibbon
         ' override whatever that block showed. Moved above it, the edition block would make
         ' excluded modules visible again.
         If _App.Optionen.AdminSettings.ExcludeModul_BatBase Then _Ribbon.ButtonIsVisible(564) = False ' BatBase
-        If _App.Optionen.AdminSettings.ExcludeModul_BilderUndDokumente Then _Ribbon.ButtonIsVisible(573) = False ' Bilder und Dokumente
+        If _App.Optionen.AdminSettings.ExcludeModul_BilderUndDokumente Then _Ribbon.ButtonIsVisible(575) = False ' Bilder und Dokumente
         If _App.Optionen.AdminSettings.ExcludeModul_Erweiterungen Then _Ribbon.ButtonIsVisible(566) = False ' Zusatzmodule
         If _App.Optionen.AdminSettings.ExcludeModul_Etikettendruck Then _Ribbon.ButtonIsVisible(561) = False ' Etikettendruck
         If _App.Optionen.AdminSettings.ExcludeModul_Explorer Then _Ribbon.ButtonIsVisible(552) = False ' Explorer
@@ -203,7 +203,7 @@ Partial Public Class frmRibbon
         If _App.Optionen.AdminSettings.ExcludeModul_Fischkataster Then _Ribbon.ButtonIsVisible(577) = False ' Datenerfassung/Fischkataster
         If _App.Optionen.AdminSettings.ExcludeModul_Karte Then _Ribbon.ButtonIsVisible(559) = False ' Kartendarstellung
         If _App.Optionen.AdminSettings.ExcludeModul_Kartenexport Then _Ribbon.ButtonIsVisible(556) = False ' Datenexport/Kartenexport
-        If _App.Optionen.AdminSettings.ExcludeModul_Korrekturliste Then _Ribbon.ButtonIsVisible(576) = False ' Korrekturliste
+        If _App.Optionen.AdminSettings.ExcludeModul_Korrekturliste Then _Ribbon.ButtonIsVisible(573) = False ' Korrekturliste
         If _App.Optionen.AdminSettings.ExcludeModul_MonitoringWolf Then _Ribbon.ButtonIsVisible(567) = False ' MonitoringWolf
         If _App.Optionen.AdminSettings.ExcludeModul_RaeumlicheEinheiten Then _Ribbon.ButtonIsVisible(572) = False ' Räumliche Einheiten
 

@@ -70,4 +70,23 @@ Public Class HauptfensterTests
         Assert.False(Uhr.Enabled)
     End Sub
 
+    <Fact>
+    Public Sub Modulauswahl_EinAusgeschlossenesModulVerliertNurSeinenKnopf()
+        Dim Ribbon As Object = P.Feld("_Ribbon")
+        Dim Admin = P.Hauptfenster.Application.Optionen.AdminSettings
+        Assert.True(CBool(Ribbon.ButtonIsVisible(eMenus.Briefe)))
+        Admin.ExcludeModul_BilderUndDokumente = True
+        Admin.ExcludeModul_Korrekturliste = True
+        Try
+            P.Rufe("RefreshButtons")
+            Assert.False(CBool(Ribbon.ButtonIsVisible(eMenus.BilderUndDokumente)))
+            Assert.False(CBool(Ribbon.ButtonIsVisible(eMenus.Korrekturliste)))
+            Assert.True(CBool(Ribbon.ButtonIsVisible(eMenus.Briefe)))
+        Finally
+            Admin.ExcludeModul_BilderUndDokumente = False
+            Admin.ExcludeModul_Korrekturliste = False
+            P.Rufe("RefreshButtons")
+        End Try
+    End Sub
+
 End Class
