@@ -83,6 +83,11 @@ Partial Public Class frmRibbon
                 If _App IsNot Nothing Then _App.AddErrorLog(exc.Message, sClassName, sProcName,
                                                             sInnerStack.ToString, sCallList.ToString, sDebugInfo, 0, False)
             Catch exc3 As Exception
+                Try
+                    Diagnostics.Trace.WriteLine(exc.ToString & vbNewLine & exc3.ToString)
+                    MessageBox.Show(exc.Message, Text, MessageBoxButtons.OK, MessageBoxIcon.Warning)
+                Catch
+                End Try
             End Try
         End If
     End Sub
