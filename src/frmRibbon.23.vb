@@ -417,7 +417,7 @@ Partial Public Class frmRibbon
         End If
 
         Select Case _App.Database.DBMS
-          Case Enums.eDBMS.SQLite
+          Case Enums.eDBMS.SQLServer
           Case Else
             ZeigeMeldung("Datenbank kann nicht angelegt werden",
                          "Um neue MultiBaseCS Datenbanken anlegen zu können, müssen Sie mit einer bereits vorhandenen SQL Server-Datenbank auf dem lokalen SQL Server verbunden sein.",
