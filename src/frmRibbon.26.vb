@@ -291,9 +291,12 @@ Partial Public Class frmRibbon
 				End If
 
 				If bIsID Then
-					' Only Hidden and Missing stop the search here. Every other status, including
-					' Deleted, goes to Case Else and loads the ID.
+					' Deleted, Hidden and Missing stop the search here. Every other status goes to
+					' Case Else and loads the ID.
 					Select Case _App.NetObjects.Functions.GetStatus_Daten(nID, _App)
+						Case eDataStatus.Deleted
+							ZeigeMeldung("Beobachtung gelöscht", "Die gesuchte Beobachtung wurde bereits gelöscht.", TaskDialogIcon.Information, TaskDialogCommonButtons.Ok)
+							Return False
 						Case eDataStatus.Hidden
 							ZeigeMeldung("Beobachtung im Papierkorb", "Die gesuchte Beobachtung befindet sich im Papierkorb.", TaskDialogIcon.Information, TaskDialogCommonButtons.Ok)
 							Return False
