@@ -144,13 +144,13 @@ Partial Public Class frmRibbon
                 Case "Bemerkung".ToUpper
                   Select Case _App.Database.DBMS
                     Case eDBMS.Oracle
-                      SqlSelect.Append("UPPER(CAST(Bemerkung AS VARCHAR2(4000))) LIKE '" & Wert.ToString.Replace("'", "''").ToUpper & "' AND ")
+                      SqlSelect.Append("UPPER(CAST(Bemerkung AS VARCHAR2(4000))) = '" & Wert.ToString.Replace("'", "''").ToUpper & "' AND ")
                     Case eDBMS.PostgreSQL
-                      SqlSelect.Append("UPPER(Bemerkung::varchar(4000)) LIKE '" & Wert.ToString.Replace("'", "''").ToUpper & "' AND ")
+                      SqlSelect.Append("UPPER(Bemerkung::varchar(4000)) = '" & Wert.ToString.Replace("'", "''").ToUpper & "' AND ")
                     Case eDBMS.SQLServer
-                      SqlSelect.Append("UPPER(CONVERT(VARCHAR(MAX), Bemerkung)) LIKE '" & Wert.ToString.Replace("'", "''").ToUpper & "' AND ")
+                      SqlSelect.Append("UPPER(CONVERT(VARCHAR(MAX), Bemerkung)) = '" & Wert.ToString.Replace("'", "''").ToUpper & "' AND ")
                     Case Else
-                      SqlSelect.Append("UPPER(Bemerkung) LIKE '" & Wert.ToString.Replace("'", "''").ToUpper & "' AND ")
+                      SqlSelect.Append("UPPER(Bemerkung) = '" & Wert.ToString.Replace("'", "''").ToUpper & "' AND ")
                   End Select
 
                 Case "xWGS84".ToUpper, "yWGS84".ToUpper
@@ -189,14 +189,14 @@ Partial Public Class frmRibbon
                           SqlSelect.Append("UPPER(" & FeldName & ") = " & clsGlobalFunctions.FormatGUID(CStr(Wert), _App.Database.DBMS, ",", True) & " AND ")
                       End Select
                     Case "System.String".ToUpper
-                      SqlSelect.Append("UPPER(" & FeldName & ") LIKE '" & Wert.ToString.Replace("'", "''").ToUpper & "' AND ")
+                      SqlSelect.Append("UPPER(" & FeldName & ") = '" & Wert.ToString.Replace("'", "''").ToUpper & "' AND ")
                     Case "System.DateTime".ToUpper
                       Wert = mRow(FeldName)
                       Wert = clsGlobalFunctions.FormatDate(CType(Wert, Date), _App.Database.OLEDBConnection, True)
                       SqlSelect.Append(FeldName & " = " & CStr(Wert) & " AND ")
 
                     Case "System.Decimal".ToUpper
-                      SqlSelect.Append(FeldName & " = " & CStr(Wert) & " AND ")
+                      SqlSelect.Append(FeldName & " = " & CStr(Wert).Replace(",", ".") & " AND ")
                   End Select
               End Select
             End If
@@ -210,6 +210,7 @@ Partial Public Class frmRibbon
                 "SELECT tblDaten.GUID_Daten," & _App.User.ID_User & "," & lCount &
                 " FROM tblDaten WHERE " & Sql &
                   If(SQLFilter.Trim <> "", " AND (" & SQLFilter & ")", "") &
+                  " AND NOT tblDaten.GUID_Daten IN (SELECT GUID_Daten FROM tblDetails WHERE ID_UF=128 AND Wert='1')" &
                   " AND NOT tblDaten.GUID_Daten IN " &
                   "(SELECT GUID_Item FROM tblLockStatus WHERE ID_Entity=1 AND ID_Locktype>0)"
 
@@ -326,7 +327,10 @@ Partial Public Class frmRibbon
       If XMLFileName = "" Then Return
     End With
     _App.NetObjects.Registry.Save34uFormSetting(_App.Version.AppTitle, cRegistryName, "LastExportXMLApplicationConfig", XMLFileName)
-    If File.Exists(XMLFileName) Then File.Delete(XMLFileName)
+    Try
+      If File.Exists(XMLFileName) Then File.Delete(XMLFileName)
+    Catch ex As IOException
+    End Try
     If File.Exists(XMLFileName) Then
       ZeigeMeldung("Export nicht möglich", "Die bereits vorhandene Datei konnte nicht gelöscht werden.", Microsoft.Samples.TaskDialogIcon.Warning, Microsoft.Samples.TaskDialogCommonButtons.Ok)
       Exit Sub

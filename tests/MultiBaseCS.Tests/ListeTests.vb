@@ -218,6 +218,17 @@ Public Class ListeTests
         MitDialogen(Sub() P.Klicke(5152), Eintippen("tblGeometrie.Ortsbezeichnung = 'Weiher'", "Übernehmen"))
         Assert.Equal({7, 8, 9}, Zeilenwerte("Anzahl").OrderBy(Function(i) i))
 
+        ' Duplikatsuche: equal Merkmal, where "_" matches itself only and a record marked as no duplicate stays out
+        Ausfuehren("UPDATE tblDaten SET Merkmal = CASE Anzahl WHEN 22 THEN 'NestX1' ELSE 'Nest_1' END WHERE Anzahl BETWEEN 20 AND 23")
+        Ausfuehren("INSERT INTO tblDetails (GUID_Daten, ID_UF, Wert) SELECT GUID_Daten, 128, '1' FROM tblDaten WHERE Anzahl = 23")
+        MitDialogen(Sub() P.Klicke(5124), Sub(f)
+                                               Dim Felder = Alle(Of CheckedListBox)(f).First
+                                               Felder.SetItemChecked(Felder.Items.IndexOf("Merkmal"), True)
+                                               Alle(Of TextBox)(f).First.Text = "tblDaten.Anzahl BETWEEN 20 AND 23"
+                                               Knopf(f, "Suchen")
+                                           End Sub)
+        Assert.Equal({20, 21}, Zeilenwerte("Anzahl").OrderBy(Function(i) i))
+
         ' Filter-Assistent: a condition over tblDaten
         MitDialogen(Sub() P.Klicke(5128), Eintippen("tblDaten.Anzahl > 140", "Übernehmen"))
         Assert.Equal(Enumerable.Range(141, 10), Zeilenwerte("Anzahl").OrderBy(Function(i) i))
