@@ -258,6 +258,7 @@ Partial Public Class frmRibbon
             For ServerLoginCounter As Integer = 0 To Server.Logins.Count - 1
                 If Server.Logins(ServerLoginCounter).Name.Trim.ToLower = Security.Principal.WindowsIdentity.GetCurrent.Name.ToString.Trim.ToLower Then
                     Server.Logins(ServerLoginCounter).Language = "german"
+                    Server.Logins(ServerLoginCounter).Alter()
                 End If
             Next
 
