@@ -486,6 +486,9 @@ Partial Public Class frmRibbon
             If _Import IsNot Nothing Then
                 _Import = Nothing
             End If
+            If dlgOpen IsNot Nothing Then
+                dlgOpen.Dispose()
+            End If
             _App.BusyEnd("Import")
             UseWaitCursor = False
             Cursor = Cursors.Default
