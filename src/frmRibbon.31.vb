@@ -222,6 +222,8 @@ Partial Public Class frmRibbon
                     End If
                 End If
 
+                Ort.Store(False)
+
                 ' Only the first row per monitoring ID gets remark and area ratings. Later rows
                 ' with the same ID still update the site above. This dictionary is the only link
                 ' that the later passes use to find a site.
@@ -309,17 +311,19 @@ Partial Public Class frmRibbon
 
             ' Writes the date list of the last site, which the change test inside the loop never
             ' reaches.
-            FFHLRTBew = New clsFFHLRTBewertung(_App, "")
+            If ID_Monitoring.Trim <> "" Then
+                FFHLRTBew = New clsFFHLRTBewertung(_App, "")
 
-            With FFHLRTBew
-                .ID_KBSLRT = _App.NetObjects.Functions.GetIDKBSLRT(eKBSLRTGruppe.LetzteKartierungAllgemein)
-                .ID_LRT = ID_LRT
-                .GUID_Import = im1.GUID_Import
-                .GUID_Ort = GUID_Ort
-                .Wert_String = sbRows.ToString
-                .Jahr = 2023
-                .Store()
-            End With
+                With FFHLRTBew
+                    .ID_KBSLRT = _App.NetObjects.Functions.GetIDKBSLRT(eKBSLRTGruppe.LetzteKartierungAllgemein)
+                    .ID_LRT = ID_LRT
+                    .GUID_Import = im1.GUID_Import
+                    .GUID_Ort = GUID_Ort
+                    .Wert_String = sbRows.ToString
+                    .Jahr = 2023
+                    .Store()
+                End With
+            End If
 
             ' Only rows with an expert rating or a reasoning are imported.
             dst = _App.NetObjects.Access.GetDataSet(myMDBAccess, "SELECT * FROM " & strTable_LRT_AUSGABE_PARAMETERDATEN & " WHERE (NOT [Einzelbewertung Parameter] IS NULL OR NOT [Begründung Einzelbewertung] IS NULL) ORDER BY ID_LRT, ID_KBSLRT", 0, False, Nothing, True, 0)
