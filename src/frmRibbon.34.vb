@@ -224,7 +224,7 @@ Partial Public Class frmRibbon
                     Case "GUINEA"
                         zwstrLand = "Guinea"
                     Case "GUINEA-BISSAU"
-                        zwstrLand = "Guinea"
+                        zwstrLand = "Guinea-Bissau"
                     Case "Guinea-Bissau - Guinea-Bissau".ToUpper
                         zwstrLand = "Guinea-Bissau"
                     Case "HONG KONG"
