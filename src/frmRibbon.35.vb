@@ -376,7 +376,7 @@ Partial Public Class frmRibbon
 			Case ShortcutBar.eModule.Auswertungen
 				Call _Auswertungen.SetColumnWidthsResizeToFit(nMaxWidth, bFast)
 			Case ShortcutBar.eModule.Stammdaten
-				Call _Stammdaten.SetColumnWidthsResizeToFit(nMaxWidth, bFast)
+				Call _Stammdaten?.SetColumnWidthsResizeToFit(nMaxWidth, bFast)
 			Case ShortcutBar.eModule.Importe
 				Call _Importe.SetColumnWidthsResizeToFit(nMaxWidth, bFast)
 			Case ShortcutBar.eModule.OrteUndGebiete
