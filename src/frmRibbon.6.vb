@@ -668,8 +668,8 @@ Partial Public Class frmRibbon
       ' An empty path gives "", and CanConnectDataBase then skips the session check.
       If DataBasePath.Trim = "" Then Return ""
 
-      If DataBasePath.Trim.ToLower.Contains("provider=") Then
-         lUDL.FromConnectionString(DataBasePath)
+      If IsConnectionString(DataBasePath) Then
+         lUDL.FromConnectionString(_App.NetObjects.Access.ConnectionString_Decrypt(DataBasePath))
       Else
          lUDL.FromData(DataBasePath)
       End If
