@@ -1,4 +1,4 @@
-' Shared plumbing of the module controls in Modules2: parameterised SQL on the open connection
+' Shared plumbing of the module controls: parameterised SQL on the open connection
 ' and a grid base class for the list-like modules.
 Imports NORNERIO.MultiBaseCS.BaseClasses
 

@@ -1,4 +1,4 @@
-' Data access and grid helpers shared by the module controls of src/Modules1
+' Data access and grid helpers shared by the module controls
 Imports System.Data.Common
 Imports NORNERIO.MultiBaseCS.BaseClasses
 
