@@ -68,7 +68,7 @@ Partial Public Class frmRibbon
                 Case eMenus.Abfragegenerator : StoreAndSelect_Modul(eModule.Abfragegenerator)
                 Case eMenus.ModulauswahlAnpassen : ShowOptionen(clsOptionen.eOptionSection.Modulauswahl)
                 Case eMenus.Deutschland : SetBundesland(eBundeslaender.Deutschland)
-                ' The state entries carry the eBundeslaender value itself (20001 ff., frmRibbon.10.vb:83-99).
+                ' The state entries carry the eBundeslaender value itself (20001 ff., frmRibbon.RibbonButtons.vb:83-99).
                 Case 20001 To 20099
                     SetBundesland(CType(nId, eBundeslaender))
 
@@ -599,7 +599,7 @@ Partial Public Class frmRibbon
                 Case 6065 : _Auswertungen?.ChangeLabelFontSize(-1)
                 Case 6053 : _Auswertungen.ChartSeriesVisible(_ChartSerie) = Not _Auswertungen.ChartSeriesVisible(_ChartSerie)
 
-                ' Chart layout: Optionen.ChartSettings, read by RefreshButtons (frmRibbon.10.vb:1095-1152).
+                ' Chart layout: Optionen.ChartSettings, read by RefreshButtons (frmRibbon.RibbonButtons.vb:1095-1152).
                 Case 6019, 6023 To 6027, 6031 To 6036, 6039 To 6043, 6045, 6047
                     With Optionen.ChartSettings
                         .LoadData()
@@ -804,7 +804,7 @@ Partial Public Class frmRibbon
                 Case eMenuConstants.Beobachtung_BearGenetik_Eingabe : _MonitoringWolf?.Beobachtung_AddNew(eAddInType.BearGenetik)
                 Case eMenuConstants.Beobachtung_Otter_Eingabe : _MonitoringWolf?.Beobachtung_AddNew(eAddInType.Otter)
                 Case eMenuConstants.Beobachtung_Otter_Losung_Eingabe : _MonitoringWolf?.Beobachtung_AddNew(eAddInType.Otter_Losung)
-                ' Context menu "Neue Beobachtung" of the navigation bar (clsMainRibbon.7.vb).
+                ' Context menu "Neue Beobachtung" of the navigation bar (clsMainRibbon.Kontextmenues.vb).
                 Case 9002 : _MonitoringWolf?.Beobachtung_AddNew(eAddInType.Fund_Riss)
                 Case 9003 : _MonitoringWolf?.Beobachtung_AddNew(eAddInType.Todesfallmeldung)
                 Case 9004 : _MonitoringWolf?.Beobachtung_AddNew(eAddInType.Einmessung)
@@ -991,7 +991,7 @@ Partial Public Class frmRibbon
                 Case 5254 : ExportData(eExportTypes.XML_Observations, eExport_XML_Beobachtungen_Type.FloraMV)
                 Case 5255 : ExportData(eExportTypes.XML_Observations, eExport_XML_Beobachtungen_Type.FlorWin)
                 Case 5265 : ExportData(eExportTypes.XML_Observations, eExport_XML_Beobachtungen_Type.HabidesPlus)
-                ' The same Alt+A / Alt+L shortcuts reach these exports in KeyDownExt (frmRibbon.14.vb).
+                ' The same Alt+A / Alt+L shortcuts reach these exports in KeyDownExt (frmRibbon.Tastatur.vb).
                 Case 5253 : ExportData(eExportTypes.Sorter)
                 Case 5269 : ExportData(eExportTypes.FTP_Insectis)
                 Case 5272 : ExportData(eExportTypes.XML_Observations, eExport_XML_Beobachtungen_Type.FFH_Arten_Bulk)

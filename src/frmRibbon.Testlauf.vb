@@ -3,7 +3,7 @@ Imports NORNERIO.Standard.BaseClasses
 Imports NORNERIO.Standard.Components
 
 ''' <summary>
-''' Frame of the command-line test runs (Importtest, Exporttest, ... in frmRibbon.35.vb): the test
+''' Frame of the command-line test runs (Importtest, Exporttest, ... in frmRibbon.Benutzerkarten.vb): the test
 ''' database, the log, the SQL profile of a SQLite connection, the time limit and the exit code.
 ''' </summary>
 Partial Public Class frmRibbon
