@@ -125,8 +125,8 @@ Partial Public Class clsMainRibbon
        Nothing, "", BarItemVisibility.Always, True, False, False, BarButtonStyle.Default, Menu_Clicked)
 
 
-        ' Create_Auswertung_LayoutDatenreihe also assigns Auswertung_Balkenfarbe for every app
-        ' type. For Basis, the field therefore refers to whichever of the two methods ran last.
+        ' Create_Auswertung_LayoutDatenreihe also assigns Auswertung_Balkenfarbe, but its group is
+        ' built only above HauptBenutzer, so for Basis the field is set here alone.
         If cAppType = eAppType.Basis Then
             Auswertung_Balkenfarbe = _Ribbon.AddColorButton(RibbonGroup, "Balkenfarbe",
                                                                 6017, 0, Color.SteelBlue, eIcons32.Diagramm, "Legt die Farbe der Diagrammbalken fest.",
