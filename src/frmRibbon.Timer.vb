@@ -208,6 +208,7 @@ Partial Public Class frmRibbon
 						'WebTilekarte nur anzeigen, wenn nicht Artenliste erstellt wird
 						If mAssiSpatialQuery.IsCreateArtenliste = False Then
 							Select_Modul(ShortcutBar.eModule.WebTileKarte, Nothing, "")
+							Exit Sub
 						End If
 
 					End If

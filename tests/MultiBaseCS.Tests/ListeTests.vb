@@ -248,6 +248,13 @@ Public Class ListeTests
                                                Eintippen(Flaeche, "Filtern")(f)
                                            End Sub)
         Assert.Equal(Enumerable.Range(5, 6), Zeilenwerte("Anzahl").OrderBy(Function(i) i))
+
+        ' the result shown in the web map: the map stays the shown module
+        MitDialogen(Sub() P.Klicke(5129), Sub(f)
+                                               Alle(Of CheckBox)(f).First.Checked = True ' Ergebnis in der Webkarte zeigen
+                                               Eintippen(Flaeche, "Filtern")(f)
+                                           End Sub)
+        Assert.Equal(NORNERIO.MultiBaseCS.UserControls.ShortcutBar.eModule.WebTileKarte, CObj(P.Rufe("get_NavBarControlEx")).SelectedPage)
     End Sub
 
     <Fact>
