@@ -322,11 +322,10 @@ Partial Public Class frmRibbon
          End Select
 
 
-         ' Runs after MapOptionen and the map refresh above, so it only rewrites and stores the
-         ' option. The four Brandenburg map types swap to their police counterparts for the
-         ' Mecklenburg-Vorpommern police state, and back for any other state. Other types, such as
-         ' a custom map, stay as they are. _App.Map.OverviewMap_MapType takes the new value on the
-         ' next MapOptionen call.
+         ' Runs after MapOptionen and the map refresh above. The four Brandenburg map types swap
+         ' to their police counterparts for the Mecklenburg-Vorpommern police state, and back for
+         ' any other state. Other types, such as a custom map, stay as they are. A swapped type is
+         ' applied and drawn by MapOptionen again.
          If _App.System.Bundesland = eBundeslaender.Mecklenburg_Vorpommern_Polizeiliche_LS Then
             Select Case _App.Map.OverviewMap_MapType
                Case eBundeslandMaps.DTK_Brandenburg
@@ -351,6 +350,7 @@ Partial Public Class frmRibbon
             End Select
          End If
          Optionen.MapViewSettings.Store()
+         If Optionen.MapViewSettings.MapType <> _App.Map.OverviewMap_MapType Then MapOptionen("", eMapSource.eAll, True, False)
       End Set
    End Property
 
@@ -398,12 +398,12 @@ Partial Public Class frmRibbon
                      Case eBundeslandMaps.Benutzerdefinierte_Karte
                         .RasterType = eRasterType.eESRI_PRJ
                         If File.Exists(_App.Map.OverviewMap_ImageFile) Then
-                           ' The custom map file is read as an ESRI .prj description. EPSG 3035 is
-                           ' the only code that switches the grid to UTM; an unreadable or missing
-                           ' file keeps eESRI_PRJ.
+                           ' The custom map file is read as an ESRI .prj description. The UTM
+                           ' zones 32N and 33N (ETRS89 or WGS 84) switch the grid to UTM; any other
+                           ' system, or an unreadable or missing file, keeps eESRI_PRJ.
                            _App.NetObjects.CoordSys.FromESRIPRJFile(_App.Map.OverviewMap_ImageFile)
                            Select Case _App.NetObjects.CoordSys.EPSG
-                              Case 3035
+                              Case 25832, 25833, 32632, 32633
                                  .RasterType = eRasterType.eUTM
                               Case Else
                                  .RasterType = eRasterType.eESRI_PRJ
