@@ -607,7 +607,7 @@ Partial Public Class frmRibbon
                         SetImportJahreCombo(_Importe.List_Filter_Jahr)
 
                     End If
-                    If _App.ContainsRefreshItem(clsApplication.eRefreshItems.ApplicationButtons) Then
+                    If _App.ContainsRefreshItem(clsApplication.eRefreshItems.Beobachtungen) Then
                         _Importe.RefreshData(True)
                         _App.RemoveRefreshItem(clsApplication.eRefreshItems.Beobachtungen)
                     End If
